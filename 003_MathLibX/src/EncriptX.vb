@@ -1,0 +1,69 @@
+Public Class EncriptX
+
+    Private Sub UserControl1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+    End Sub
+    Public Function encrypt(ByVal Password As String, ByRef stringdata As String, ByVal forward As Boolean) As Boolean
+        Const maxoffset As Integer = 255
+        Const maxfactor As Integer = 200
+        Dim factor, i, maxi, mini As Long
+        Dim smarker As String
+        Dim ps As String
+        Dim outstring As String
+        Dim paintrown, stringrown, offset, newoffset As Long
+        Dim speed As Single
+        On Error GoTo 100
+        encrypt = False
+        outstring = ""
+        For i = 1 To Len(Password)
+            smarker = ""
+            smarker = Mid$(Password, i, 1)
+            paintrown = paintrown + Asc(smarker)
+        Next
+        speed = Rnd(-paintrown)
+        Randomize(paintrown)
+        If forward Then
+            ps = Password & stringdata
+        Else
+            ps = stringdata
+        End If
+        If Not forward Then
+            outstring = ""
+            For i = 1 To Len(Password)
+                factor = CLng(Rnd() * maxfactor)
+                smarker = Mid$(ps, i, 1)
+                newoffset = Asc(smarker)
+                newoffset = newoffset - factor
+                If newoffset < 0 Then newoffset += maxoffset
+                If newoffset > maxoffset Then newoffset -= maxoffset
+                smarker = Chr(newoffset)
+                outstring = outstring & smarker
+            Next
+            If StrComp(Password, outstring, CompareMethod.Text) <> 0 Then Exit Function
+        End If
+        outstring = ""
+        If forward Then
+            mini = 1
+        Else
+            mini = Len(Password) + 1
+        End If
+        For i = mini To Len(ps)
+            factor = CLng(Rnd() * maxfactor)
+            smarker = Mid$(ps, i, 1)
+            newoffset = Asc(smarker)
+            If forward Then
+                newoffset += factor
+            Else
+                newoffset -= factor
+            End If
+            If newoffset < 0 Then newoffset += maxoffset
+            If newoffset > maxoffset Then newoffset -= maxoffset
+            smarker = Chr(newoffset)
+            outstring = outstring & smarker
+        Next
+        stringdata = outstring
+        encrypt = True
+100:
+    End Function
+
+End Class

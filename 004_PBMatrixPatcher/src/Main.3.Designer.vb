@@ -1,0 +1,49 @@
+Partial Class Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtAngle As System.Windows.Forms.TextBox
+    Friend WithEvents txtSizeW As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtLocY As System.Windows.Forms.TextBox
+    Friend WithEvents txtLocX As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents DragToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents numZoom As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnNext As System.Windows.Forms.Button
+    Friend WithEvents btnprevious As System.Windows.Forms.Button
+    Friend WithEvents btnCenter As System.Windows.Forms.Button
+    Friend WithEvents AddFixtureToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MoveToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RotateToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ScaleToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DragToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmbView As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportMapToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents InitializeMapFromPatchToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txtFixtureIP As System.Windows.Forms.TextBox
+    Friend WithEvents AddArrayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txtAdapter As System.Windows.Forms.ComboBox
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents UpdatePandorasBoxToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents UpdatePatchToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SaveAsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadBackgroundImageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ResizePatchToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Panel1 As System.Windows.Forms.PictureBox
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SavePatchAsImageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents rbPatch As System.Windows.Forms.RadioButton
+    Friend WithEvents rbLan As System.Windows.Forms.RadioButton
+    Friend WithEvents QuickPatchToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,49 @@
+Partial Class Main
+	Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadVideoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadImageSequenceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportVideoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportImageSequenceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DsVideoPlayer1 As Mitov.VideoLab.DSVideoPlayer
+    Friend WithEvents GenericFilter1Playback As Mitov.VideoLab.GenericFilter
+    Friend WithEvents btnStop As System.Windows.Forms.Button
+    Friend WithEvents btnPause As System.Windows.Forms.Button
+    Friend WithEvents btnPlay As System.Windows.Forms.Button
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents createOutputToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MoveToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DragToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents NewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ResetAllOutputRegionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents CreateRegionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MoveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DragToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripComboBox1 As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ClockGen1 As Mitov.TimingLab.ClockGen
+    Friend WithEvents lblExpFrame As System.Windows.Forms.Label
+    Friend WithEvents lblRegionSize As System.Windows.Forms.Label
+    Friend WithEvents HighPerformanceModeImageSeqIOToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CustomSizeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1200ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1080ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1080ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X768ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1200ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1080ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,52 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ZoomToolStripButton4 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents FloodFillToolStripButton6 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RubberToolStripButton7 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PanToolStripButton8 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnTextured As System.Windows.Forms.Button
+    Friend WithEvents ToolStripButton9 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton10 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnWhiteMask As System.Windows.Forms.Button
+    Friend WithEvents ToolStripDropDownButton1 As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents SolidCircleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SoftCircleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SolidSquareToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SoftSquareToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PaintToolStripButton5 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnInvMask As System.Windows.Forms.Button
+    Friend WithEvents btnMaskblack As System.Windows.Forms.Button
+    Friend WithEvents UndoToolStripButton11 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RedoToolStripButton12 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents StartPrimaryOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoneToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StartSecondaryOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoneToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RevToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents picNetStat As System.Windows.Forms.PictureBox
+    Friend WithEvents LeaveSessionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ScanNetworkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ShowRemoteMemberToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton13 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton14 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CommandToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DisconnectToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ActivateAllVerticesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tscmbMeshlist As System.Windows.Forms.ToolStripComboBox
+End Class

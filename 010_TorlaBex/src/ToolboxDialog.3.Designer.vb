@@ -1,0 +1,53 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents NewTemplateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DualHeadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrippleHeadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadOutput1ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadOutput2ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadOutput3ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadOutput4ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrippleOutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrippleOutput1ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrippleOutput2ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrippleOutput3ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OptionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowCameraFrameToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoneToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents X480ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X600ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X768ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X720ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1024ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X1200ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportCameraLookupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnVideoInput As System.Windows.Forms.Button
+    Friend WithEvents X1080ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmbVideoInput As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents lblExportLookupInfo As System.Windows.Forms.Label
+    Friend WithEvents lblinfo As System.Windows.Forms.Label
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents numCamX As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents numCamY As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents numCamZ As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents numCamFOV As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TabPage8 As System.Windows.Forms.TabPage
+    Friend WithEvents cbxEnableArtnet As System.Windows.Forms.CheckBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents numArtStart As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents numArtSubnet As System.Windows.Forms.NumericUpDown
+    Friend WithEvents numArtUniverse As System.Windows.Forms.NumericUpDown
+End Class

@@ -1,0 +1,54 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents LoadLastSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator23 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator21 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator16 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cbxBG As System.Windows.Forms.CheckBox
+    Friend WithEvents btnLoadBG As System.Windows.Forms.Button
+    Friend WithEvents ToolStripSeparator26 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ApplyPlanarMappingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Apply11MapToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator27 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PlanarMappingModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents numLookX As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents numLookY As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents numLookZ As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnCamDefault As System.Windows.Forms.Button
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents numSoftSelectionRange As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbxSoftSelection As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripSeparator28 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Import3dsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton15 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator29 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AdvancedModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents X_ToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Y_ToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Z_ToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cbxShow3DMarker As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbMarker As System.Windows.Forms.ComboBox
+    Friend WithEvents btnDeleteMarker As System.Windows.Forms.Button
+    Friend WithEvents btnAddMarker As System.Windows.Forms.Button
+    Friend WithEvents btnPBCamUpdate As System.Windows.Forms.Button
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents numPBCamSite As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents numPBCamDevice As System.Windows.Forms.NumericUpDown
+    Friend WithEvents X832ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UVToolStripButton16 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents numLens As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripSeparator31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Apply11ToAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,54 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ApplyPlanarMapToAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PlanarMapToBoundsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ApplyPlanarMapToBoundsToAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnCalc As System.Windows.Forms.Button
+    Friend WithEvents numCamRoll As NumericUpDown
+    Friend WithEvents Label36 As Label
+    Friend WithEvents numCamFar As NumericUpDown
+    Friend WithEvents Label38 As Label
+    Friend WithEvents numCamNear As NumericUpDown
+    Friend WithEvents Label37 As Label
+    Friend WithEvents numCamAspect As NumericUpDown
+    Friend WithEvents Label42 As Label
+    Friend WithEvents Label41 As Label
+    Friend WithEvents Label39 As Label
+    Friend WithEvents numLensX As NumericUpDown
+    Friend WithEvents Label40 As Label
+    Friend WithEvents numLensY As NumericUpDown
+    Friend WithEvents TabPage7 As TabPage
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents cbxMouseFineMode As CheckBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents btnMarkerCol As Button
+    Friend WithEvents Label45 As Label
+    Friend WithEvents numMarkerZ As NumericUpDown
+    Friend WithEvents Label44 As Label
+    Friend WithEvents numMarkerY As NumericUpDown
+    Friend WithEvents Label43 As Label
+    Friend WithEvents numMarkerX As NumericUpDown
+    Friend WithEvents ToolStripSeparator32 As ToolStripSeparator
+    Friend WithEvents Label46 As Label
+    Friend WithEvents numMarkerRadius As NumericUpDown
+    Friend WithEvents MarkersToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator35 As ToolStripSeparator
+    Friend WithEvents CreateTestMarker1x1x1ToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator34 As ToolStripSeparator
+    Friend WithEvents DeleteAllMarkersToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator33 As ToolStripSeparator
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents MappingToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ApplyCylindricalMapToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ApplySphericalMapToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportUVTemplateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MeshAddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MeshDeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tscmbCamList As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents AddCamToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteCamToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents numOpacity As System.Windows.Forms.NumericUpDown
+End Class

@@ -1,0 +1,53 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents AddToSelectedVertexToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cbxFlipH As System.Windows.Forms.CheckBox
+    Friend WithEvents cbxFlipV As System.Windows.Forms.CheckBox
+    Friend WithEvents numCrossHairSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbxCrossHairShow As System.Windows.Forms.CheckBox
+    Friend WithEvents btnCrossHairColor As System.Windows.Forms.Button
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents numInterval As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents numSite As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbxPBLink As System.Windows.Forms.CheckBox
+    Friend WithEvents numDevice As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnLightCol As System.Windows.Forms.Button
+    Friend WithEvents cbxEnablePBCam As System.Windows.Forms.CheckBox
+    Friend WithEvents lblSpecularCol As System.Windows.Forms.Label
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents numPBCamInterval As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TimerPBCam As System.Windows.Forms.Timer
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents cbxVertexCross As System.Windows.Forms.CheckBox
+    Friend WithEvents cbxLiveReCal As System.Windows.Forms.CheckBox
+    Friend WithEvents numCalibrationBlend As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblVertexInfo As System.Windows.Forms.Label
+    Friend WithEvents NvidiaWarpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ApplyCurrentMeshToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetDesktopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator39 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents EditCalibrationSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents FullScreenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnTextureMask As System.Windows.Forms.Button
+    Friend WithEvents OutputResolutionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator40 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents ExportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMeshUVOffsetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMeshToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator24 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportMorphIndexToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMorphTargetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ConvertFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConvertxFileToIndexObjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConvertxFileToMorphTargetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator41 As System.Windows.Forms.ToolStripSeparator
+End Class

@@ -1,0 +1,51 @@
+Partial Class ToolboxDialog
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cbxFFD As System.Windows.Forms.CheckBox
+    Friend WithEvents cbxMesh As System.Windows.Forms.CheckBox
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveSettingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MinimizeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnRed As System.Windows.Forms.Button
+    Friend WithEvents btnGreen As System.Windows.Forms.Button
+    Friend WithEvents btnBlue As System.Windows.Forms.Button
+    Friend WithEvents NewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btBlack As System.Windows.Forms.Button
+    Friend WithEvents btnWhite As System.Windows.Forms.Button
+    Friend WithEvents btnGridCol As System.Windows.Forms.Button
+    Friend WithEvents btnBGCol As System.Windows.Forms.Button
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents numID As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbxScreenID As System.Windows.Forms.CheckBox
+    Friend WithEvents cbxIP As System.Windows.Forms.CheckBox
+    Friend WithEvents numPrecision As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cbxBorder As System.Windows.Forms.CheckBox
+    Friend WithEvents btnWireframe As System.Windows.Forms.Button
+    Friend WithEvents btnLoadTexture As System.Windows.Forms.Button
+    Friend WithEvents btnDefaultTexture As System.Windows.Forms.Button
+    Friend WithEvents cbxInvX As System.Windows.Forms.CheckBox
+    Friend WithEvents cbxInvY As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoteServerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StartRemoteWarperToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents JoinSessionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoneToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents TrackBar1 As System.Windows.Forms.TrackBar
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents MoveToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RotateToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ScaleToolStripButton3 As System.Windows.Forms.ToolStripButton
+End Class
