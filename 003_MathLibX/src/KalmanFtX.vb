@@ -314,9 +314,8 @@ Public Class KalmanFtX
         ReDim XHat(Num_states, 0)
         ReDim zHat(Num_measurements, 0)
 
-        ' The check runs only when P(1,0) is exactly zero, so P needs an index 1 in its first
-        ' dimension even for a single state.
-        If P(1, 0) = 0.0 Then
+        ' The check runs only when P(1,0) (P(0,0) for a single state) is exactly zero.
+        If P(Math.Min(1, Num_states - 1), 0) = 0.0 Then
             registerok = registercheck(DesignMode, error_flag)
             If Not registerok And Not (error_flag = 3) Then popupwarning(iseed)
         End If

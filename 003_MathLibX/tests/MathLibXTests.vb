@@ -1,0 +1,127 @@
+' The trial check keeps its state in the (Mono-emulated) registry, which every job reads: no two
+' tests may run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class MathLibXJobs
+    Implements IDisposable
+
+    Public Sub New()
+        ClearTrialSettings()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ClearTrialSettings()
+    End Sub
+
+    Private Shared Sub ClearTrialSettings()
+        For Each section As String In {"Ran1", "Ran2"}
+            Try
+                DeleteSetting("NCS3", section)
+            Catch ex As ArgumentException
+            End Try
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SortX_SortsAscendingAndDescending()
+        Dim sorter As New SortX()
+        Dim v() As Double = {5, 3.5, -2, 9, 0}
+        Assert.Equal(1, CInt(sorter.VectorSort_Double(v, 5)))
+        Assert.Equal(New Double() {-2, 0, 3.5, 5, 9}, v)
+        sorter.SortOrder = 1
+        Dim table(,) As Long = {{1, 30}, {2, 10}, {3, 20}}
+        Assert.Equal(1, sorter.ColumnSort_Long(table, 3, 2, 1))
+        Assert.Equal(New Long() {1, 3, 2}, {table(0, 0), table(1, 0), table(2, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub FFTX_TransformsAndInvertsAStep()
+        Dim fourier As New FFTX()
+        Dim re() As Double = {1, 1, 1, 1, 0, 0, 0, 0}, im(7) As Double
+        Assert.Equal(0, fourier.CFFT(re, im, 8))
+        Assert.Equal(4, re(0), 9)
+        Assert.Equal(1, re(1), 9)
+        Assert.Equal(2.41421356, Math.Abs(im(1)), 6)
+        fourier.ICFFT(re, im, 8)
+        Assert.Equal(New Double() {1, 1, 1, 1, 0, 0, 0, 0}, re.Select(Function(d) Math.Round(d, 9)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KalmanFtX_FiltersASingleState()
+        Dim filter As New KalmanFtX()
+        Dim x() As Double = {0}, P(,) As Double = {{100}}
+        For Each z As Double In {4.9, 5.1, 5.0, 4.95, 5.05}
+            Assert.Equal(1, filter.Kalman({z}, {{1}}, x, P, {{1}}, {{0}}, {{1}}, 1, 1))
+        Next
+        Assert.Equal(5.0, x(0), 1)
+        Assert.True(P(0, 0) < 1)
+    End Sub
+
+    <Fact>
+    Public Sub LeastSqX_FitsAQuadratic()
+        Dim fitter As New LeastSqX()
+        Dim co(2) As Double, stdev As Double
+        Assert.True(fitter.polyfit(4, 3, {0, 1, 2, 3}, {1, 2, 5, 10}, co, stdev) >= 0)
+        Assert.Equal(New Double() {1, 0, 1}, co.Select(Function(d) Math.Round(d, 6)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub RootX_FindsRootAndMinimum()
+        Dim finder As New RootX()
+        Dim xr As Double, yr As Double
+        Assert.Equal(0, finder.rootfind(0, 10, 0.0000001, xr, yr, Function(x) x * x - 2))
+        Assert.Equal(Math.Sqrt(2), xr, 6)
+        Assert.Equal(0, finder.minmaxfind(-10, 10, 0.0000001, xr, yr, Function(x) (x - 3) ^ 2 + 1))
+        Assert.Equal(3, xr, 4)
+        Assert.Equal(1, yr, 6)
+        finder.xx = 2.5
+        Assert.Equal(2.5, finder.xx)
+    End Sub
+
+    <Fact>
+    Public Sub RootX_RefusesAnIntervalWithoutSignChange()
+        Dim xr As Double, yr As Double
+        Assert.Equal(-1, New RootX().rootfind(-10, 10, 0, xr, yr, Function(x) x * x + 1))
+    End Sub
+
+    <Fact>
+    Public Sub EncriptX_RoundTripsAndChecksThePassword()
+        Dim cipher As New EncriptX()
+        Dim text As String = "Hello world"
+        Assert.True(cipher.encrypt("secret", text, True))
+        Assert.NotEqual("secretHello world", text)
+        Dim wrong As String = text
+        Assert.False(cipher.encrypt("Secrex", wrong, False))
+        Assert.True(cipher.encrypt("secret", text, False))
+        Assert.Equal("Hello world", text)
+    End Sub
+
+    <Fact>
+    Public Sub RegisterCheck_PassesWithoutASeedAtRunTime()
+        Dim delta As Long = -1
+        Assert.True(registercheck(False, delta))
+    End Sub
+
+    <Fact>
+    Public Sub RegisterCheck_InDesignModeStoresASeedAndFails()
+        Dim delta As Long
+        Assert.False(registercheck(True, delta))
+        Assert.NotEqual("0", GetSetting("NCS3", "Ran1", "Number", "0"))
+    End Sub
+
+    <Fact>
+    Public Sub RegisterCheck_RefusesAWrongKey()
+        SaveSetting("NCS3", "Ran1", "Number", "1234")
+        SaveSetting("NCS3", "Ran2", "Number", "-5")
+        Dim delta As Long = -1
+        Assert.False(registercheck(False, delta))
+        Assert.Equal(0, delta)
+    End Sub
+
+    <Fact>
+    Public Sub RegisterCheck_NonNumericKeyFailsTheJob()
+        SaveSetting("NCS3", "Ran2", "Number", "abc")
+        Dim re() As Double = {1, 0}, im(1) As Double
+        Assert.Equal(-1, New FFTX().CFFT(re, im, 2))
+    End Sub
+End Class

@@ -1,0 +1,21 @@
+#!/usr/bin/env bash
+# Builds every part (All.slnx) and runs every test project (*/tests/*.Tests) under Mono in Xvfb.
+# The last line it prints is "N passed, N failed"; it exits non-zero on a failed build or test.
+set -u
+cd "$(dirname "$0")"
+dotnet build All.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+export MONO_IOMAP=all
+passed=0; failed=0
+for dll in */tests/bin/Debug/net48/*.Tests.dll; do
+  out=$(cd "$(dirname "$dll")" && xvfb-run -a mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
+  echo "$out"
+  summary=$(echo "$out" | grep -E "^ +$(basename "$dll" .dll) +Total:")
+  if [ -z "$summary" ]; then failed=$((failed + 1)); continue; fi
+  total=$(echo "$summary" | sed -E 's/.*Total: ([0-9]+).*/\1/')
+  bad=$(echo "$summary" | sed -E 's/.*Errors: ([0-9]+), Failed: ([0-9]+).*/\1 + \2/')
+  bad=$((bad)); failed=$((failed + bad)); passed=$((passed + total - bad))
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ]
