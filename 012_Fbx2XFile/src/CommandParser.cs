@@ -6,13 +6,13 @@ using FbxModel = SELRATO.FbxModel;
 namespace Fbx2XFile {
     public class CommandParser {
         /// <summary>
-        /// Shared by every caller, and each parse resets only the fields set just below. Flags and
-        /// file names from an earlier parse stay in place.
+        /// Shared by every caller; each parse starts again from the defaults set just below.
         /// </summary>
         static public SETTINGS setting = new SETTINGS();  
         static public bool ParseCommandLine(string[] args)
         {
             //init
+            setting = new SETTINGS();
 		    setting.outputType = XFileFormat.Compressed;
 		    // Defaults: Z up, left-handed, scale 100, original winding, compressed output,
 		    // animation kept with the mesh. The flags below can only change these one way.
@@ -33,7 +33,8 @@ namespace Fbx2XFile {
 		    for(int i=0; i< num_args; ++i)
 		    {
 			    arg = args[i];
-			    if( arg.StartsWith("/") || arg.StartsWith("-"))
+			    // A "/" followed by another "/" is an absolute path, not a flag.
+			    if( (arg.StartsWith("/") && arg.LastIndexOf('/') == 0) || arg.StartsWith("-"))
 			    {
 				    // Makes "/" and "-" forms equal and the match case-insensitive, so "/XT" and
 				    // "-xt" are the same flag.
@@ -106,14 +107,10 @@ namespace Fbx2XFile {
                     }
                     else if ( arg == "-s" )
                     {
-                        if ( i + 1 < num_args )
-                        {
-                            arg2 = args[++i];
-                            // Parsed with the current culture's number format. Overrides the
-                            // default of 100.
-                            setting.dUnitScale = double.Parse(arg2);
-                        }
-                        else
+                        // Parsed with the invariant number format ("2.5"), whatever the culture, and
+                        // without thousands separators. Overrides the default of 100.
+                        if ( !( i + 1 < num_args && double.TryParse(args[++i], System.Globalization.NumberStyles.Float,
+                                System.Globalization.CultureInfo.InvariantCulture, out setting.dUnitScale) ) )
                         {
                             Console.WriteLine("Incorrect flag usage: /s");
                             bBadCommandLine = true;
@@ -252,7 +249,7 @@ namespace Fbx2XFile {
             Console.WriteLine("Usage:  Fbx2X.exe  <options> <input filename>");
             Console.WriteLine( "" );
             Console.WriteLine("   <input filename>    Input fbx filename. ");
-            Console.WriteLine("             (Default: output seperated and compressed model and animation.)");
+            Console.WriteLine("             (Default: output compressed model with its animation.)");
             Console.WriteLine("   /sx                 Seperate animation from the mesh before exporting");
             Console.WriteLine("   /d                  Delete meshes without skin info before exporting");
             Console.WriteLine("   /o <file>           Optional output model filename");
