@@ -21,10 +21,10 @@ static class AxisConverter
 
     public static Point3D ConvertPoint(Point3D p)
     {
-        return ConvertPointComponents(p.X, p.Y, p.Z);
+        return CreatePoint(p.X, p.Y, p.Z);
     }
 
-    public static Point3D ConvertPointComponents(double x, double y, double z)
+    public static Point3D CreatePoint(double x, double y, double z)
     {
         if (InvertHandedness)
             return new Point3D(-x, z, y);

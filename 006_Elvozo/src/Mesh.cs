@@ -168,7 +168,7 @@ class MeshNode : SceneItem, IRenderable
                 var scaleVector = new Vector3D(scale.X, scale.Y, scale.Z);
 
                 if (convertAxes)
-                    scaleVector = AxisConverter.ConvertScale(scaleVector);
+                    scaleVector = AxisConverter.ConvertVectorSwapYZ(scaleVector);
 
                 transformGroup.Children.Add(new ScaleTransform3D(scaleVector));
             }
@@ -223,9 +223,7 @@ class MeshNode : SceneItem, IRenderable
     {
         Vector3D scale;
 
-        // The frame is compared with the key count, not with a frame number. Example: with 3 keys,
-        // frame 3 and above always returns unit scale.
-        if (Animation == null || Animation.ScaleTrack == null || frame >= Animation.ScaleTrack.Keys.Length)
+        if (Animation == null || Animation.ScaleTrack == null || Animation.ScaleTrack.Keys.Length == 0)
             scale = new Vector3D(1, 1, 1);
         else
             scale = Animation.ScaleTrack.GetScaleVectorForFrame(frame);

@@ -550,7 +550,7 @@ namespace Elvozo
                             OffsetMatrixByVector(ref addMatrix, -center.X, -center.Y, -center.Z);
 
                             addMatrix = invMeshMatrix * addMatrix;
-                            addMatrix *= AxisConverter.AxisMatrix;
+                            addMatrix *= AxisConverter.AxisRotationMatrix;
 
                             var transformMatrix = new MatrixTransform3D(addMatrix);
 
@@ -730,16 +730,16 @@ namespace Elvozo
                     switch (_shading)
                     {
                         case ShadingType.Flat:
-                            NormalCalculator.CalculateFlatNormals(meshNode, ref meshNode.Geometry);
+                            NormalCalculator.ExpandTriangles(meshNode, ref meshNode.Geometry);
                             break;
 
                         case ShadingType.Smoooth:
-                            NormalCalculator.CalculateSmoothNormals(meshNode, ref meshNode.Geometry);
+                            NormalCalculator.WeldVertices(meshNode, ref meshNode.Geometry);
                             break;
 
                         case ShadingType.SmoothingGroups:
                             if (!meshNode.IsVisibleInPass)
-                                NormalCalculator.CalculateSmoothingGroupNormals(meshNode, ref meshNode.Geometry);
+                                NormalCalculator.SplitBySmoothingGroups(meshNode, ref meshNode.Geometry);
                             break;
 
                         case ShadingType.None:
@@ -2351,9 +2351,6 @@ namespace Elvozo
                         resolvedFullTextureFileName = textureFilePath + "\\" + textureFileNameWithoutExtension + ".gif";
                     else if (File.Exists(textureFilePath + "\\" + textureFileNameWithoutExtension + ".jpg"))
                         resolvedFullTextureFileName = textureFilePath + "\\" + textureFileNameWithoutExtension + ".jpg";
-
-                    if (File.Exists(textureFilePath + "\\" + textureFileNameWithoutExtension + ".gif"))
-                        resolvedFullTextureFileName = textureFilePath + "\\" + textureFileNameWithoutExtension + ".gif";
                     else if (File.Exists(textureFilePath + "\\" + textureFileNameWithoutExtension + ".png"))
                         resolvedFullTextureFileName = textureFilePath + "\\" + textureFileNameWithoutExtension + ".png";
                     else if (textureExtension.ToLower() == ".tga")
@@ -2627,7 +2624,7 @@ namespace Elvozo
             IsBroken = false;
             TransparentObjectsCount = 0;
 
-            AxisConverter.UseOldCoordinateAxis = _useOldCoordinateAxis;
+            AxisConverter.InvertHandedness = _useOldCoordinateAxis;
         }
 
         private void Initialize()

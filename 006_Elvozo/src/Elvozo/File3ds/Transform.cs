@@ -75,7 +75,7 @@ namespace Elvozo.File3ds
                 int frame = key.Header.FrameNumber;
                 var vector = new Vector3D(key.X, key.Y, key.Z);
 
-                InterpolationHelper.AddTranslateFrames(previousFrame, previousVector, frame, vector, transforms);
+                InterpolationHelper.CreateTranslationKeys(previousFrame, previousVector, frame, vector, transforms);
 
                 previousFrame = frame;
                 previousVector = vector;
@@ -124,7 +124,7 @@ namespace Elvozo.File3ds
                 // of 0.25 along the straight line between them.
                 var fraction = (targetFrame - fromKey.Header.FrameNumber) / (toKey.Header.FrameNumber - fromKey.Header.FrameNumber);
 
-                retPosition = InterpolationHelper.InterpolatePoint(new Point3D(fromKey.X, fromKey.Y, fromKey.Z),
+                retPosition = InterpolationHelper.LerpPoint(new Point3D(fromKey.X, fromKey.Y, fromKey.Z),
                                                                    new Point3D(toKey.X, toKey.Y, toKey.Z),
                                                                    fraction);
             }
@@ -229,7 +229,7 @@ namespace Elvozo.File3ds
                 double angle = -key.AngleInDegrees;
                 var axis = new Vector3D(key.AxisX, key.AxisY, key.AxisZ);
 
-                InterpolationHelper.AddRotateFrames(previousFrame, previousAxis, previousAngle, frame, axis, angle, transforms);
+                InterpolationHelper.CreateRotationKeys(previousFrame, previousAxis, previousAngle, frame, axis, angle, transforms);
 
                 previousFrame = frame;
                 previousAngle = angle;
@@ -408,7 +408,7 @@ namespace Elvozo.File3ds
                 int frame = key.Header.FrameNumber;
                 var vector = new Vector3D(key.ScaleX, key.ScaleY, key.ScaleZ);
 
-                InterpolationHelper.AddScaleFrames(previousFrame, previousVector, frame, vector, transforms);
+                InterpolationHelper.CreateScaleKeys(previousFrame, previousVector, frame, vector, transforms);
 
                 previousFrame = frame;
                 previousVector = vector;
@@ -457,7 +457,7 @@ namespace Elvozo.File3ds
 
                 // Scale is interpolated linearly per axis, so keys of 1 and 3 give 2 at the
                 // midpoint.
-                retScale = InterpolationHelper.InterpolateVector(fromKey.GetScaleVector(), toKey.GetScaleVector(), fraction);
+                retScale = InterpolationHelper.LerpVector(fromKey.GetScaleVector(), toKey.GetScaleVector(), fraction);
             }
 
             return retScale;

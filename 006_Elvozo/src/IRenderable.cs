@@ -1,0 +1,6 @@
+/// <summary>
+/// Marks scene items that are turned into models.
+/// </summary>
+interface IRenderable
+{
+}

@@ -1,0 +1,9 @@
+/// <summary>
+/// What a node of the scene graph holds; only meshes have geometry.
+/// </summary>
+enum NodeKind
+{
+    Mesh,
+    Camera,
+    Light
+}

@@ -1,0 +1,6 @@
+/// <summary>
+/// Base class of the XAML writers.
+/// </summary>
+internal abstract class XamlWriterBase
+{
+}
