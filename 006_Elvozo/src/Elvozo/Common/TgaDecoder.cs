@@ -37,10 +37,18 @@ namespace Elvozo.Common
                     bitmap.Palette = palette;
                 }
 
+                // Pfim keeps the rows in file order: most TGA files store the bottom row first
+                var targa = image as Pfim.Targa;
+                bool isBottomUp = targa != null && (targa.Header.Orientation == Pfim.TargaHeader.TargaOrientation.BottomLeft ||
+                                                    targa.Header.Orientation == Pfim.TargaHeader.TargaOrientation.BottomRight);
+
                 BitmapData bitmapData = bitmap.LockBits(new Rectangle(0, 0, image.Width, image.Height), ImageLockMode.WriteOnly, pixelFormat);
                 int rowLength = Math.Min(image.Stride, Math.Abs(bitmapData.Stride));
                 for (int y = 0; y < image.Height; y++)
-                    Marshal.Copy(image.Data, y * image.Stride, bitmapData.Scan0 + y * bitmapData.Stride, rowLength);
+                {
+                    int sourceRow = isBottomUp ? image.Height - 1 - y : y;
+                    Marshal.Copy(image.Data, sourceRow * image.Stride, bitmapData.Scan0 + y * bitmapData.Stride, rowLength);
+                }
                 bitmap.UnlockBits(bitmapData);
 
                 return bitmap;
