@@ -33,7 +33,6 @@ namespace WBOCXLib
 
         public void Dispose()
         {
-            this.Finalize();
             // Keeps the finalizer from running the same cleanup again.
             GC.SuppressFinalize(this);
         }
