@@ -79,6 +79,12 @@ namespace Mitov.VideoLab
             }
         }
 
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing) Close();
+            base.Dispose(disposing);
+        }
+
         // Uncompressed AVI; with no format asked for, the 32-bit frames are written as they come.
         private static string AviArguments(VideoFormat? format)
         {
@@ -185,6 +191,12 @@ namespace Mitov.VideoLab
         {
             FrameEncoder encoder = Interlocked.Exchange(ref _encoder, null);
             encoder?.Finish();
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing) Finish();
+            base.Dispose(disposing);
         }
 
         private void SendOut(Stream stream)
