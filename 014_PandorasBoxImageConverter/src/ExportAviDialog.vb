@@ -45,13 +45,14 @@ Public Class ExportAviDialog
         ' Cleared before every start so an abort from an earlier export does not carry over.
         Main.AbortExport = False
         Dim formatString As String = cmbFormat.Text
+        Dim outputFileName As String = txtFile.Text
 
         If Main.cbxIncludeSubFolders.Checked = True Then
             ' In root mode every subfolder's frames go into the one chosen file.
             If Main.SubFolderFilesInRoot = True Then
                 Main.SubFolderStartFileName = txtFile.Text
             Else
-                Dim folderName() As String = Main.SubFolderList(Main.SubFolderListIndex).Split("\")
+                Dim folderName() As String = Main.SubFolderList(Main.SubFolderListIndex).Split(IO.Path.DirectorySeparatorChar, "\"c)
                 ' Drops the last four characters, which assumes the name ends in ".avi". For
                 ' example, "out\clip.avi" with a folder named "shots" becomes
                 ' "out\clip_shots.avi".
@@ -64,12 +65,13 @@ Public Class ExportAviDialog
                 Loop
 
                 Main.SubFolderStartFileName = txtFile.Text
+                outputFileName = subFolderVideoName
             End If
         Else
             Main.SubFolderStartFileName = ""
         End If
 
-        Main.StartAVILogging(txtFile.Text, frameRate, formatString)
+        Main.StartAVILogging(outputFileName, frameRate, formatString)
     End Sub
 
 End Class

@@ -21,7 +21,7 @@ Module ImageCodec
         ' are Stride bytes apart, so Stride is passed to the compressor next to the byte length.
         Dim BMPData As BitmapData = bitImage.LockBits(New Rectangle(0, 0, bitImage.Width, bitImage.Height), ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
 
-        Dim uncompressedByteLength As Integer = bitImage.Width * 3 * bitImage.Height
+        Dim uncompressedByteLength As Integer = BMPData.Stride * bitImage.Height
         Dim uncompressedImage(uncompressedByteLength - 1) As Byte
         Runtime.InteropServices.Marshal.Copy(BMPData.Scan0, uncompressedImage, 0, uncompressedByteLength)
 

@@ -38,7 +38,7 @@ Partial Public Class Main
                     ' subfolder.
                     If SubFolderListIndex < SubFolderList.Length Then
                         FillBatches(SubFolderList(SubFolderListIndex), True)
-                        Dim d As String() = SubFolderList(SubFolderListIndex).Split("\"c)
+                        Dim d As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
                         ' Cuts a four-character extension and appends the last folder name, e.g.
                         ' "C:\out\clip.mpg" with subfolder "C:\in\A" gives "C:\out\clip_A.mpg".
                         cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) + "_" + d(d.Length - 1) + ".mpg"

@@ -1,17 +1,6 @@
 Partial Public Class Main
     Inherits Form
 
-		''' <summary>
-		''' Run is the first member, so an unset BatchModes variable defaults to Run.
-		''' </summary>
-		Public Enum BatchModes
-			Run
-			Pause
-			''' <summary>
-			''' Brackets are needed because Stop is a Visual Basic keyword.
-			''' </summary>
-			[Stop]
-		End Enum
 
         ''' <summary>
         ''' When passed to Control.Invoke, wrap the array as New Object() {msg}; a bare String() is

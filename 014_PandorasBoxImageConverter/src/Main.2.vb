@@ -210,21 +210,21 @@ Partial Public Class Main
                 w = PanelInput.Width
                 ' Assigning the Double to an Integer rounds to the nearest whole pixel.
                 h = w / pRatio
-                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width, PanelOutput.Height / 2 - h / 2)
-                e.Graphics.FillRectangle(Brushes.Black, 0, PanelOutput.Height / 2 + h / 2 - 1, PanelOutput.Width, PanelOutput.Height / 2 - h / 2 + 1)
+                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width, CSng(PanelOutput.Height / 2 - h / 2))
+                e.Graphics.FillRectangle(Brushes.Black, 0, CSng(PanelOutput.Height / 2 + h / 2 - 1), PanelOutput.Width, CSng(PanelOutput.Height / 2 - h / 2 + 1))
 
-                e.Graphics.DrawImage(Me.m_inputImg, 0, PanelInput.Height / 2 - h / 2, w, h)
-                e.Graphics.DrawRectangle(Pens.RoyalBlue, 0, PanelOutput.Height / 2 - h / 2, w - 3, h - 1)
+                e.Graphics.DrawImage(Me.m_inputImg, 0, CSng(PanelInput.Height / 2 - h / 2), w, h)
+                e.Graphics.DrawRectangle(Pens.RoyalBlue, 0, CSng(PanelOutput.Height / 2 - h / 2), w - 3, h - 1)
 
             ElseIf pRatio < iRatio Then
                 'links
                 h = PanelInput.Height
                 w = h * pRatio
-                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width / 2 - w / 2 + 1, PanelOutput.Height)
-                e.Graphics.FillRectangle(Brushes.Black, PanelOutput.Width / 2 + w / 2, 0, PanelOutput.Width / 2 - w / 2, PanelOutput.Height)
+                e.Graphics.FillRectangle(Brushes.Black, 0, 0, CSng(PanelOutput.Width / 2 - w / 2 + 1), PanelOutput.Height)
+                e.Graphics.FillRectangle(Brushes.Black, CSng(PanelOutput.Width / 2 + w / 2), 0, CSng(PanelOutput.Width / 2 - w / 2), PanelOutput.Height)
 
-                e.Graphics.DrawImage(Me.m_inputImg, PanelInput.Width / 2 - w / 2, 0, w, h)
-                e.Graphics.DrawRectangle(Pens.RoyalBlue, PanelOutput.Width / 2 - w / 2, 0, w - 1, h - 3)
+                e.Graphics.DrawImage(Me.m_inputImg, CSng(PanelInput.Width / 2 - w / 2), 0, w, h)
+                e.Graphics.DrawRectangle(Pens.RoyalBlue, CSng(PanelOutput.Width / 2 - w / 2), 0, w - 1, h - 3)
 
             ElseIf pRatio = iRatio Then
                 h = PanelInput.Height
@@ -277,21 +277,21 @@ Partial Public Class Main
                 'oben
                 w = PanelOutput.Width
                 h = w / pRatio
-                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width, PanelOutput.Height / 2 - h / 2)
-                e.Graphics.FillRectangle(Brushes.Black, 0, PanelOutput.Height / 2 + h / 2 - 1, PanelOutput.Width, PanelOutput.Height / 2 - h / 2 + 1)
+                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width, CSng(PanelOutput.Height / 2 - h / 2))
+                e.Graphics.FillRectangle(Brushes.Black, 0, CSng(PanelOutput.Height / 2 + h / 2 - 1), PanelOutput.Width, CSng(PanelOutput.Height / 2 - h / 2 + 1))
 
-                e.Graphics.DrawImage(Me.m_outputImg, 0, PanelOutput.Height / 2 - h / 2, w, h)
-                e.Graphics.DrawRectangle(Pens.RoyalBlue, 0, PanelOutput.Height / 2 - h / 2, w - 3, h - 1)
+                e.Graphics.DrawImage(Me.m_outputImg, 0, CSng(PanelOutput.Height / 2 - h / 2), w, h)
+                e.Graphics.DrawRectangle(Pens.RoyalBlue, 0, CSng(PanelOutput.Height / 2 - h / 2), w - 3, h - 1)
 
             ElseIf pRatio < iRatio Then
                 'links
                 h = PanelOutput.Height
                 w = h * pRatio
-                e.Graphics.FillRectangle(Brushes.Black, 0, 0, PanelOutput.Width / 2 - w / 2 + 1, PanelOutput.Height)
-                e.Graphics.FillRectangle(Brushes.Black, PanelOutput.Width / 2 + w / 2, 0, PanelOutput.Width / 2 - w / 2, PanelOutput.Height)
+                e.Graphics.FillRectangle(Brushes.Black, 0, 0, CSng(PanelOutput.Width / 2 - w / 2 + 1), PanelOutput.Height)
+                e.Graphics.FillRectangle(Brushes.Black, CSng(PanelOutput.Width / 2 + w / 2), 0, CSng(PanelOutput.Width / 2 - w / 2), PanelOutput.Height)
 
-                e.Graphics.DrawImage(Me.m_outputImg, PanelOutput.Width / 2 - w / 2, 0, w, h)
-                e.Graphics.DrawRectangle(Pens.RoyalBlue, PanelOutput.Width / 2 - w / 2, 0, w - 1, h - 3)
+                e.Graphics.DrawImage(Me.m_outputImg, CSng(PanelOutput.Width / 2 - w / 2), 0, w, h)
+                e.Graphics.DrawRectangle(Pens.RoyalBlue, CSng(PanelOutput.Width / 2 - w / 2), 0, w - 1, h - 3)
 
             ElseIf pRatio = iRatio Then
                 h = PanelInput.Height

@@ -62,6 +62,7 @@ Partial Public Class Main
                     root = root + filename(bind)
                 End If
             Next
+            root = root.Replace(Path.DirectorySeparatorChar, "\"c)
         End If
 
         ' Example: "D:\out" & "\" & "a\b.tga" splits into "D:", "out", "a", "b.tga". The loop

@@ -6,7 +6,6 @@ Imports System.Drawing.Imaging
 Imports ImageMagick
 Imports Snappy
 Imports Aurigma
-Imports Aurigma.GraphicsMill
 Imports Aurigma.GraphicsMill.AdvancedDrawing
 Imports Aurigma.GraphicsMill.Codecs
 
@@ -22,7 +21,10 @@ Partial Public Class Main
     Private Sub SaveAsDpx(ByVal outImg As Bitmap, ByVal filepath As String, Optional ByVal colorDepth As Integer = 8, Optional ByVal hasAlpha As Boolean = False)
         Try
             Using pic As New MagickImage()
-                pic.Read(outImg)
+                Dim ms As New MemoryStream()
+                outImg.Save(ms, ImageFormat.Png)
+                ms.Position = 0
+                pic.Read(ms)
                 pic.Format = MagickFormat.Dpx
                 pic.Depth = colorDepth
                 pic.HasAlpha = hasAlpha
@@ -305,7 +307,7 @@ Partial Public Class Main
             Dim pngOutObject As [Object] = New Byte(compressedSize) {}
             Array.Copy(pngFileInByte, pngOutObject, compressedSize)
 
-            Dim pngImage As Drawing.Image, pngConverter As New ImageConverter()
+            Dim pngImage As System.Drawing.Image, pngConverter As New ImageConverter()
             pngImage = pngConverter.ConvertFrom(pngOutObject)
             inputImage = New Bitmap(pngImage)
         End If

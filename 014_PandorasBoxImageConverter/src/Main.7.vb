@@ -27,7 +27,7 @@ Partial Public Class Main
         ' BatchPausedTime holds run time from before each pause, and BatchStartTime is reset on
         ' resume, so paused time is left out. Example: 30 s before a pause, 10 s since resuming
         ' and 20 files done gives (10 + 30) / 20 = 2 s per file.
-        BatchAVGFrameTime = (BatchTs.TotalSeconds + BatchPausedTime) / m_fileIndex
+        If m_fileIndex > 0 Then BatchAVGFrameTime = (BatchTs.TotalSeconds + BatchPausedTime) / m_fileIndex
         ' Continuing the example with 100 files: 80 left * 2 s = 160 s, shown as 00:02:40.
         m_TimeLeftSec = (m_fileCount - m_fileIndex) * BatchAVGFrameTime
 

@@ -1,0 +1,64 @@
+Namespace My.Resources
+
+    ''' <summary>
+    ''' The images of My Project/Resources.resx, read through one ResourceManager.
+    ''' </summary>
+    <Global.Microsoft.VisualBasic.HideModuleName()>
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If resourceMan Is Nothing Then
+                    resourceMan = New Global.System.Resources.ResourceManager("PandorasBoxImageConverter.Resources", GetType(Resources).Assembly)
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        Friend ReadOnly Property BG() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("BG"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Batching() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("Batching"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Saving() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("Saving"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property refresh() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("refresh"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property _stop() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("_stop"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property pause() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("pause"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property play() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("play"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+
+    End Module
+
+End Namespace
