@@ -113,8 +113,7 @@ Partial Public Class Main
 
     Dim ABuffer As New Mitov.VideoLab.VideoBuffer()
 
-    Dim RevisionString = "Rev 41"
-    Dim VideoMode As String = "Quicktime"
+    Dim VideoMode As String = "Mitov"
 
     Dim Dskin As New Sellaza.Interop.Wbocx.Skinning
 
@@ -149,6 +148,7 @@ Partial Public Class Main
         overrideMpegSize = False
         AVIBuffer = New Mitov.VideoLab.VideoBuffer()
         AVI2Buffer = New Mitov.VideoLab.VideoBuffer()
+        LogicalProcessorCount = Environment.ProcessorCount
         InitializeComponent()
     End Sub
 
@@ -202,23 +202,6 @@ Partial Public Class Main
     Public VResolution As String = ""
     Public ScreenCollection As New Collection
     Public ScreenId As Integer = 0
-
-    ''' <summary>
-    ''' The values are explicit; CreateScreen is 5 and the button handlers below switch to it.
-    ''' </summary>
-    Public Enum InputModes
-        None = 0
-        SelectArea = 1
-        DragArea = 2
-        SelectOutput = 3
-        MoveOutput = 4
-        CreateScreen = 5
-    End Enum
-    Public Enum OutputModes
-        None = 0
-        Video = 1
-        Image = 2
-    End Enum
 
     ''Painting Areas Declarations
     ''Rubberbanding

@@ -479,6 +479,8 @@ Partial Public Class Main
                             LoadSNPFile(SourceImg, imgInfo.FullName)
                         End If
                     Case ".bmp"
+                        i += 1
+                        If i = 1 Then
                         If CheckBMPFileFor32bit(imgInfo.FullName) Then
                             LoadPBbmapFile(SourceImg, imgInfo.FullName)
                         Else
@@ -488,6 +490,7 @@ Partial Public Class Main
                             ' locking the file.
                             SourceImg = New System.Drawing.Bitmap(Image.FromStream(fs))
                             fs.Close()
+                        End If
                         End If
                     Case Else
                         If FileExt.ToLower() = ".gif" Or

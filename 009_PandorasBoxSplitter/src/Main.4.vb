@@ -157,6 +157,7 @@ Partial Public Class Main
                 ' The clock is left stopped, so loading a file does not start playback.
                 ClockGen1.Stop()
                 VCodec = DsVideoPlayer1.VideoFilterName
+                Panel2.Visible = True
 
                 'place resets here
                 XOffset = 0
@@ -187,6 +188,7 @@ Partial Public Class Main
             ClearOutputRegions()
             DsVideoPlayer1.Close()
             DsVideoPlayer1.FileName = ""
+            Panel2.Visible = False
             Me.Invalidate()
             ' A new project counts as not yet loaded or saved.
             m_ProjectLoadedOrSaved = False

@@ -119,7 +119,8 @@ Partial Public Class Main
             ' The MPEG dialog receives the frame count before it is shown, and the image sequence
             ' export runs after it closes.
             MpegExportDialog.TotalFrameCount = CInt(VFrames)
-            MpegExportDialog.ShowDialog()
+            If MpegExportDialog.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+            MPEGFrameRate = MpegExportDialog.Framerate
             Label1.Text = "Exporting Image Sequence..."
             ExportImageSequence()
         End If

@@ -210,6 +210,7 @@ Partial Public Class Main
 
 
             Catch ex As Exception
+                discbusy = False
                 Return False
             End Try
             discbusy = False

@@ -6,7 +6,6 @@ Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 Imports BitmapProcessing.PerlinNoise
 
-Imports Aurigma.GraphicsMill
 Imports Aurigma.GraphicsMill.Codecs
 
 Imports PandorasBoxSplitter.clsImageSequence

@@ -238,7 +238,6 @@ Partial Class Main
         Me.LoadVideoToolStripMenuItem.Name = "LoadVideoToolStripMenuItem"
         Me.LoadVideoToolStripMenuItem.Size = New System.Drawing.Size(314, 22)
         Me.LoadVideoToolStripMenuItem.Text = "Load Video"
-        Me.LoadVideoToolStripMenuItem.Visible = False
         '
         'LoadImageSequenceToolStripMenuItem
         '

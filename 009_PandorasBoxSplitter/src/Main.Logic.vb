@@ -132,6 +132,10 @@ Partial Public Class Main
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "DDS (RGBA)"
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    Case "DDS (RGB).snp", "BMP 24bit.snp"
+                        targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Case "DDS (RGBA).snp", "BMP 32bit.snp"
+                        targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 End Select
 
                 Dim bmpTargetData As New FastBitmap(targetBitmap)
@@ -289,6 +293,10 @@ Partial Public Class Main
                     Case "DDS (RGB)"
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "DDS (RGBA)"
+                        targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    Case "DDS (RGB).snp", "BMP 24bit.snp"
+                        targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Case "DDS (RGBA).snp", "BMP 32bit.snp"
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 End Select
 

@@ -73,7 +73,7 @@ Partial Public Class Main
     Dim MpegWriter As FileStream
 
 
-    Public RevisionString As String
+    Public RevisionString As String = "Rev 41"
 
 
     Private LogicalProcessorCount As Integer

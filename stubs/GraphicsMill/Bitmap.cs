@@ -48,6 +48,13 @@ namespace Aurigma.GraphicsMill
             return bitmap;
         }
 
+        // Takes a picture decoded elsewhere (a video frame of the readers in Codecs).
+        internal void Assign(MagickImage image)
+        {
+            Dispose();
+            _image = image;
+        }
+
         public void Dispose()
         {
             if (_image != null)
