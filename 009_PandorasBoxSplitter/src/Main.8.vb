@@ -186,7 +186,7 @@ Partial Public Class Main
                     Case "BMP 24bit"
                         resized_bmp.Save(targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".bmp", ImageFormat.Bmp)
                     Case "BMP 32bit"
-                        SaveAsPB_BMP32_RGBA(export_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".bmp")
+                        SaveAsPB_BMP32_RGBA(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".bmp")
                     Case "PNG 32bit"
                         resized_bmp.Save(targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".png", ImageFormat.Png)
                     Case "PNG 24bit"

@@ -52,7 +52,7 @@ Public Class MultiBatchInstanceDialog
         If IO.Directory.Exists(txtOutput.Text) = True Then
             For i = 1 To Convert.ToInt32(numInstances.Value)
                 Dim newProcess As New Process
-                newProcess.StartInfo.FileName = Application.StartupPath & "\" & "PandorasBoxSplitter.exe"
+                newProcess.StartInfo.FileName = IO.Path.Combine(Application.StartupPath, "PandorasBoxSplitter.exe")
                 newProcess.StartInfo.Arguments = "STARTBATCH_WITH_LASTPROJECT_AND_CONTENT"
                 newProcess.Start()
                 processList.Add(newProcess)
