@@ -381,6 +381,11 @@ Partial Public Class Main
 
 #Region "Set Source Image"
     Private Sub LoadImgSeq(ByVal FilePath As String)
+        ' A still is kept as a one-frame sequence whose path names the file itself (LoadImgStill).
+        If IO.File.Exists(FilePath) Then
+            LoadImgStill(FilePath)
+            Exit Sub
+        End If
         OutputMode = OutputModes.FromImageSequence
         ImageFilePath = FilePath
 
