@@ -109,6 +109,7 @@ Partial Public Class Main
         ' m_dirTarg now holds the full output path without extension, e.g. "D:\out\a\b". Each save
         ' below appends the extension itself.
         m_dirTarg = m_dirTarg + "\" & root & Path.GetFileNameWithoutExtension(filename)
+        m_dirTarg = m_dirTarg.Replace("\"c, Path.DirectorySeparatorChar)
 
         '******SaveExtension
         Dim SaveExtension As String = ""

@@ -199,6 +199,13 @@ Partial Public Class Main
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label10 As System.Windows.Forms.Label
 
+    ''' <summary>
+    ''' Magick.NET's native library loads before anything else (see MagickNative).
+    ''' </summary>
+    Shared Sub New()
+        MagickNative.Load()
+    End Sub
+
     Public Sub New()
         InitializeComponent()
     End Sub
