@@ -216,7 +216,7 @@ Partial Public Class Main
             Dim cInstanceCount As Integer = CInt(dlg.numCount.Value - 2)
             For C As Integer = 0 To cInstanceCount
                 Dim proci As New Process
-                proci.StartInfo.FileName = System.Windows.Forms.Application.StartupPath + "\PandorasBoxImageConverter.exe"
+                proci.StartInfo.FileName = Path.Combine(System.Windows.Forms.Application.StartupPath, "PandorasBoxImageConverter.exe")
                 proci.StartInfo.Arguments = "STARTBATCHWITHLASTSETTINGS"
                 proci.Start()
             Next
