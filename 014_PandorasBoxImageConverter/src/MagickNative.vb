@@ -18,7 +18,9 @@ Module MagickNative
     Public Sub Load()
         If Environment.OSVersion.Platform <> PlatformID.Unix Then Exit Sub
         Dim arch As String = If(RuntimeInformation.ProcessArchitecture = Architecture.Arm64, "arm64", "x64")
-        dlopen(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "libMagick.Native-Q8-" & arch & ".dll.so"), RTLD_NOW Or RTLD_DEEPBIND)
+        ' The library lies beside Magick.NET's assembly, where Mono looks for it.
+        Dim folder As String = IO.Path.GetDirectoryName(GetType(ImageMagick.MagickImage).Assembly.Location)
+        dlopen(IO.Path.Combine(folder, "libMagick.Native-Q8-" & arch & ".dll.so"), RTLD_NOW Or RTLD_DEEPBIND)
     End Sub
 
 End Module
