@@ -502,7 +502,7 @@ Partial Public Class ToolboxDialog
     'Networking functions
 
     'scan for clients on the network through the udp port
-    Private Sub ScanNetworkToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScanNetworkToolStripMenuItem.Click
+    Private Sub ScanNetworkToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         TorlaBex.UDPSendStatusRequest()
     End Sub
 
@@ -519,7 +519,7 @@ Partial Public Class ToolboxDialog
 
 
     'socket connections between servers
-    Public Sub JoinSessionToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles JoinSessionToolStripMenuItem.Click
+    Public Sub JoinSessionToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The clicked menu item's text is used as the client to connect to.
         TorlaBex.ConnectToClient(sender.text)
     End Sub

@@ -5,7 +5,7 @@ Partial Class ToolboxDialog
     ''' The dropdown item's text is either "All" or the client id to leave; it is read late-bound
     ''' from sender.
     ''' </summary>
-    Public Sub LeaveSessionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles LeaveSessionToolStripMenuItem.Click
+    Public Sub LeaveSessionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
         If sender.text = "All" Then
             For Each member As String In TorlaBex.SessionCollection
                 TorlaBex.connectedIPID = ""
