@@ -209,35 +209,35 @@ Partial Public Class ToolboxDialog
     End Sub
 
     Private Sub numPBCamSite_ValueChanged(sender As System.Object, e As System.EventArgs) Handles numPBCamSite.ValueChanged
-        ' Changes are written back only while the form is shown, and only when CamCol holds an
-        ' entry under this form's name. Otherwise the value stays in the control alone.
+        ' Changes are written back only while the form is shown, and only when CamCol holds the
+        ' current camera. Otherwise the value stays in the control alone.
         If Me.Visible Then
-            If TorlaBex.CamCol.Contains(Me.Name) Then
-                CType(TorlaBex.CamCol(Me.Name), CamItem).PBCamSite = CInt(toolbox.numPBCamSite.Value)
+            If TorlaBex.CamCol.Contains(TorlaBex.CurrentCamName) Then
+                CType(TorlaBex.CamCol(TorlaBex.CurrentCamName), CamItem).PBCamSite = CInt(toolbox.numPBCamSite.Value)
             End If
         End If
     End Sub
 
     Private Sub numPBCamDevice_ValueChanged(sender As System.Object, e As System.EventArgs) Handles numPBCamDevice.ValueChanged
         If Me.Visible Then
-            If TorlaBex.CamCol.Contains(Me.Name) Then
-                CType(TorlaBex.CamCol(Me.Name), CamItem).PBCamDevice = CInt(toolbox.numPBCamDevice.Value)
+            If TorlaBex.CamCol.Contains(TorlaBex.CurrentCamName) Then
+                CType(TorlaBex.CamCol(TorlaBex.CurrentCamName), CamItem).PBCamDevice = CInt(toolbox.numPBCamDevice.Value)
             End If
         End If
     End Sub
 
     Private Sub numPBLightSite_ValueChanged(sender As System.Object, e As System.EventArgs) Handles numPBLightSite.ValueChanged
         If Me.Visible Then
-            If TorlaBex.CamCol.Contains(Me.Name) Then
-                CType(TorlaBex.CamCol(Me.Name), CamItem).PBLightSite = CInt(toolbox.numPBLightSite.Value)
+            If TorlaBex.CamCol.Contains(TorlaBex.CurrentCamName) Then
+                CType(TorlaBex.CamCol(TorlaBex.CurrentCamName), CamItem).PBLightSite = CInt(toolbox.numPBLightSite.Value)
             End If
         End If
     End Sub
 
     Private Sub numPBLightDevice_ValueChanged(sender As System.Object, e As System.EventArgs) Handles numPBLightDevice.ValueChanged
         If Me.Visible Then
-            If TorlaBex.CamCol.Contains(Me.Name) Then
-                CType(TorlaBex.CamCol(Me.Name), CamItem).PBLightDevice = CInt(toolbox.numPBLightDevice.Value)
+            If TorlaBex.CamCol.Contains(TorlaBex.CurrentCamName) Then
+                CType(TorlaBex.CamCol(TorlaBex.CurrentCamName), CamItem).PBLightDevice = CInt(toolbox.numPBLightDevice.Value)
             End If
         End If
     End Sub

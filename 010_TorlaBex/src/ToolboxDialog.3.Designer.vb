@@ -46,6 +46,9 @@ Partial Class ToolboxDialog
     Friend WithEvents cbxEnableArtnet As System.Windows.Forms.CheckBox
     Friend WithEvents Label22 As System.Windows.Forms.Label
     Friend WithEvents numArtStart As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbxNatNet As System.Windows.Forms.CheckBox
+    Friend WithEvents lblMotionPrediction As System.Windows.Forms.Label
+    Friend WithEvents numMotionPrediction As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label20 As System.Windows.Forms.Label
     Friend WithEvents Label21 As System.Windows.Forms.Label
     Friend WithEvents numArtSubnet As System.Windows.Forms.NumericUpDown

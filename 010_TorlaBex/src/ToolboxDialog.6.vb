@@ -527,8 +527,18 @@ Partial Class ToolboxDialog
         SolvoTo.SolvoToDeviceID = numDevice.Value
     End Sub
 
-    Private Sub cbxNatNet_Click(sender As System.Object, e As System.EventArgs)
-
+    ''' <summary>
+    ''' Frames from a NatNet server move the corners of the FFD grid while this is checked.
+    ''' </summary>
+    Private Sub cbxNatNet_Click(sender As System.Object, e As System.EventArgs) Handles cbxNatNet.Click
+        If cbxNatNet.Checked Then
+            NatNet.NatNetReceiver = New UDPConnection(TorlaBex)
+            AddHandler NatNet.NatNetReceiver.NewMessage, AddressOf NatNet.NatNetNewMessage
+            NatNet.NatNetReceiver.StartConnectionMulticast(My.Settings.NatNetPort, My.Settings.NatNetMulticastIp)
+        ElseIf NatNet.NatNetReceiver IsNot Nothing Then
+            NatNet.NatNetReceiver.StopConnection()
+        End If
+        TorlaBex.NatNetTrackingActive = cbxNatNet.Checked
     End Sub
 
 End Class

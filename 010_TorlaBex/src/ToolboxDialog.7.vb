@@ -10,8 +10,8 @@ Partial Public Class ToolboxDialog
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub numMotionPrediction_ValueChanged(sender As System.Object, e As System.EventArgs)
-
+    Private Sub numMotionPrediction_ValueChanged(sender As System.Object, e As System.EventArgs) Handles numMotionPrediction.ValueChanged
+        NatNetPredictionFactor = numMotionPrediction.Value
     End Sub
 
 

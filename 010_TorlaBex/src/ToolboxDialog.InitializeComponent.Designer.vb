@@ -156,6 +156,9 @@ Partial Class ToolboxDialog
         Me.cbxEnableArtnet = New System.Windows.Forms.CheckBox()
         Me.Label22 = New System.Windows.Forms.Label()
         Me.numArtStart = New System.Windows.Forms.NumericUpDown()
+        Me.cbxNatNet = New System.Windows.Forms.CheckBox()
+        Me.lblMotionPrediction = New System.Windows.Forms.Label()
+        Me.numMotionPrediction = New System.Windows.Forms.NumericUpDown()
         Me.Label20 = New System.Windows.Forms.Label()
         Me.Label21 = New System.Windows.Forms.Label()
         Me.numArtSubnet = New System.Windows.Forms.NumericUpDown()
@@ -443,6 +446,7 @@ Partial Class ToolboxDialog
         CType(Me.numCamZ, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numCamFOV, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numArtStart, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.numMotionPrediction, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numArtSubnet, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numArtUniverse, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numLookX, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -3292,6 +3296,9 @@ Partial Class ToolboxDialog
         Me.TabPage8.Controls.Add(Me.numArtUniverse)
         Me.TabPage8.Controls.Add(Me.Label22)
         Me.TabPage8.Controls.Add(Me.numArtStart)
+        Me.TabPage8.Controls.Add(Me.cbxNatNet)
+        Me.TabPage8.Controls.Add(Me.lblMotionPrediction)
+        Me.TabPage8.Controls.Add(Me.numMotionPrediction)
         Me.TabPage8.Location = New System.Drawing.Point(4, 22)
         Me.TabPage8.Name = "TabPage8"
         Me.TabPage8.Padding = New System.Windows.Forms.Padding(3)
@@ -3358,6 +3365,32 @@ Partial Class ToolboxDialog
         Me.numArtStart.Name = "numArtStart"
         Me.numArtStart.Size = New System.Drawing.Size(60, 20)
         Me.numArtStart.TabIndex = 6
+        '
+        'cbxNatNet
+        '
+        Me.cbxNatNet.AutoSize = True
+        Me.cbxNatNet.Location = New System.Drawing.Point(8, 130)
+        Me.cbxNatNet.Name = "cbxNatNet"
+        Me.cbxNatNet.TabIndex = 7
+        Me.cbxNatNet.Text = "NatNet tracking"
+        '
+        'lblMotionPrediction
+        '
+        Me.lblMotionPrediction.AutoSize = True
+        Me.lblMotionPrediction.Location = New System.Drawing.Point(8, 158)
+        Me.lblMotionPrediction.Name = "lblMotionPrediction"
+        Me.lblMotionPrediction.TabIndex = 8
+        Me.lblMotionPrediction.Text = "Prediction (frames):"
+        '
+        'numMotionPrediction
+        '
+        Me.numMotionPrediction.DecimalPlaces = 1
+        Me.numMotionPrediction.Increment = New Decimal(New Integer() {5, 0, 0, 65536})
+        Me.numMotionPrediction.Location = New System.Drawing.Point(120, 156)
+        Me.numMotionPrediction.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.numMotionPrediction.Name = "numMotionPrediction"
+        Me.numMotionPrediction.Size = New System.Drawing.Size(60, 20)
+        Me.numMotionPrediction.TabIndex = 9
         '
         'Panel1
         '
@@ -3510,6 +3543,7 @@ Partial Class ToolboxDialog
         CType(Me.numCamZ, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numCamFOV, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numArtStart, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.numMotionPrediction, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numArtSubnet, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numArtUniverse, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numLookX, System.ComponentModel.ISupportInitialize).EndInit()

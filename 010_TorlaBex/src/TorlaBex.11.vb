@@ -34,12 +34,14 @@ Partial Public Class TorlaBex
         ' Sessions already in SessionCollection are skipped, so an active display is not asked to
         ' connect again.
         If SessionCollection.Contains(ipid) = False Then
+            If TCPServer.State = "Stopped" Then TCPServer.StartMultiClientServerMode(50012, True)
             UDPSend(BytesConverter.MessageToBytes($"[STX]{ipid},TCPConnect,{LocalIpString}[ETX]"), 50010)
         End If
     End Sub
     Public Sub ConnectAllClients()
         ' Unlike ConnectToClient, this asks every known display to connect, whether or not it
         ' already has a session.
+        If TCPServer.State = "Stopped" Then TCPServer.StartMultiClientServerMode(50012, True)
         For Each ipid As String In WarpIPcollection
             UDPSend(BytesConverter.MessageToBytes($"[STX]{ipid},TCPConnect,{LocalIpString}[ETX]"), 50010)
         Next
@@ -67,9 +69,9 @@ Partial Public Class TorlaBex
     ''' </summary>
     Public Sub UDPSend(message As String, port As Integer)
         Try
-            ' The limited broadcast address reaches every host on the local segment without
-            ' knowing display addresses in advance.
-            m_GLOIP = IPAddress.Parse("255.255.255.255")
+            ' The BroadcastIp setting, by default the limited broadcast address, reaches every
+            ' host on the local segment without knowing display addresses in advance.
+            m_GLOIP = IPAddress.Parse(My.Settings.BroadcastIp)
             m_GLOINPORT = port
             m_sendbytes = Encoding.ASCII.GetBytes(message)
             m_udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -86,7 +88,7 @@ Partial Public Class TorlaBex
     ''' </summary>
     Public Sub UDPSend(message As Byte(), port As Integer)
         Try
-            m_GLOIP = IPAddress.Parse("255.255.255.255")
+            m_GLOIP = IPAddress.Parse(My.Settings.BroadcastIp)
             m_GLOINPORT = port
             m_sendbytes = message
             m_udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -105,6 +107,8 @@ Partial Public Class TorlaBex
     ''' leaves the icon unchanged. Each Try covers the case where the toolbox is not available.
     ''' </summary>
     Private Sub TCPServerConnectionCount(msg As Integer)
+        ' Remote updates are mirrored while at least one station is connected.
+        isConnected = msg > 0
         If msg > 0 Then
             Try
                 toolbox.picNetStat.BackgroundImage = My.Resources.connected

@@ -420,6 +420,8 @@ Partial Public Class TorlaBex
             For I = 0 To Dns.GetHostEntry(My.Computer.Name).AddressList.Length - 1
                 If Dns.GetHostEntry(My.Computer.Name).AddressList(I).AddressFamily <> Sockets.AddressFamily.InterNetworkV6 Then
                     Dim ipAddress As IPAddress = Dns.GetHostEntry(My.Computer.Name).AddressList(I)
+                    ' The LocalIp setting, when set, stands for the host's address (e.g. 127.0.0.1).
+                    If My.Settings.LocalIp <> "" Then ipAddress = IPAddress.Parse(My.Settings.LocalIp)
                     LocalIpString = ipAddress.ToString
                     PBIP = LocalIpString
                     PBDomain = 0
@@ -527,6 +529,19 @@ Partial Public Class TorlaBex
         PBMenuReceiver.Visible = False 'launch hidden, wait for info tu update
         Me.Controls.Add(PBMenuReceiver)
         AddHandler Me.PBMenuReceiver.StatusInfoReceived, AddressOf PBMenuReceivingMessage
+        PBMenuReceiver.StartRemoting()
+        PBMenuTimer.Start()
+        TimerUDP.Start()
+
+        ' The server is started by the first session join (ConnectToClient); the client by a
+        ' TCPConnect from the station that joins this one (NewUDPMessage).
+        TCPServer = New TcpSock.TCPServer(Me)
+        AddHandler TCPServer.StatusInfo, AddressOf TCPServerStatus
+        AddHandler TCPServer.ConnectionCount, AddressOf TCPServerConnectionCount
+        AddHandler TCPServer.NewMessage, AddressOf NewTCPServerMessage
+        TCPClient = New TcpSock.TCPServer(Me)
+        AddHandler TCPClient.ClientConnected, AddressOf TCPClientConnected
+        AddHandler TCPClient.NewMessage, AddressOf NewTCPClientMessage
 
         MaskCanvas.InitCanvasBrush()
         MaskCanvas.ICMask.Strokes.Clear()

@@ -233,6 +233,8 @@ Public Class TCPServer
             RaiseStatusEvent("Server could not be started. No network connection available.")
             Exit Sub
         End Try
+        ' The LocalIp setting, when set, stands for the host's address (e.g. 127.0.0.1).
+        If My.Settings.LocalIp <> "" Then ipAddress = IPAddress.Parse(My.Settings.LocalIp)
 
         Dim localEndPoint As IPEndPoint
         Dim listener As Socket
@@ -432,6 +434,8 @@ Public Class TCPServer
             RaiseStatusEvent("Server could not be started. No network connection available.")
             Exit Sub
         End Try
+        ' The LocalIp setting, when set, stands for the host's address (e.g. 127.0.0.1).
+        If My.Settings.LocalIp <> "" Then ipAddress = IPAddress.Parse(My.Settings.LocalIp)
 
 
         Dim localEndPoint As IPEndPoint
@@ -572,6 +576,8 @@ Public Class TCPServer
             RaiseClientConnectedEvent(False)
             Exit Sub
         End Try
+        ' The LocalIp setting, when set, stands for the host's address (e.g. 127.0.0.1).
+        If My.Settings.LocalIp <> "" Then ipAddress = IPAddress.Parse(My.Settings.LocalIp)
 
         Dim server As Socket
         server = Nothing
