@@ -42,11 +42,11 @@ namespace ArtNetMonitor.Views
 
         private void UniverseOnNewValues(object? sender, PropertyChangedEventArgs e)
         {
-            // Universe changes may be raised on the receiver thread. Invoke runs Invalidate on the
-            // UI thread and blocks the caller until it has run.
+            // Universe changes may be raised on the receiver thread. BeginInvoke runs Invalidate on
+            // the UI thread without blocking the caller, which the UI thread may be joining.
             if (InvokeRequired)
             {
-                Invoke(new Action(Invalidate));
+                BeginInvoke(new Action(Invalidate));
                 return;
             }
             
@@ -76,11 +76,13 @@ namespace ArtNetMonitor.Views
                         return;
                     }
 
-                    // Without a universe, every cell shows "---" and an empty bar.
-                    var text = values?[slot - 1].ToString() ?? "---";
+                    // Without a universe, or past the end of a shorter packet, a cell shows "---"
+                    // and an empty bar.
+                    var channel = slot <= values?.Length ? values[slot - 1] : (byte?)null;
+                    var text = channel?.ToString() ?? "---";
                     // Scales 0..255 to a bar of 0..35 pixels. For example, 255 gives 35 and 128
                     // gives about 17.6. The bar grows upward from the cell's bottom edge.
-                    var value = (values?[slot - 1]) * 35 / 255f ?? 0;
+                    var value = channel * 35 / 255f ?? 0;
                     graphics.FillRectangle(startBrush, 1 + x * 37, 1 + y * 37 + 35 - value, 35, value);
 
                     // 16 is the horizontal centre of a 35-pixel cell starting at 1. The value is

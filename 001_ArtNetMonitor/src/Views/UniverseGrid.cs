@@ -75,15 +75,15 @@ namespace ArtNetMonitor.Views
          // update.
          if (e.PropertyName == "Values")
             return;
-         // Universes may raise events off the UI thread; Invoke blocks the caller until the UI
-         // thread has run Invalidate.
+         // Universes may raise events off the UI thread; BeginInvoke has the UI thread run
+         // Invalidate without blocking the caller, which the UI thread may be joining.
          if (!InvokeRequired)
          {
             Invalidate();
          }
          else
          {
-            Invoke(new Action(Invalidate));
+            BeginInvoke(new Action(Invalidate));
          }
       }
 

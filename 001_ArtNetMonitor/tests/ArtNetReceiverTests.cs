@@ -1,0 +1,78 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Net;
+using System.Threading;
+using Xunit;
+using static ArtNetMonitor.Tests.ArtNet;
+
+namespace ArtNetMonitor.Tests
+{
+    public class ArtNetReceiverTests
+    {
+        /// <summary>
+        /// Sends the packets, then an end mark (subnet 15, universe 15), to a receiver on the loopback
+        /// address, again until the mark arrives, and returns the messages raised before it.
+        /// </summary>
+        private static List<ArtNetMessage> Receive(params byte[][] packets)
+        {
+            var received = new List<ArtNetMessage>();
+            var endMark = new ManualResetEventSlim();
+            var receiver = new ArtNetReceiver();
+            receiver.NewMessage += (s, m) =>
+            {
+                if (m.Subnet == 15 && m.Universe == 15)
+                    endMark.Set();
+                else
+                    lock (received) received.Add(m);
+            };
+            receiver.Start(IPAddress.Loopback);
+            try
+            {
+                for (var i = 0; i < 50 && !endMark.IsSet; i++)
+                {
+                    foreach (var packet in packets)
+                        Send(packet);
+                    Send(Dmx(0xFF, new byte[1]));
+                    endMark.Wait(100);
+                }
+                Assert.True(endMark.IsSet, "The receiver took no packet.");
+            }
+            finally
+            {
+                receiver.Stop();
+            }
+            return received;
+        }
+
+        [Fact]
+        public void TakesSubnetAndUniverseFromTheNibblesOfByte14AndTheBigEndianLength()
+        {
+            var channels = Channels(300, 3);
+            var message = Receive(Dmx(0x23, channels, length: 258)).First();
+
+            Assert.Equal(2, message.Subnet);
+            Assert.Equal(3, message.Universe);
+            Assert.Equal(channels.Take(258), message.Channels);
+        }
+
+        [Theory]
+        [InlineData("wrong id")]
+        [InlineData("wrong opcode")]
+        [InlineData("shorter than the header")]
+        [InlineData("length past the data")]
+        [InlineData("more than 512 channels")]
+        public void IgnoresPacketsThatBreakARule(string fault)
+        {
+            var packet = fault switch
+            {
+                "wrong id" => Dmx(0x00, Channels(512, 1), id: "Art-Nat\0"),
+                "wrong opcode" => Dmx(0x00, Channels(512, 1), opHigh: 0x20),
+                "shorter than the header" => Dmx(0x00, new byte[0]).Take(17).ToArray(),
+                "length past the data" => Dmx(0x00, Channels(100, 1), length: 101),
+                _ => Dmx(0x00, Channels(513, 1)),
+            };
+
+            Assert.Empty(Receive(packet));
+        }
+    }
+}
