@@ -38,7 +38,7 @@ Public Class CrossHair
         verticalLine.SetValue(System.Windows.Media.RenderOptions.EdgeModeProperty, System.Windows.Media.EdgeMode.Aliased)
 
         ' This replaces the LightSteelBlue stroke set above, so a new crosshair starts white.
-        SetColor(Drawing.Color.White)
+        SetColor(System.Drawing.Color.White)
 
     End Sub
 
@@ -50,7 +50,7 @@ Public Class CrossHair
         visual.Children.Add(verticalLine)
     End Sub
 
-    Sub SetColor(col As Drawing.Color)
+    Sub SetColor(col As System.Drawing.Color)
         ' Alpha is forced to 255, so the alpha of col is ignored.
         horiontalLine.Stroke = New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(255, col.R, col.G, col.B))
         verticalLine.Stroke = New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(255, col.R, col.G, col.B))

@@ -396,7 +396,7 @@ Public Class MaskCanvas
         Dim stride As Integer = bSize * bpp
         bmp.CopyPixels(rawImage, stride, 0)
 
-        Dim bl As New Bitmap(bSize, bSize, Drawing.Imaging.PixelFormat.Format32bppPArgb)
+        Dim bl As New Bitmap(bSize, bSize, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
         Dim blimage As New BitmapProcessing.FastBitmap(bl)
 
         blimage.LockImage()
@@ -457,7 +457,7 @@ Public Class MaskCanvas
         canvasgrid.Children.Add(ICMask)
         canvashost.BackColorTransparent = False
 
-        canvashost.BackColor = Drawing.Color.FromArgb(255, 0, 0, 0)
+        canvashost.BackColor = System.Drawing.Color.FromArgb(255, 0, 0, 0)
         canvashost.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
         canvashost.Enabled = True
         canvashost.Child = canvasgrid
@@ -509,7 +509,7 @@ Public Class MaskCanvas
         Dim bpp As Integer = 4
         Dim stride As Integer = ICMask.Width * bpp
         rdr1.CopyPixels(rawImage, stride, 0)
-        MaskBGbitmap = New Bitmap(ICMask.Width, ICMask.Height)
+        MaskBGbitmap = New Bitmap(CInt(ICMask.Width), CInt(ICMask.Height))
         Dim MaskBGproc As New BitmapProcessing.FastBitmap(MaskBGbitmap)
         Dim pos As Integer
 
@@ -554,7 +554,7 @@ Public Class MaskCanvas
         Dim bpp As Integer = 4
         Dim stride As Integer = ICMask.Width * bpp
         rdr1.CopyPixels(rawImage, stride, 0)
-        MaskBGbitmap = New Bitmap(ICMask.Width, ICMask.Height)
+        MaskBGbitmap = New Bitmap(CInt(ICMask.Width), CInt(ICMask.Height))
         Dim MaskBGproc As New BitmapProcessing.FastBitmap(MaskBGbitmap)
         Dim pos As Integer
 
@@ -601,7 +601,7 @@ Public Class MaskCanvas
         Dim bpp As Integer = 4
         Dim stride As Integer = ICMask.Width * bpp
         rdr1.CopyPixels(rawImage, stride, 0)
-        MaskBGbitmap = New Bitmap(ICMask.Width, ICMask.Height)
+        MaskBGbitmap = New Bitmap(CInt(ICMask.Width), CInt(ICMask.Height))
         Dim MaskBGproc As New BitmapProcessing.FastBitmap(MaskBGbitmap)
         Dim pos As Integer
 

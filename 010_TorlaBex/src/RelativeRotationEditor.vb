@@ -47,7 +47,7 @@ Public Class RelativeRotationEditor
 
         ' String.Contains is case-sensitive, so the name must hold "Mesh" exactly. In this mode
         ' every grid point takes part, not just selected ones.
-        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = drawmode.obj Then
+        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = TorlaBex.drawmode.obj Then
 
 
             For i = 0 To TorlaBex.NX
@@ -258,7 +258,7 @@ Public Class RelativeRotationEditor
         ' Free-form mode moves only the selected control points, and only in x and y. The centre
         ' comes from the selected points alone, and the angle is always the Z value, whichever box
         ' is checked.
-        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = drawmode.ffd Then
+        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = TorlaBex.drawmode.ffd Then
 
 
             For i = 0 To TorlaBex.NX
@@ -368,7 +368,7 @@ Public Class RelativeRotationEditor
 
         ' Mesh mode works on the output grid OutP, which is bounded by ResolutionX and ResolutionY
         ' rather than NX and NY.
-        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = drawmode.mesh Then
+        If TorlaBex.CurrentMeshName.Contains("Mesh") = True And TorlaBex.dmode = TorlaBex.drawmode.mesh Then
 
 
             For i = 0 To TorlaBex.ResolutionX
@@ -504,7 +504,7 @@ Public Class RelativeRotationEditor
 
         '3D object modes
 
-        If TorlaBex.CurrentMeshName.Contains("3d") = True And TorlaBex.dmode = drawmode.obj Then
+        If TorlaBex.CurrentMeshName.Contains("3d") = True And TorlaBex.dmode = TorlaBex.drawmode.obj Then
 
 
             ' Every vertex of the model is rotated. The centre comes from the box around all of
@@ -686,11 +686,11 @@ Public Class RelativeRotationEditor
 
         '3D MESH vertex selecttion
 
-        If TorlaBex.CurrentMeshName.Contains("3d") = True And TorlaBex.dmode = drawmode.mesh Then
+        If TorlaBex.CurrentMeshName.Contains("3d") = True And TorlaBex.dmode = TorlaBex.drawmode.mesh Then
 
             ' Only entries with the selected flag set take part, and Vertex3dsID indexes
             ' Positions. An ID listed twice with the flag set is rotated twice.
-            For Each xyz1 As XYZVector In CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).Out3dsSelectedVertices
+            For Each xyz1 As TorlaBex.XYZVector In CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).Out3dsSelectedVertices
 
                 If xyz1.selected = True Then
                     Dim fx As Double = CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(xyz1.Vertex3dsID).X
@@ -716,7 +716,7 @@ Public Class RelativeRotationEditor
             Dim Centroid3z As Double = minZ + ((maxZ - minZ) / 2)
 
 
-            For Each xyz1 As XYZVector In CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).Out3dsSelectedVertices
+            For Each xyz1 As TorlaBex.XYZVector In CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).Out3dsSelectedVertices
 
                 If xyz1.selected = True Then
 

@@ -53,7 +53,7 @@ Partial Public Class ToolboxDialog
 
         'copy to byte array
         sourceBitmap.CopyPixels(bPixels, stride, 0)
-        Dim temp As New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+        Dim temp As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
         Dim outimg As New BitmapProcessing.FastBitmap(temp)
         Dim indx As Integer
         outimg.LockImage()
@@ -112,7 +112,7 @@ Partial Public Class ToolboxDialog
         sourceBitmap.CopyPixels(bPixels, stride, 0)
         ' Same conversion as StoreMask, but with no resize to the warp size. The caller receives a
         ' new Bitmap and is responsible for disposing it.
-        Dim temp As New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+        Dim temp As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
         Dim outimg As New BitmapProcessing.FastBitmap(temp)
         Dim indx As Integer
         outimg.LockImage()

@@ -132,7 +132,7 @@ Partial Public Class ToolboxDialog
 
                 TorlaBex.BGTextureFile = TorlaBex.lfile.FileName
 
-                TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.lfile.FileName)
+                TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.lfile.FileName)
 
                 TorlaBex.UpdateBGTextureFile()
 

@@ -135,7 +135,7 @@ Partial Public Class TorlaBex
                     Next
                 End If
             End If
-            If (dmode = drawmode.high) Then
+            If (dmode = drawmode.mesh) Then
                 ' With ResolutionX=32 and ResolutionY=24 this visits 33 by 25 = 825 points, and
                 ' does so twice when soft selection is on.
                 For i = 0 To ResolutionX

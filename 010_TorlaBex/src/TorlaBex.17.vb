@@ -15,7 +15,6 @@ Partial Public Class TorlaBex
 
     'MainProgramVars
     'WPF CANVAS ELEMENTS
-    Public WithEvents wpfCanvas, wpfOverlay, wpfWireOverlay As System.Windows.Controls.Canvas
     'Wpf Camera settings
     Public WpfCam As MatrixCamera
     Private m_ViewMatrix, m_ViewRotationMatrix, m_ProjectionMatrix As Matrix3D

@@ -401,27 +401,27 @@ Partial Public Class TorlaBex
         ' The large circle uses the shorter side as its diameter and is centred on the longer
         ' side. At 1920 x 1080 it starts at x = 960 - 540 = 420, with a width of 1080.
         If WarpWidth > WarpHeight Then _
-           g.DrawEllipse(System.Drawing.Pens.White, WarpWidth / 2 - WarpHeight / 2, 0, WarpHeight, WarpHeight)
+           g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth / 2 - WarpHeight / 2), CSng(0), CSng(WarpHeight), CSng(WarpHeight))
         If WarpWidth <= WarpHeight Then _
-           g.DrawEllipse(System.Drawing.Pens.White, 0, WarpHeight / 2 - WarpWidth / 2, WarpWidth, WarpWidth)
+           g.DrawEllipse(System.Drawing.Pens.White, CSng(0), CSng(WarpHeight / 2 - WarpWidth / 2), CSng(WarpWidth), CSng(WarpWidth))
         ' Marker circles have a diameter of WarpWidth/8. At 1920 that is 240, and the centre one's
         ' top is 540 - 120 = 420, which centres it vertically.
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth / 2 - WarpWidth / 16, 0, WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth / 2 - WarpWidth / 16, WarpHeight - WarpHeight / 2 - WarpWidth / 16, WarpWidth / 8, WarpWidth / 8)
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth / 2 - WarpWidth / 16), CSng(0), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth / 2 - WarpWidth / 16), CSng(WarpHeight - WarpHeight / 2 - WarpWidth / 16), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
 
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth / 2 - WarpWidth / 16, WarpHeight - WarpWidth / 8, WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, 0, WarpHeight - WarpHeight / 2 - WarpWidth / 16, WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth - WarpWidth / 8, WarpHeight - WarpHeight / 2 - WarpWidth / 16, WarpWidth / 8, WarpWidth / 8)
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth / 2 - WarpWidth / 16), CSng(WarpHeight - WarpWidth / 8), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(0), CSng(WarpHeight - WarpHeight / 2 - WarpWidth / 16), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth - WarpWidth / 8), CSng(WarpHeight - WarpHeight / 2 - WarpWidth / 16), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
 
 
         g.DrawRectangle(System.Drawing.Pens.White, 0, 0, WarpWidth, WarpHeight)
         g.DrawLine(System.Drawing.Pens.White, 0, 0, WarpWidth, WarpHeight)
         g.DrawLine(System.Drawing.Pens.White, 0, WarpHeight, WarpWidth, 0)
 
-        g.DrawEllipse(System.Drawing.Pens.White, 0, 0, WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth - CInt(WarpWidth / 8), 0, WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, 0, WarpHeight - CInt(WarpWidth / 8), WarpWidth / 8, WarpWidth / 8)
-        g.DrawEllipse(System.Drawing.Pens.White, WarpWidth - CInt(WarpWidth / 8), WarpHeight - CInt(WarpWidth / 8), WarpWidth / 8, WarpWidth / 8)
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(0), CSng(0), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth - CInt(WarpWidth / 8)), CSng(0), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(0), CSng(WarpHeight - CInt(WarpWidth / 8)), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
+        g.DrawEllipse(System.Drawing.Pens.White, CSng(WarpWidth - CInt(WarpWidth / 8)), CSng(WarpHeight - CInt(WarpWidth / 8)), CSng(WarpWidth / 8), CSng(WarpWidth / 8))
 
         ' The logo's left edge is fixed at 256 px left of centre. Its width and height come from
         ' the resource.

@@ -686,14 +686,14 @@ Partial Public Class TorlaBex
         ReDim TriangleItems(0 To DxFaces.Length)
         For f As Integer = 0 To DxFaces.Length - 1
             Dim tri As New TriangleItem
-            tri.a = New Drawing.PointF(DxPoints(DxFaces(f).a).x, DxPoints(DxFaces(f).a).y)
-            tri.b = New Drawing.PointF(DxPoints(DxFaces(f).b).x, DxPoints(DxFaces(f).b).y)
-            tri.c = New Drawing.PointF(DxPoints(DxFaces(f).c).x, DxPoints(DxFaces(f).c).y)
+            tri.a = New System.Drawing.PointF(DxPoints(DxFaces(f).a).x, DxPoints(DxFaces(f).a).y)
+            tri.b = New System.Drawing.PointF(DxPoints(DxFaces(f).b).x, DxPoints(DxFaces(f).b).y)
+            tri.c = New System.Drawing.PointF(DxPoints(DxFaces(f).c).x, DxPoints(DxFaces(f).c).y)
             TriangleItems(f) = tri
         Next
     End Sub
 
-    Public Sub SetWPFBGColor(c As Drawing.Color)
+    Public Sub SetWPFBGColor(c As System.Drawing.Color)
         ' Alpha is forced to 255, so c.A is ignored. The FromRgb setters below are opaque too.
         wpfCanvas.Background = New Windows.Media.SolidColorBrush(Windows.Media.Color.FromArgb(Byte.MaxValue, c.R, c.G, c.B))
         ' Each setter raises changesmade so nextframe redraws, and also sets exitwithsave.
@@ -701,19 +701,19 @@ Partial Public Class TorlaBex
         exitwithsave = True
     End Sub
 
-    Public Sub SVertexSetColor(c As Drawing.Color)
+    Public Sub SVertexSetColor(c As System.Drawing.Color)
         SVertex.Color = Windows.Media.Color.FromRgb(c.R, c.G, c.B)
         changesmade = True
         exitwithsave = True
     End Sub
 
-    Public Sub SWireSetColor(c As Drawing.Color)
+    Public Sub SWireSetColor(c As System.Drawing.Color)
         Swire.Color = Windows.Media.Color.FromRgb(c.R, c.G, c.B)
         changesmade = True
         exitwithsave = True
     End Sub
 
-    Public Sub SSoftWireSetColor(c As Drawing.Color)
+    Public Sub SSoftWireSetColor(c As System.Drawing.Color)
         SSoftwire.Color = Windows.Media.Color.FromRgb(c.R, c.G, c.B)
         changesmade = True
         exitwithsave = True

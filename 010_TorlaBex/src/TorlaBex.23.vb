@@ -121,7 +121,7 @@ Partial Public Class TorlaBex
 
                         If dmode = drawmode.drag3d Then
                             If item.Name.Contains("3d") = True Then
-                                Dim tMeshCol As Collection = GetAllVertsInSelectionRegion(sender)
+                                GetAllVertsInSelectionRegion(sender)
 
                                 ' Without Ctrl the previous 3ds vertex selection is replaced. With
                                 ' Ctrl the new vertices are added to it.
@@ -242,7 +242,7 @@ Partial Public Class TorlaBex
                     ' Get Current Vertex Point
                     If dmode = drawmode.ffd Or dmode = drawmode.mesh Then
                         ' Get All Vert Points if in Selection Region
-                        Dim tMeshCol As Collection = GetAllVertsInSelectionRegion(sender)
+                        GetAllVertsInSelectionRegion(sender)
                         ' Choose Closest Vert Point
                         FindAndSelectClosestPointInMesh(meshHitResult)
                     End If

@@ -467,6 +467,8 @@ Partial Public Class TorlaBex
         mesh = 0
         ffd = 1
         obj = 2
+        drag3d = 3
+        reactive = 4
     End Enum
 
     Public Enum editmode As Integer

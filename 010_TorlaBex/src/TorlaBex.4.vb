@@ -166,7 +166,7 @@ Partial Public Class TorlaBex
                                 ' Point3D is a structure, so Positions.Item returns a copy. The
                                 ' edited X, Y and Z must be written back as a new Point3D or the
                                 ' vertex would not move.
-                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New Media3D.Point3D(X, Y, Z)
+                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New System.Windows.Media.Media3D.Point3D(X, Y, Z)
                             End If
                             doUpdateMorph = True
                         End If
@@ -260,7 +260,7 @@ Partial Public Class TorlaBex
                                 If Xpressed = True And Ypressed = False And Zpressed = True Then Z += 0.01 * Precision
                                 If Xpressed = False And Ypressed = False And Zpressed = True Then Z += 0.01 * Precision
                                 meshdirty = True
-                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New Media3D.Point3D(X, Y, Z)
+                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New System.Windows.Media.Media3D.Point3D(X, Y, Z)
                             End If
                             doUpdateMorph = True
                         End If
@@ -356,7 +356,7 @@ Partial Public Class TorlaBex
                                 If Xpressed = False And Ypressed = True And Zpressed = True Then Z -= 0.01 * Precision
                                 If Xpressed = False And Ypressed = False And Zpressed = True Then Z -= 0.01 * Precision
                                 meshdirty = True
-                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New Media3D.Point3D(X, Y, Z)
+                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New System.Windows.Media.Media3D.Point3D(X, Y, Z)
                             End If
                             doUpdateMorph = True
                         End If
@@ -448,7 +448,7 @@ Partial Public Class TorlaBex
                                 If Xpressed = False And Ypressed = True And Zpressed = True Then Z += 0.01 * Precision
                                 If Xpressed = False And Ypressed = False And Zpressed = True Then Z += 0.01 * Precision
                                 meshdirty = True
-                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New Media3D.Point3D(X, Y, Z)
+                                DirectCast(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(currpoint.Vertex3dsID) = New System.Windows.Media.Media3D.Point3D(X, Y, Z)
                             End If
                             doUpdateMorph = True
                         End If

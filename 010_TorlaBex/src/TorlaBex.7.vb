@@ -70,7 +70,7 @@ Partial Public Class TorlaBex 'UI_GUI
                 '-----------------------------------------------------------------
                 '/////////////////////////////////////////////////////////////// Undo | Zoom
                 '-----------------------------------------------------------------
-            ElseIf UndoRedoBufferIndex - 1 > 0 AndAlso CType(UndoRedoBuffer(UndoRedoBufferIndex - 1), undoItem).type = undoTypes.viewzoom Then
+            ElseIf UndoRedoBufferIndex - 1 > 0 AndAlso CType(UndoRedoBuffer(UndoRedoBufferIndex - 1), undoItem).type = undoTypes.zoom Then
 
                 Zfactor = UndoRedoBuffer(UndoRedoBufferIndex - 1).zoom
 
@@ -240,7 +240,7 @@ Partial Public Class TorlaBex 'UI_GUI
                 '-----------------------------------------------------------------
                 '/////////////////////////////////////////////////////////////// Redo | Zoom
                 '-----------------------------------------------------------------
-            ElseIf CType(UndoRedoBuffer(UndoRedoBufferIndex + 1), undoItem).type = undoTypes.viewzoom Then
+            ElseIf CType(UndoRedoBuffer(UndoRedoBufferIndex + 1), undoItem).type = undoTypes.zoom Then
 
                 Zfactor = UndoRedoBuffer(UndoRedoBufferIndex + 1).zoom
 

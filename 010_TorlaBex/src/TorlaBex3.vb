@@ -575,5 +575,4 @@ Partial Public Class TorlaBex
         Return _vertexIsMemberOfaFaceOrientedTowardsCamera
     End Function
 
-    Public Property skipModel As Boolean
 End Class

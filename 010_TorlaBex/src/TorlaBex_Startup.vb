@@ -3,7 +3,7 @@ Public Class TorlaBex_Startup
     ''' <summary>
     ''' The caller reads this after the dialog closes with OK.
     ''' </summary>
-    Public StartMode As StartMode = TorlaBex.StartMode.Normal
+    Public StartMode As TorlaBex.StartMode = TorlaBex.StartMode.Normal
 
     Private m_StartUpMode As String = "FullScreen"
 

@@ -17,3 +17,12 @@ Friend Class Win32
     End Function
 
 End Class
+
+<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)>
+Friend Structure SHFILEINFO
+    Public hIcon As IntPtr
+    Public iIcon As Integer
+    Public dwAttributes As UInteger
+    <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+    <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
+End Structure

@@ -134,16 +134,16 @@ Public Class YawPitchDistance_Location_Calculator
     End Sub
 
     Private Sub btnFovCalc_Click(sender As Object, e As EventArgs) Handles btnFovCalc.Click
-        Dim v1 As Media3D.Vector3D
-        Dim v2 As Media3D.Vector3D
+        Dim v1 As System.Windows.Media.Media3D.Vector3D
+        Dim v2 As System.Windows.Media.Media3D.Vector3D
 
         ' Both rays start at the lens point, so the lens readings must be filled in first.
         ' AngleBetween returns degrees.
-        v1 = New Media3D.Vector3D(Convert.ToDouble(lx3.Value) - Convert.ToDouble(lx1.Value), Convert.ToDouble(ly3.Value) - Convert.ToDouble(lY1.Value), Convert.ToDouble(lz3.Value) - Convert.ToDouble(lZ1.Value))
+        v1 = New System.Windows.Media.Media3D.Vector3D(Convert.ToDouble(lx3.Value) - Convert.ToDouble(lx1.Value), Convert.ToDouble(ly3.Value) - Convert.ToDouble(lY1.Value), Convert.ToDouble(lz3.Value) - Convert.ToDouble(lZ1.Value))
 
-        v2 = New Media3D.Vector3D(Convert.ToDouble(lx4.Value) - Convert.ToDouble(lx1.Value), Convert.ToDouble(ly4.Value) - Convert.ToDouble(lY1.Value), Convert.ToDouble(lz4.Value) - Convert.ToDouble(lZ1.Value))
+        v2 = New System.Windows.Media.Media3D.Vector3D(Convert.ToDouble(lx4.Value) - Convert.ToDouble(lx1.Value), Convert.ToDouble(ly4.Value) - Convert.ToDouble(lY1.Value), Convert.ToDouble(lz4.Value) - Convert.ToDouble(lZ1.Value))
 
-        Dim fov As Double = Media3D.Vector3D.AngleBetween(v1, v2)
+        Dim fov As Double = System.Windows.Media.Media3D.Vector3D.AngleBetween(v1, v2)
         lblFov.Text = fov.ToString("0.000")
 
     End Sub

@@ -116,7 +116,7 @@ Partial Module loadSettings
                 Dim aniMeshItem As New MeshItem
                 aniMeshItem.Name = loadfile.ReadLine
                 ' Every loaded item is typed FFDMesh, whatever its name says.
-                aniMeshItem.Type = Meshtypes.FFDMesh
+                aniMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
                 aniMeshItem.NX = CInt(loadfile.ReadLine)
                 aniMeshItem.NY = CInt(loadfile.ReadLine)
                 aniMeshItem.ResolutionX = CInt(loadfile.ReadLine)

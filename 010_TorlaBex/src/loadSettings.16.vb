@@ -116,7 +116,7 @@ Partial Module loadSettings
 
                 Dim aMeshItem As New MeshItem
                 aMeshItem.Name = loadfile.ReadLine
-                aMeshItem.Type = Meshtypes.FFDMesh
+                aMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
                 aMeshItem.NX = CInt(loadfile.ReadLine)
                 aMeshItem.NY = CInt(loadfile.ReadLine)
                 aMeshItem.ResolutionX = CInt(loadfile.ReadLine)

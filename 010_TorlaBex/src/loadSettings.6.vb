@@ -105,7 +105,7 @@ Partial Module loadSettings
             For i As Integer = 1 To loadfile.ReadLine()
                 Dim aMesh As New MeshItem
                 aMesh.Name = loadfile.ReadLine()
-                aMesh.Type = Meshtypes.FFDMesh
+                aMesh.Type = TorlaBex.Meshtypes.FFDMesh
                 aMesh.NX = loadfile.ReadLine()
                 aMesh.NY = loadfile.ReadLine()
                 aMesh.ResolutionX = loadfile.ReadLine()
@@ -290,12 +290,12 @@ Partial Module loadSettings
             Dim newgraph As Graphics
             bit = New Bitmap(file + "png")
             '== Alpha Kanal von Maske
-            savebit = New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+            savebit = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             newgraph = Graphics.FromImage(savebit)
             ' The white fill means transparent areas of the mask image end up white after drawing,
             ' and the image is scaled to the mask size.
             newgraph.Clear(Color.White)
-            newgraph.DrawImage(bit, 0, 0, MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+            newgraph.DrawImage(bit, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             MaskCanvas.ApplyMaskToBG(savebit)
         Catch ex As Exception
 

@@ -121,7 +121,7 @@ Partial Module loadSettings
             For j = 1 To CInt(loadfile.ReadLine)
                 Dim MyMeshItem As New MeshItem
                 MyMeshItem.Name = loadfile.ReadLine
-                MyMeshItem.Type = Meshtypes.FFDMesh
+                MyMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
                 MyMeshItem.NX = CInt(loadfile.ReadLine)
                 MyMeshItem.NY = CInt(loadfile.ReadLine)
                 MyMeshItem.ResolutionX = CInt(loadfile.ReadLine)

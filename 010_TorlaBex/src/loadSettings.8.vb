@@ -345,10 +345,10 @@ Partial Module loadSettings
             Dim _maskBitmap As New Bitmap(Name + "png")
             ' The mask is scaled to the ICMask size over a white background. If the image is
             ' missing, nothing is applied.
-            Dim targetbitmap As New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+            Dim targetbitmap As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             Dim g2 As Graphics = Graphics.FromImage(targetbitmap)
             g2.Clear(System.Drawing.Color.White)
-            g2.DrawImage(_maskBitmap, 0, 0, MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+            g2.DrawImage(_maskBitmap, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             MaskCanvas.ApplyMaskToBG(targetbitmap)
 
         Catch ex As Exception

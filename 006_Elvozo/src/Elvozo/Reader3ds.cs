@@ -3609,6 +3609,7 @@ namespace Elvozo
             None = 0,
             Flat = 1,
             Smoooth = 2,
+            Phong = Smoooth,
             SmoothingGroups = 3,
         }
     }
