@@ -425,8 +425,8 @@ Partial Public Class TorlaBex
 
         ' The logo's left edge is fixed at 256 px left of centre. Its width and height come from
         ' the resource.
-        g.DrawImage(My.Resources.sellaza, WarpWidth / 2 - 256, WarpHeight / 4 - My.Resources.sellaza.Height / 2, My.Resources.sellaza.Width, My.Resources.sellaza.Height)
-        g.DrawImage(My.Resources.PB, WarpWidth / 2 - 256, WarpHeight - WarpHeight / 4 - My.Resources.PB.Height / 2, My.Resources.PB.Width, My.Resources.PB.Height)
+        g.DrawImage(My.Resources.sellaza, CInt(WarpWidth / 2 - 256), CInt(WarpHeight / 4 - My.Resources.sellaza.Height / 2), My.Resources.sellaza.Width, My.Resources.sellaza.Height)
+        g.DrawImage(My.Resources.PB, CInt(WarpWidth / 2 - 256), CInt(WarpHeight - WarpHeight / 4 - My.Resources.PB.Height / 2), My.Resources.PB.Width, My.Resources.PB.Height)
 
 
         Dim info As String = WarpWidth & " x " & WarpHeight & " Pixels"

@@ -2,7 +2,7 @@
 ' 010 for its wire overlays. Only the members 010 calls: Points (pairs of points, one line each),
 ' Color and Thickness. The lines are drawn as two crossed flat strips Thickness hundredths of a scene
 ' unit wide, rebuilt whenever the points or the look change; the original keeps them a fixed number
-' of pixels wide on screen.
+' of pixels wide on screen. Changes to the points are drawn at the next frame (CompositionTarget.Rendering).
 Imports System.Windows.Media
 Imports System.Windows.Media.Media3D
 
@@ -13,9 +13,15 @@ Namespace Global._3DTools
         Private WithEvents m_Points As New Point3DCollection
         Private m_Color As Color = Colors.White
         Private m_Thickness As Double = 1
+        Private m_Dirty As Boolean
 
         Public Sub New()
             Rebuild()
+            AddHandler CompositionTarget.Rendering, AddressOf OnRendering
+        End Sub
+
+        Private Sub OnRendering(ByVal sender As Object, ByVal e As EventArgs)
+            If m_Dirty Then Rebuild()
         End Sub
 
         Public ReadOnly Property Points As Point3DCollection
@@ -45,10 +51,11 @@ Namespace Global._3DTools
         End Property
 
         Private Sub Points_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles m_Points.Changed
-            Rebuild()
+            m_Dirty = True
         End Sub
 
         Private Sub Rebuild()
+            m_Dirty = False
             Dim mesh As New MeshGeometry3D
             Dim w As Double = m_Thickness * 0.01
             For i As Integer = 0 To m_Points.Count - 2 Step 2
