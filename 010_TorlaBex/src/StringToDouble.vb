@@ -1,14 +1,14 @@
-Imports System.Globalization
-
 Partial Module loadSettings
 
     ''' <summary>
-    ''' A number of a .wrp line. The files are written with the writing machine's culture, so the
-    ''' decimal mark may be a point or a comma: either is read, whatever the culture here
-    ''' ("1.5" and "1,5" give 1.5, "-2,5E-05" gives -0.000025). Anything else throws.
+    ''' A number of a .wrp line, read with the thread's culture. When the file's decimal probe
+    ''' showed that the file was written with decimal commas where this culture reads commas as
+    ''' thousands marks (ReplaceCommaWithDot), the commas are turned into dots first, so "1,5"
+    ''' gives 1.5 and not 15. Text that is no number throws.
     ''' </summary>
     Public Function StringToDouble(ByVal value As String) As Double
-        Return Double.Parse(value.Trim.Replace(",", "."), NumberStyles.Float, CultureInfo.InvariantCulture)
+        If ReplaceCommaWithDot Then value = value.Replace(",", ".")
+        Return CDbl(value)
     End Function
 
 End Module

@@ -9,7 +9,7 @@ Partial Module loadSettings
     ''' it to the warp view and toolbox. The reader is closed here, so the caller must not read from
     ''' it afterwards. lfile is only used to find the mask image next to the settings file.
     ''' </summary>
-    Private Sub importRev193(ByRef loadfile As StreamReader, ByVal lfile As String, ignoreDisplayMode As Boolean)
+    Private Sub importRev193(ByRef loadfile As StreamReader, ByVal lfile As String, ignoreDisplayMode As Boolean, Optional withShowInRenderer As Boolean = True)
         Dim ia, ib, ic, id As Integer
         Dim tmpA As Boolean
 
@@ -154,7 +154,7 @@ Partial Module loadSettings
                 item.ZOffset = StringToDouble(loadfile.ReadLine())
                 item.Zfactor = StringToDouble(loadfile.ReadLine())
                 item.Aspectfactor = StringToDouble(loadfile.ReadLine())
-                item.ShowInRenderer = CBool(loadfile.ReadLine())
+                If withShowInRenderer Then item.ShowInRenderer = CBool(loadfile.ReadLine())
                 TorlaBex.ShowInRenderer = item.ShowInRenderer
                 ' What follows an item depends on its name (case-sensitive). "Mesh" names carry
                 ' grid data and are the only ones added to MeshCol. "3d" names carry WPF geometry.

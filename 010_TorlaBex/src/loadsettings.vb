@@ -57,7 +57,7 @@ Partial Module loadSettings
                     ElseIf (rev >= 53) And (rev <= 54) Then
 
                         importRev53(reader, lfile)
-
+                        Return
                     ElseIf (rev >= 55) And (rev <= 58) Then
                         importRev55(reader, lfile)
                         Return
@@ -71,10 +71,11 @@ Partial Module loadSettings
                         importRev66(reader, lfile)
                         Return
                     ElseIf (rev >= 69) And (rev <= 76) Then
-                        importRev66(reader, lfile)
+                        importRev69(reader, lfile)
                         Return
                     ElseIf (rev >= 77) And (rev <= 78) Then
                         importRev77(reader, lfile)
+                        Return
 
                     ElseIf (rev >= 79) And (rev <= 86) Then
                         importRev79(reader, lfile)
@@ -91,6 +92,7 @@ Partial Module loadSettings
                         Return
                     ElseIf (rev >= 97) And (rev <= 107) Then
                         importRev97(reader, lfile)
+                        Return
                     ElseIf (rev >= 108) And (rev <= 110) Then
                         importRev108(reader, lfile)
                         Return
@@ -99,13 +101,17 @@ Partial Module loadSettings
                         Return
                     ElseIf (rev >= 131) And (rev <= 135) Then
                         importRev131(reader, lfile)
+                        Return
                     ElseIf (rev >= 136) And (rev <= 138) Then
                         importRev136(reader, lfile)
+                        Return
                     ElseIf (rev >= 139) And (rev <= 192) Then
                         ' Only revision 139 and newer honour ignoreDisplayMode.
                         importRev139(reader, lfile, ignoreDisplayMode)
+                        Return
                     ElseIf (rev >= 193) Then
                         importRev193(reader, lfile, ignoreDisplayMode)
+                        Return
                     Else
                         reader.Close()
                         Return
@@ -116,10 +122,10 @@ Partial Module loadSettings
                 ' on its own line.
                 TorlaBex.NX = tmpNX
                 TorlaBex.NY = reader.ReadLine
-                toolbox.numResX.Value = TorlaBex.ResolutionX
-                toolbox.numResY.Value = TorlaBex.ResolutionY
                 TorlaBex.ResolutionX = reader.ReadLine
                 TorlaBex.ResolutionY = reader.ReadLine
+                toolbox.numResX.Value = TorlaBex.ResolutionX
+                toolbox.numResY.Value = TorlaBex.ResolutionY
                 ' Both bounds are inclusive, so there are (NX+1)*(NY+1) points, each stored as
                 ' an x line then a y line. For example, NX=4 and NY=3 give 20 points and 40
                 ' lines.
