@@ -1,0 +1,160 @@
+Imports System.Globalization
+Imports System.Threading
+Imports TB = TorlaBex.TorlaBex
+
+' The parts of the warper that run without WPF: the .wrp number reading, the morph index packing,
+' the binary canvas command fields, the FFD blend weights and the .x writer as the merger reads it.
+' The culture is changed by one test, so the tests of this assembly do not run in parallel.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class WrpNumberTests
+
+    <Fact>
+    Public Sub StringToDouble_ReadsWithTheThreadCulture_AndTurnsCommasIntoDotsWhenTheProbeAsks()
+        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Dim flag = GetType(TB).Assembly.GetType("TorlaBex.loadSettings").GetField("ReplaceCommaWithDot", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Try
+            Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("de-DE")
+            Assert.Equal(1.5, TorlaBex.loadSettings.StringToDouble("1,5"))
+            Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+            Assert.Equal(-0.000025, TorlaBex.loadSettings.StringToDouble("-2.5E-05"))
+            flag.SetValue(Nothing, True)
+            Assert.Equal(1.5, TorlaBex.loadSettings.StringToDouble("1,5"))
+            Assert.ThrowsAny(Of Exception)(Function() TorlaBex.loadSettings.StringToDouble("Revision"))
+        Finally
+            flag.SetValue(Nothing, False)
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+End Class
+
+Public Class MorphIndexTests
+
+    <Fact>
+    Public Sub VertexIndex_IsOffsetBinaryIn256thsOfAUnit_HeldAt16Bits()
+        Assert.Equal(32768.0, TorlaBex.SolvoTo.ConvertToVertexIndexValue(0))
+        Assert.Equal(33024.0, TorlaBex.SolvoTo.ConvertToVertexIndexValue(1))
+        Assert.Equal(32512.0, TorlaBex.SolvoTo.ConvertToVertexIndexValue(-1))
+        Assert.Equal(65535.0, TorlaBex.SolvoTo.ConvertToVertexIndexValue(1000))
+        Assert.Equal(0.0, TorlaBex.SolvoTo.ConvertToVertexIndexValue(-1000))
+    End Sub
+
+    <Fact>
+    Public Sub UVIndex_SpansZeroToOne_HeldAt16Bits()
+        Assert.Equal(0.0, TorlaBex.SolvoTo.ConvertToUVIndexValue(0))
+        Assert.Equal(65535.0, TorlaBex.SolvoTo.ConvertToUVIndexValue(1))
+        Assert.Equal(65535.0, TorlaBex.SolvoTo.ConvertToUVIndexValue(1.5))
+        Assert.Equal(0.0, TorlaBex.SolvoTo.ConvertToUVIndexValue(-0.2))
+    End Sub
+
+    <Fact>
+    Public Sub HiLo_SplitsTheIndexIntoItsTwoBytes()
+        Dim hi, lo As Byte
+        TorlaBex.SolvoTo.ConvertToHiLoValue(33024 + 7, hi, lo)
+        Assert.Equal(CByte(129), hi)
+        Assert.Equal(CByte(7), lo)
+        TorlaBex.SolvoTo.ConvertToHiLoValue(65535, hi, lo)
+        Assert.Equal(CByte(255), hi)
+        Assert.Equal(CByte(255), lo)
+    End Sub
+
+End Class
+
+Public Class CanvasCommandTests
+
+    <Fact>
+    Public Sub Fields_AreLittleEndian_StringsCarryTheirLength()
+        Assert.Equal(New Byte() {1, 2, 0, 0}, TorlaBex.ByteConverter.AddInt(513))
+        Assert.Equal(New Byte() {1, 0}, TorlaBex.ByteConverter.AddShort(1))
+        Assert.Equal(New Byte() {0, 0, 128, 63}, TorlaBex.ByteConverter.AddFloat(1.0F))
+        Assert.Equal(New Byte() {2, 0, 0, 0, 65, 0, 66, 0}, TorlaBex.ByteConverter.AddString("AB"))
+    End Sub
+
+End Class
+
+Public Class FfdTests
+
+    <Fact>
+    Public Sub BezierBlend_GivesTheBernsteinWeights_WhichAddUpToOne()
+        Assert.Equal(0.25, TorlaBex.UpdateGrid.BezierBlend(0, 0.5, 2), 12)
+        Assert.Equal(0.5, TorlaBex.UpdateGrid.BezierBlend(1, 0.5, 2), 12)
+        Assert.Equal(1.0, TorlaBex.UpdateGrid.BezierBlend(0, 0, 10), 12)
+        Assert.Equal(0.0, TorlaBex.UpdateGrid.BezierBlend(10, 0, 10), 12)
+        Dim sum As Double = 0
+        For k As Integer = 0 To 10
+            sum += TorlaBex.UpdateGrid.BezierBlend(k, 0.3, 10)
+        Next
+        Assert.Equal(1.0, sum, 12)
+    End Sub
+
+End Class
+
+Public Class XFileTests
+
+    ' A 2 x 1 cell grid as generatePointsLocalMesh/generateFaces/generateUV leave it: six points,
+    ' four faces, of which the second cell's two are switched off.
+    Private Shared Sub Grid(ByRef points() As TB.XYZVector, ByRef faces() As TB.TriangleFaceList, ByRef uvs() As TB.UVList)
+        ReDim points(5)
+        ReDim uvs(5)
+        For i As Integer = 0 To 5
+            points(i).x = (i Mod 3) - 1
+            points(i).y = i \ 3
+            points(i).z = -0.5
+            uvs(i).u = (i Mod 3) / 2
+            uvs(i).v = 1 - i \ 3
+        Next
+        ReDim faces(3)
+        faces(0).a = 4 : faces(0).b = 0 : faces(0).c = 3
+        faces(1).a = 0 : faces(1).b = 4 : faces(1).c = 1
+        faces(2).a = 5 : faces(2).b = 1 : faces(2).c = 4 : faces(2).NotInUse = True
+        faces(3).a = 1 : faces(3).b = 5 : faces(3).c = 2 : faces(3).NotInUse = True
+    End Sub
+
+    <Fact>
+    Public Sub WrittenMeshes_AreMergedByThePartsOwnReader()
+        Dim points() As TB.XYZVector = Nothing, faces() As TB.TriangleFaceList = Nothing, uvs() As TB.UVList = Nothing
+        Grid(points, faces, uvs)
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "torlabex-x-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Dim a As String = Path.Combine(dir, "a.x"), b As String = Path.Combine(dir, "b.x"), merged As String = Path.Combine(dir, "m.x")
+            TorlaBex.dxFilewrite.WriteDXFile(a, points, faces, Nothing, Nothing, uvs, False, False)
+            TorlaBex.dxFilewrite.WriteDXFile(b, points, faces, Nothing, Nothing, uvs, False, False)
+            Dim lines() As String = File.ReadAllLines(a)
+            Assert.Contains("-1.000000;0.000000;-0.500000;,", lines)
+            Assert.Contains("2; // Amount of faces, followed by face list", lines)
+            Assert.Contains("0.000000;0.000000;-1.000000;;", lines)
+
+            TorlaBex.mergeDxFiles.ExportMergeAllDx(merged, New String() {a, b}, False)
+            Dim m() As String = File.ReadAllLines(merged)
+            Assert.Contains("12; // Amount of vertices, followed by vertex list", m)
+            Assert.Contains("4; // Amount of faces, followed by face list", m)
+            Assert.Contains("3;10,6,9;,", m)
+            Assert.Contains("3;6,10,7;;", m)
+            Assert.Contains("1.000000;0.000000;;", m)
+            Assert.Equal(12, m.Count(Function(l) l.StartsWith("0.000000;0.000000;-1.000000;")))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IndexMesh_PutsVertexIAtIOnTheXAxis()
+        Dim points() As TB.XYZVector = Nothing, faces() As TB.TriangleFaceList = Nothing, uvs() As TB.UVList = Nothing
+        Grid(points, faces, uvs)
+        Dim normals(5) As TB.XYZVector
+        normals(0).z = 1
+        Dim file As String = Path.GetTempFileName()
+        Try
+            TorlaBex.dxFilewrite.WriteDXFile(file, points, faces, normals, Nothing, uvs, False, True)
+            Dim lines() As String = IO.File.ReadAllLines(file)
+            Assert.Contains("0.00000;0.00000;0.00000;,", lines)
+            Assert.Contains("5.00000;0.00000;0.00000;;", lines)
+            Assert.DoesNotContain("0.000000;0.000000;1.000000;,", lines)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+End Class
