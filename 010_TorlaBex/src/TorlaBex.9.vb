@@ -318,9 +318,6 @@ Partial Public Class TorlaBex
                 DirectCast(MeshCol.Item(name), MeshItem).YOffset = YOffset
                 DirectCast(MeshCol.Item(name), MeshItem).ZOffset = ZOffset
 
-                DirectCast(MeshCol.Item(name), MeshItem).UpdatePaint3DWarp()
-
-
                 'InputP 
                 For i As Integer = 0 To NX
                     For j As Integer = 0 To NY
@@ -351,6 +348,8 @@ Partial Public Class TorlaBex
 
                 Next
 
+                ' Built from the points just stored, so the object shows its latest edits once another is edited.
+                DirectCast(MeshCol.Item(name), MeshItem).UpdatePaint3DWarp()
 
             End If
         End If
