@@ -170,7 +170,7 @@ namespace TextInputPlugin
             // style.
             observedUpdating = true;
 
-            string rtfTextIn = base.host.InvokeGetString(IInteropMeanings.IE_XMLEncode, this.pluginId, this.contentId);
+            string rtfTextIn = base.host.InvokeGetString(IInteropMeanings.meaningGetTextInput, this.pluginId, this.contentId);
 
             // An empty string from the host means no text. The editor is emptied, and the delete
             // is skipped when it already holds no characters.
@@ -201,7 +201,7 @@ namespace TextInputPlugin
 
             // Edit mode 0 is update mode, where the clear controls are hidden. Any other value is
             // commit mode.
-            if (base.host.InvokeGetInt(IInteropMeanings.IE_GetEditMode, this.pluginId, this.contentId) == 0)
+            if (base.host.InvokeGetInt(IInteropMeanings.meaningGetEditorMode, this.pluginId, this.contentId) == 0)
             {
                 this.btnApply.Text = "Update";
                 this.lbClear.Hide();
@@ -219,7 +219,7 @@ namespace TextInputPlugin
             // Guards the click handlers while the page background is applied.
             updatingControls = true;
             // pass the current background color to plugin
-            int iCol = base.host.InvokeGetInt(IInteropMeanings.IE_GetBackground, this.pluginId, this.contentId);
+            int iCol = base.host.InvokeGetInt(IInteropMeanings.meaningGetBackgroundColor, this.pluginId, this.contentId);
             // The host value is taken as full ARGB, so its top byte is alpha. A value with alpha 0
             // gives a transparent page.
             Color col = System.Drawing.Color.FromArgb(iCol);
@@ -251,7 +251,7 @@ namespace TextInputPlugin
 
             // The default style arrives as a XAML document. Its content is deleted below so only
             // its formatting remains for new typing.
-            string styleXAML = base.host.InvokeGetString(IInteropMeanings.IE_GetDefaultStyle, this.pluginId, this.contentId);
+            string styleXAML = base.host.InvokeGetString(IInteropMeanings.meaningGetDefaultTextStyle, this.pluginId, this.contentId);
 
             try
             {
@@ -309,11 +309,16 @@ namespace TextInputPlugin
         /// <inheritdoc/>
         public override void Save()
         {
+            // The editor's document, as XAML like Apply sends it, is this plugin's saved state.
+            Telerik.WinControls.RichTextBox.FileFormats.Xaml.XamlFormatProvider xmlFormatProvider = new Telerik.WinControls.RichTextBox.FileFormats.Xaml.XamlFormatProvider();
+            base.host.SetSaveString(this.name, this.pluginId, xmlFormatProvider.Export(rtbInput.Document));
         }
 
         /// <inheritdoc/>
         public override void SaveStringLoaded(string saveString)
         {
+            Telerik.WinControls.RichTextBox.FileFormats.Xaml.XamlFormatProvider xmlFormatProvider = new Telerik.WinControls.RichTextBox.FileFormats.Xaml.XamlFormatProvider();
+            rtbInput.Document = xmlFormatProvider.Import(saveString);
         }
 
         /// <inheritdoc/>
@@ -414,7 +419,7 @@ namespace TextInputPlugin
                 // Write new meta data to DMX
                 IntPtr mem = Marshal.AllocHGlobal(Marshal.SizeOf(newEdtStyle));
                 Marshal.StructureToPtr(newEdtStyle, mem, true);
-                base.host.InvokeSetData(IInteropMeanings.IE_SetDefaultStyle, this.pluginId, this.contentId, mem);
+                base.host.InvokeSetData(IInteropMeanings.meaningSetDefaultTextStyle, this.pluginId, this.contentId, mem);
                 Marshal.FreeHGlobal(mem);
 
                 return true;
@@ -602,27 +607,27 @@ namespace TextInputPlugin
             // Focus then returns to it.
             switch (keyCode)
             {
-                case IKeyCodes.KC_Copy:
+                case IKeyCodes.keyCodeCopy:
                     rtbInput.Copy();
                     rtbInput.Focus();
                     break;
-                case IKeyCodes.KC_Cut:
+                case IKeyCodes.keyCodeCut:
                     rtbInput.Cut();
                     rtbInput.Focus();
                     break;
-                case IKeyCodes.KC_Paste:
+                case IKeyCodes.keyCodePaste:
                     rtbInput.Paste();
                     rtbInput.Focus();
                     break;
-                case IKeyCodes.KC_Undo:
+                case IKeyCodes.keyCodeUndo:
                     rtbInput.Undo();
                     rtbInput.Focus();
                     break;
-                case IKeyCodes.KC_Redo:
+                case IKeyCodes.keyCodeRedo:
                     rtbInput.Redo();
                     rtbInput.Focus();
                     break;
-                case IKeyCodes.KC_SelAll:
+                case IKeyCodes.keyCodeSelectAll:
                     rtbInput.Document.Selection.SelectAll();
                     rtbInput.Focus();
                     break;
@@ -961,13 +966,13 @@ namespace TextInputPlugin
             // imports.
             string XamlText = xmlFormatProvider.Export(rtbInput.Document);
 
-            base.host.InvokeSetString(IInteropMeanings.IE_XAMLEncode, this.pluginId, this.contentId, XamlText);
+            base.host.InvokeSetString(IInteropMeanings.meaningSetTextInput, this.pluginId, this.contentId, XamlText);
 
             // Give back focus
             this.rtbInput.Focus();
 
             // If auto update mode or commit button, delete old text sequence
-            if (base.host.InvokeGetInt(IInteropMeanings.IE_GetEditMode, this.pluginId, this.contentId) == 0)
+            if (base.host.InvokeGetInt(IInteropMeanings.meaningGetEditorMode, this.pluginId, this.contentId) == 0)
             {
                 // reset curser position
                 rtbInput.Document.CaretPosition.MoveToPosition(save_cp); 
@@ -996,7 +1001,7 @@ namespace TextInputPlugin
             // The name is read back from the editor's style, so the host gets the family the
             // editor actually applied.
             string fontName = (string)this.rtbInput.CurrentEditingStyle.GetPropertyValue(Telerik.WinControls.RichTextBox.Model.Span.FontFamilyProperty);
-            base.host.InvokeSetString(IInteropMeanings.IE_SetCurrentFont, this.pluginId, this.contentId, fontName);
+            base.host.InvokeSetString(IInteropMeanings.meaningSetEditorStylesFont, this.pluginId, this.contentId, fontName);
 
         }
 
@@ -1024,13 +1029,13 @@ namespace TextInputPlugin
 
         private void btnTransferProps_Click(object sender, EventArgs e)
         {
-            base.host.InvokeSetInt(IInteropMeanings.IE_SetModified, this.pluginId, this.contentId, 0);
+            base.host.InvokeSetInt(IInteropMeanings.meaningTriggerPropertyTransfer, this.pluginId, this.contentId, 0);
         }
 
         private void rtbInput_GotFocus(object sender, EventArgs e)
         {
             // Every focus gain in the editor is reported to the host.
-            base.host.InvokeSetInt(IInteropMeanings.IE_SetEditFocus, this.pluginId, this.contentId, 0); // shift focus to textinput
+            base.host.InvokeSetInt(IInteropMeanings.meaningSetFocus, this.pluginId, this.contentId, 0); // shift focus to textinput
         }
 
         /// <summary>
@@ -1041,7 +1046,7 @@ namespace TextInputPlugin
         private void btnClearAll_Click(object sender, EventArgs e)
         {
             // The argument selects the clear scope: 0 for the "All" button, 1 for "Pending".
-            base.host.InvokeSetInt(IInteropMeanings.IE_Clear, this.pluginId, this.contentId, 0);
+            base.host.InvokeSetInt(IInteropMeanings.meaningClear, this.pluginId, this.contentId, 0);
         }
 
         /// <summary>
@@ -1051,7 +1056,7 @@ namespace TextInputPlugin
         /// <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>   
         private void btnClearPending_Click(object sender, EventArgs e)
         {
-            base.host.InvokeSetInt(IInteropMeanings.IE_Clear, this.pluginId, this.contentId, 1);
+            base.host.InvokeSetInt(IInteropMeanings.meaningClear, this.pluginId, this.contentId, 1);
         }
 
 

@@ -50,5 +50,6 @@ namespace PbPluginTypes
         /// </summary>
         meaningLogMessage, //get/set messages in a standard way between host and plugin.
         meaningSetFocus, //set the focus to the wpfrichtextedit component, so that the user can type after closing dialogs
+        meaningClear, //if agent has an editor in commit mode, this is how it clears the committed texts: 0 all, 1 pending - set_int
     };
 }
