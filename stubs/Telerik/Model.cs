@@ -5,6 +5,7 @@
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
+using Telerik.WinControls.RichTextBox.FileFormats.Xaml;
 using Telerik.WinControls.RichTextBox.Layout;
 using Telerik.WinControls.RichTextBox.Model.Styles;
 using Telerik.WinControls.RichTextBox.UI;
@@ -134,6 +135,8 @@ namespace Telerik.WinControls.RichTextBox.Model
         public RadDocument()
         {
             Box.BorderStyle = BorderStyle.None;
+            // Mono restyles all text with the box's font and colour when its window is made: it is made now.
+            Box.CreateControl();
             Box.HideSelection = false;
             Box.TextChanged += Box_TextChanged;
             Box.SelectionChanged += Box_SelectionChanged;
@@ -167,12 +170,34 @@ namespace Telerik.WinControls.RichTextBox.Model
 
         internal Font CaretFont
         {
-            get { return HasPending ? pendingFont : (Box.SelectionFont ?? Box.Font); }
+            get { return HasPending ? pendingFont : CaretRun().Font; }
         }
 
         internal Color CaretColor
         {
-            get { return HasPending ? pendingColor : Box.SelectionColor; }
+            get { return HasPending ? pendingColor : CaretRun().Color; }
+        }
+
+        /// <summary>The run of the first selected character, or at a caret of the character before it
+        /// (after it at the start of a paragraph), whose style typed text takes.</summary>
+        private RtfRun CaretRun()
+        {
+            int index = Box.SelectionStart;
+            string text = Box.Text;
+            if (Box.SelectionLength == 0 && index > 0 && text[index - 1] != '\n')
+                index--;
+            RtfRun found = null;
+            foreach (RtfParagraph paragraph in new RtfReader(Box).Read())
+                foreach (RtfRun run in paragraph.Runs)
+                {
+                    found = run;
+                    if (index < run.Text.Length)
+                        return run;
+                    index -= run.Text.Length;
+                    if (run == paragraph.Runs[paragraph.Runs.Count - 1] && index-- == 0)
+                        return run;
+                }
+            return found;
         }
 
         /// <summary>Styles the selection, or with none the text typed next at the caret.</summary>
@@ -238,7 +263,7 @@ namespace Telerik.WinControls.RichTextBox.Model
             if (char.IsControl(e.KeyChar))
                 return;
             if (!HasPending)
-                SetPending(Box.SelectionFont ?? Box.Font, Box.SelectionColor, Box.SelectionStart);
+                SetPending(CaretFont, CaretColor, Box.SelectionStart);
             e.Handled = true;
             Quiet++;
             Box.SelectedText = e.KeyChar.ToString();

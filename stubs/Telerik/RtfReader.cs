@@ -1,15 +1,25 @@
 // Part of the stand-in for Telerik's rich-text editor (see XamlFormatProvider.cs): reads the RTF of a
-// document's RichTextBox (its own account of text, fonts, colours and alignment) into the XAML form.
+// document's RichTextBox, its own account of text, fonts and colours, into paragraphs of
+// styled runs. (Mono's RichTextBox answers SelectionFont at a style boundary from the style before it.)
 using System.Collections.Generic;
 using System.Drawing;
 using System.Globalization;
-using System.IO;
 using System.Text;
-using System.Xml;
-using Telerik.WinControls.RichTextBox.Model;
 
 namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
 {
+    internal class RtfRun
+    {
+        public string Text;
+        public Font Font;
+        public Color Color;
+    }
+
+    internal class RtfParagraph
+    {
+        public readonly List<RtfRun> Runs = new List<RtfRun>();
+    }
+
     internal class RtfReader
     {
         private class State
@@ -23,30 +33,25 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
             public State Copy() { return (State)MemberwiseClone(); }
         }
 
-        private readonly RadDocument document;
+        private readonly System.Windows.Forms.RichTextBox box;
+        private readonly List<RtfParagraph> paragraphs = new List<RtfParagraph>();
+        private RtfParagraph paragraph;
         private readonly Dictionary<int, string> fonts = new Dictionary<int, string>();
         private readonly List<Color> colors = new List<Color>();
         private readonly StringBuilder fontName = new StringBuilder();
         private readonly StringBuilder run = new StringBuilder();
         private int red, green, blue, fontIndex;
-        private string alignment = "Left";
         private State state = new State();
         private Font runFont;
         private Color runColor;
-        private XmlWriter xml;
-        private bool inParagraph;
-        private int paragraphs;
 
-        public RtfReader(RadDocument document) { this.document = document; }
+        public RtfReader(System.Windows.Forms.RichTextBox box) { this.box = box; }
 
-        public string Read()
+        public List<RtfParagraph> Read()
         {
-            string rtf = document.Box.Rtf;
+            string rtf = box.Rtf;
             Stack<State> groups = new Stack<State>();
-            StringWriter text = new StringWriter(CultureInfo.InvariantCulture);
-            using (xml = XmlWriter.Create(text, new XmlWriterSettings { OmitXmlDeclaration = true }))
             {
-                xml.WriteStartElement("RadDocument");
                 for (int i = 0; i < rtf.Length; i++)
                 {
                     char c = rtf[i];
@@ -87,11 +92,10 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
                     else if (c != '\r' && c != '\n')
                         Text(c);
                 }
-                if (run.Length > 0 || inParagraph || paragraphs == 0)
+                if (run.Length > 0 || paragraph != null || paragraphs.Count == 0)
                     EndParagraph();
-                xml.WriteEndElement();
             }
-            return text.ToString();
+            return paragraphs;
         }
 
         /// <summary>True for \\u, whose stand-in character is skipped.</summary>
@@ -116,11 +120,6 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
                 case "ulnone": Set(FontStyle.Underline, false); break;
                 case "strike": Set(FontStyle.Strikeout, n != 0); break;
                 case "plain": state.Style = FontStyle.Regular; break;
-                case "pard": alignment = "Left"; break;
-                case "ql": alignment = "Left"; break;
-                case "qc": alignment = "Center"; break;
-                case "qr": alignment = "Right"; break;
-                case "qj": alignment = "Justify"; break;
                 case "tab": Text('\t'); break;
                 case "par": case "line":
                     if (state.Destination == null) EndParagraph();
@@ -164,27 +163,24 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
         {
             string family;
             if (!fonts.TryGetValue(state.Font, out family))
-                family = document.Box.Font.FontFamily.Name;
+                family = box.Font.FontFamily.Name;
             return new Font(family, state.Size, state.Style, GraphicsUnit.Point);
         }
 
         private Color CurrentColor()
         {
-            return state.Color < colors.Count ? colors[state.Color] : document.Box.ForeColor;
+            return state.Color < colors.Count ? colors[state.Color] : box.ForeColor;
         }
 
         private void StartParagraph()
         {
-            if (inParagraph)
-                return;
-            xml.WriteStartElement("Paragraph");
-            xml.WriteAttributeString("TextAlignment", alignment);
-            inParagraph = true;
+            if (paragraph == null)
+                paragraph = new RtfParagraph();
         }
 
         private void Flush()
         {
-            XamlFormatProvider.WriteSpan(xml, run.ToString(), runFont, runColor);
+            paragraph.Runs.Add(new RtfRun { Text = run.ToString(), Font = runFont, Color = runColor });
             run.Length = 0;
         }
 
@@ -193,13 +189,10 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
             StartParagraph();
             if (run.Length > 0)
                 Flush();
-            else if (document.Box.TextLength == 0)
-                XamlFormatProvider.WriteSpan(xml, "", document.CaretFont, document.CaretColor);
-            else
-                XamlFormatProvider.WriteSpan(xml, "", CurrentFont(), CurrentColor());
-            xml.WriteEndElement();
-            inParagraph = false;
-            paragraphs++;
+            else if (paragraph.Runs.Count == 0)
+                paragraph.Runs.Add(new RtfRun { Text = "", Font = CurrentFont(), Color = CurrentColor() });
+            paragraphs.Add(paragraph);
+            paragraph = null;
         }
     }
 }

@@ -64,10 +64,33 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
             return document;
         }
 
-        /// <summary>Writes the document as its RichTextBox gives it in RTF.</summary>
+        /// <summary>Writes the document as its RichTextBox gives it: styles in RTF, alignment by paragraph.</summary>
         public string Export(RadDocument document)
         {
-            return new RtfReader(document).Read();
+            StringWriter text = new StringWriter(CultureInfo.InvariantCulture);
+            using (XmlWriter xml = XmlWriter.Create(text, new XmlWriterSettings { OmitXmlDeclaration = true }))
+            {
+                xml.WriteStartElement("RadDocument");
+                int start = 0;
+                foreach (RtfParagraph paragraph in new RtfReader(document.Box).Read())
+                {
+                    xml.WriteStartElement("Paragraph");
+                    xml.WriteAttributeString("TextAlignment", document.AlignmentAt(start).ToString());
+                    foreach (RtfRun run in paragraph.Runs)
+                    {
+                        start += run.Text.Length;
+                        // An empty document keeps the style chosen for its first text.
+                        if (document.Box.TextLength == 0)
+                            WriteSpan(xml, "", document.CaretFont, document.CaretColor);
+                        else
+                            WriteSpan(xml, run.Text, run.Font, run.Color);
+                    }
+                    xml.WriteEndElement();
+                    start++;
+                }
+                xml.WriteEndElement();
+            }
+            return text.ToString();
         }
 
         private static Font ReadFont(XmlElement span, Font font)
@@ -84,7 +107,7 @@ namespace Telerik.WinControls.RichTextBox.FileFormats.Xaml
             return new Font(family, size, style, GraphicsUnit.Point);
         }
 
-        internal static void WriteSpan(XmlWriter xml, string text, Font font, Color color)
+        private static void WriteSpan(XmlWriter xml, string text, Font font, Color color)
         {
             xml.WriteStartElement("Span");
             xml.WriteAttributeString("FontFamily", font.FontFamily.Name);
