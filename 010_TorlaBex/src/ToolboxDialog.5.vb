@@ -53,7 +53,7 @@ Partial Public Class ToolboxDialog
 
         'copy to byte array
         sourceBitmap.CopyPixels(bPixels, stride, 0)
-        Dim temp As New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+        Dim temp As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
         Dim outimg As New BitmapProcessing.FastBitmap(temp)
         Dim indx As Integer
         outimg.LockImage()
@@ -112,7 +112,7 @@ Partial Public Class ToolboxDialog
         sourceBitmap.CopyPixels(bPixels, stride, 0)
         ' Same conversion as StoreMask, but with no resize to the warp size. The caller receives a
         ' new Bitmap and is responsible for disposing it.
-        Dim temp As New Bitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height)
+        Dim temp As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
         Dim outimg As New BitmapProcessing.FastBitmap(temp)
         Dim indx As Integer
         outimg.LockImage()
@@ -502,7 +502,7 @@ Partial Public Class ToolboxDialog
     'Networking functions
 
     'scan for clients on the network through the udp port
-    Private Sub ScanNetworkToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScanNetworkToolStripMenuItem.Click
+    Private Sub ScanNetworkToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         TorlaBex.UDPSendStatusRequest()
     End Sub
 
@@ -519,7 +519,7 @@ Partial Public Class ToolboxDialog
 
 
     'socket connections between servers
-    Public Sub JoinSessionToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles JoinSessionToolStripMenuItem.Click
+    Public Sub JoinSessionToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The clicked menu item's text is used as the client to connect to.
         TorlaBex.ConnectToClient(sender.text)
     End Sub
