@@ -159,8 +159,12 @@ namespace Telerik.WinControls.RichTextBox.Model
         /// <summary>Deletes the selected text; its style stays at the caret.</summary>
         public void Delete(bool deletePrevious)
         {
-            if (Box.SelectionLength > 0)
-                Box.SelectedText = "";
+            if (Box.SelectionLength == 0)
+                return;
+            Font font = CaretFont;
+            Color color = CaretColor;
+            Box.SelectedText = "";
+            SetPending(font, color, Box.SelectionStart);
         }
 
         private bool HasPending
