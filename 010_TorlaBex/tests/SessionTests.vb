@@ -150,23 +150,29 @@ Public Class SessionTests
         Return packet.ToArray()
     End Function
 
-    <Fact>
-    Public Sub NatNetFrameFillsTheFourTrackedMarkers()
-        ' On one diagonal the corners can't be told apart, so no grid point is moved yet.
-        Dim four As Single()() = {New Single() {0.1F, 0.1F, 0.5F}, New Single() {0.2F, 0.2F, 0.6F}, New Single() {0.3F, 0.3F, 0.7F}, New Single() {0.4F, 0.4F, 0.8F}}
-        NatNet.NatNetNewMessage(NatNetFrame({New Single() {9, 9, 9}, New Single() {8, 8, 8}}, four))
-        Assert.Equal(New Single() {0.1F, 0.2F, 0.3F, 0.4F}, NatNetPointProcess.m_wx)
-        Assert.Equal(New Single() {0.1F, 0.2F, 0.3F, 0.4F}, NatNetPointProcess.m_wy)
-        Assert.Equal(New Single() {0.5F, 0.6F, 0.7F, 0.8F}, NatNetPointProcess.m_wz)
+    ' What NatNet's parser keeps of the last frame in its module.
+    Private Shared Function Parsed(ByVal name As String) As Object
+        Return GetType(NatNet).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+    End Function
 
-        ' Frames with another count of unlabeled markers leave them as they are, and a frame cut
-        ' short ends where it is cut.
-        NatNet.NatNetNewMessage(NatNetFrame({}, {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 7, 7}}))
-        Dim cut As Byte() = NatNetFrame({}, {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 7, 7}, New Single() {1, 2, 3}})
-        NatNet.NatNetNewMessage(cut.Take(cut.Length - 8).ToArray())
+    ' A frame of exactly four unlabeled markers goes on to place the grid corners on the main
+    ' form, which does not load without WPF; these frames stop before that.
+    <Fact>
+    Public Sub NatNetFrameIsReadPastItsMarkerSets()
+        Dim others As Single()() = {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 1, 2}}
+        Dim frame As Byte() = NatNetFrame({New Single() {9, 9, 9}, New Single() {8, 8, 8}}, others)
+        NatNet.NatNetNewMessage(frame)
+        Assert.Equal(123, Parsed("m_FrameNumber"))
+        Assert.Equal(1, Parsed("m_TrackablesCount"))
+        Assert.Equal(3, Parsed("m_OthermarkersCount"))
+        Assert.Equal(New Single() {7, 1, 2}, {Parsed("m_fx"), Parsed("m_fy"), Parsed("m_fz")})
+        Assert.Equal(0F, NatNetPointProcess.m_wx(2))
+
+        ' A frame cut short ends at the last whole marker; a packet too short for its ID is left.
+        NatNet.NatNetNewMessage(frame.Take(frame.Length - 8).ToArray())
+        Assert.Equal(New Single() {6, 6, 6}, {Parsed("m_fx"), Parsed("m_fy"), Parsed("m_fz")})
         NatNet.NatNetNewMessage(New Byte() {7})
-        Assert.Equal(0.8F, NatNetPointProcess.m_wz(3))
-        Assert.Equal(0.4F, NatNetPointProcess.m_wx(3))
+        Assert.Equal(6.0F, Parsed("m_fx"))
     End Sub
 
 End Class

@@ -2,7 +2,9 @@ Namespace My
 
     ''' <summary>
     ''' The user settings of Settings.settings: the recent files list, the start-mode picker,
-    ''' the last project and whether to load it, the see-through toolbox and the advanced mode.
+    ''' the last project and whether to load it, the see-through toolbox and the advanced mode;
+    ''' the network: this station's address (empty: the host name's), the address the session
+    ''' and media server announcements go to, and where NatNet frames arrive.
     ''' </summary>
     <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>
     Partial Friend NotInheritable Class MySettings
@@ -79,6 +81,50 @@ Namespace My
             End Get
             Set(ByVal value As Boolean)
                 Me("AdvancedMode") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("")>
+        Public Property LocalIp() As String
+            Get
+                Return CType(Me("LocalIp"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("LocalIp") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("255.255.255.255")>
+        Public Property BroadcastIp() As String
+            Get
+                Return CType(Me("BroadcastIp"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("BroadcastIp") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("239.255.42.99")>
+        Public Property NatNetMulticastIp() As String
+            Get
+                Return CType(Me("NatNetMulticastIp"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("NatNetMulticastIp") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("1511")>
+        Public Property NatNetPort() As Integer
+            Get
+                Return CType(Me("NatNetPort"), Integer)
+            End Get
+            Set(ByVal value As Integer)
+                Me("NatNetPort") = value
             End Set
         End Property
     End Class
