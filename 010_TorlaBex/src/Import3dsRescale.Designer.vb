@@ -13,10 +13,13 @@ Partial Class Import3dsRescale
         Me.Button1 = New System.Windows.Forms.Button()
         CType(Me.numNX, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
+        Me.lblX.AutoSize = True
         Me.lblX.Location = New System.Drawing.Point(12, 9)
         Me.lblX.Size = New System.Drawing.Size(56, 13)
+        Me.lblY.AutoSize = True
         Me.lblY.Location = New System.Drawing.Point(72, 9)
         Me.lblY.Size = New System.Drawing.Size(56, 13)
+        Me.lblZ.AutoSize = True
         Me.lblZ.Location = New System.Drawing.Point(132, 9)
         Me.lblZ.Size = New System.Drawing.Size(56, 13)
         Me.Label2.AutoSize = True

@@ -12,9 +12,11 @@ Partial Class WarperCustomSize
         Me.Label2 = New System.Windows.Forms.Label()
         Me.btnOk = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
+        Me.Label1.AutoSize = True
         Me.Label1.Location = New System.Drawing.Point(10, 12)
         Me.Label1.Size = New System.Drawing.Size(60, 13)
         Me.Label1.Text = "X, Y"
+        Me.Label2.AutoSize = True
         Me.Label2.Location = New System.Drawing.Point(10, 38)
         Me.Label2.Size = New System.Drawing.Size(60, 13)
         Me.Label2.Text = "Width, Height"
