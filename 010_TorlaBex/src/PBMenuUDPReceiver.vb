@@ -39,9 +39,10 @@ Public Class PBMenuUDPReceiver
                 ' Binds port 49998 on every local address. If the bind fails the error is
                 ' swallowed and m_isConnected stays False, so StartRemoting can be called again.
                 m_receivingUdpClient = New UdpClient(49998)
+                ' Set before the thread starts: the thread leaves at once while it is False.
+                m_isConnected = True
                 m_ThreadReceive = New Thread(AddressOf receiveMessages)
                 m_ThreadReceive.Start()
-                m_isConnected = True
             Catch ex As Exception
             End Try
         End If
