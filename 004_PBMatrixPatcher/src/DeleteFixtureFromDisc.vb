@@ -1,8 +1,8 @@
 Module DeleteFixtureFromDisc
     Public Sub DeleteFixture(ByVal FixtureName As String)
-        ' The path follows the current directory, not the startup folder. Missing files are
+        ' The library lies under the startup folder, where SaveFixture writes it. Missing files are
         ' ignored.
-        Dim MfxPath As String = My.Computer.FileSystem.CurrentDirectory & "\data\matrixtypes\" & FixtureName & ".mfx"
+        Dim MfxPath As String = Application.StartupPath & "\data\matrixtypes\" & FixtureName & ".mfx"
 
         If My.Computer.FileSystem.FileExists(MfxPath) Then
             My.Computer.FileSystem.DeleteFile(MfxPath)

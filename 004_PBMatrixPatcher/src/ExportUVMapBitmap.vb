@@ -53,7 +53,7 @@ Module ExportUVMapBitmap
 
             Dim ExportFixture As Boolean = False
 
-            For Each fix In Main.DMXPatchList
+            For Each fix As KeyValuePair(Of Integer, DMXFixture) In Main.DMXPatchList
                 ExportFixture = False
                 ' A fixture is rendered only if its kind (video or DMX) was requested. Skipped
                 ' fixtures do not advance the progress counter.

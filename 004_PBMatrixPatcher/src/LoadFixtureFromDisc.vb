@@ -115,8 +115,8 @@ Module LoadFixtureFromDisc
             newFixture.ChromASIC = ReadStr(PixelCount * 6 + 16)
             newFixture.StaticDMXValues = ""
 
-            For iter = 0 To CInt(ReadStr(11)) - 1 'Read Static DMX Values
-                newFixture.StaticDMXValues += ReadStr(PixelCount * 6 + 16 + iter) & vbLf
+            For iter = 0 To CInt(ReadStr(PixelCount * 6 + 17)) - 1 'Read Static DMX Values
+                newFixture.StaticDMXValues += ReadStr(PixelCount * 6 + 18 + iter) & vbLf
             Next
 
         Catch ex As Exception 'Catch Errors in Metadata and set default values
@@ -132,7 +132,8 @@ Module LoadFixtureFromDisc
 
         If newFixture.Manufacturer = "" Then newFixture.Manufacturer = "Other"
 
-        Dim path As String = Application.StartupPath & "\data\matrixtypes\"
+        ' Built with the platform's separator, so the folder comparison below holds on every system.
+        Dim path As String = IO.Path.Combine(Application.StartupPath, "data", "matrixtypes") & IO.Path.DirectorySeparatorChar
 
         ' A name that resolves outside the library folder, for example through separators or "..",
         ' is rejected. This happens before the fixture list or any file is touched.

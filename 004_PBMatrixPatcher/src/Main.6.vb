@@ -251,7 +251,7 @@ Partial Public Class Main
     End Sub
     'Rotate by 90 degrees
     Private Sub btnRotate90CW_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRotate90CW.Click
-        For Each fix In DMXPatchList
+        For Each fix As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
             If fix.Value.Selected = True Then
                 fix.Value.Rotation += 90
                 ' With several fixtures selected, txtAngle ends up showing the last selected
@@ -263,7 +263,7 @@ Partial Public Class Main
         Refresh()
     End Sub
     Private Sub btnRotate90CCW_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRotate90CCW.Click
-        For Each fix In DMXPatchList
+        For Each fix As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
             If fix.Value.Selected = True Then
                 fix.Value.Rotation -= 90
                 txtAngle.Text = fix.Value.Rotation
@@ -327,7 +327,7 @@ Partial Public Class Main
         ' The selection count is checked before the loop, but which fixtures get changed is
         ' decided by each fixture's Selected flag.
         If selectionCollection.Count = 0 Then Exit Sub
-        For Each fix In DMXPatchList
+        For Each fix As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
             If fix.Value.Selected Then
                 If cmbViewText = "Patch" Then
                     If IsNumeric(txtLocX.Text) And IsNumeric(txtLocY.Text) Then fix.Value.Position = New PointF(CSng(txtLocX.Text), CSng(txtLocY.Text))

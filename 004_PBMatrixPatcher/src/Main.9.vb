@@ -99,7 +99,7 @@ Partial Public Class Main
     ''' Sets the cursor for the current input mode. Modes without a case, such as scaleGroup, keep
     ''' whatever cursor is showing.
     ''' </summary>
-    Private Sub PanelPatch_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PanelPatch_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter, Panel1.MouseEnter
 
         Select Case InputMode
             Case Inputmodes.addItem
@@ -122,7 +122,7 @@ Partial Public Class Main
         End Select
     End Sub
 
-    Private Sub PanelPatch_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PanelPatch_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave, Panel1.MouseLeave
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -131,7 +131,7 @@ Partial Public Class Main
     ''' grid readout, then edits the selection by input mode. With no hit it stretches the rubber
     ''' band. The view is panned in drag mode whether or not a fixture was hit.
     ''' </summary>
-    Private Sub PanelPatch_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PanelPatch_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, Panel1.MouseMove
         Dim x, y As Integer
         x = e.X
         y = e.Y

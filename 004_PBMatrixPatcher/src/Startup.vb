@@ -4,6 +4,8 @@ Module Startup
         None
         Create
         Edit
+        Info
+        Copy
     End Enum
 
     ''' <summary>

@@ -649,6 +649,7 @@ Public Class WindowFixtureEditor
 
                     For Each f As String In List
                         If Main.DMXFixturelist.Contains(f) Then Main.DMXFixturelist.Remove(f)
+                        DeleteFixtureFromDisc.DeleteFixture(f)
                     Next
                     Main.FixtureListChanged()
                     FixtureListChanged()
