@@ -116,7 +116,8 @@ Module LoadFixtureFromDisc
             newFixture.StaticDMXValues = ""
 
             For iter = 0 To CInt(ReadStr(PixelCount * 6 + 17)) - 1 'Read Static DMX Values
-                newFixture.StaticDMXValues += ReadStr(PixelCount * 6 + 18 + iter) & vbLf
+                If iter > 0 Then newFixture.StaticDMXValues += vbLf
+                newFixture.StaticDMXValues += ReadStr(PixelCount * 6 + 18 + iter)
             Next
 
         Catch ex As Exception 'Catch Errors in Metadata and set default values

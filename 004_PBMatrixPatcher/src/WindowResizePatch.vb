@@ -10,6 +10,7 @@ Public Class WindowResizePatch
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Main.ResizePatch(CInt(numWidth.Value), CInt(numHeight.Value))
+        Main.lblPatchWidth.Text = Main.PatchWidth & "x" & Main.PatchHeight
         Main.Invalidate()
         Main.Panel1.Refresh()
         Me.Close()
