@@ -3,7 +3,8 @@ Imports System.Threading
 Imports TB = TorlaBex.TorlaBex
 
 ' The parts of the warper that run without WPF: the .wrp number reading, the morph index packing,
-' the binary canvas command fields, the FFD blend weights and the .x writer as the merger reads it.
+' the binary canvas command fields, the FFD blend weights, the mask fill and the .x writer as the
+' merger reads it.
 ' The culture is changed by one test, so the tests of this assembly do not run in parallel.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -86,6 +87,27 @@ Public Class FfdTests
             sum += TorlaBex.UpdateGrid.BezierBlend(k, 0.3, 10)
         Next
         Assert.Equal(1.0, sum, 12)
+    End Sub
+
+End Class
+
+Public Class MaskFillTests
+
+    <Fact>
+    Public Sub FloodFill_BlackensTheRegionAroundThePoint_UpToBlackPixels()
+        Using bmp As New System.Drawing.Bitmap(7, 7)
+            For y As Integer = 0 To 6
+                For x As Integer = 0 To 6
+                    Dim ring As Boolean = (x = 1 Or x = 5 Or y = 1 Or y = 5) And x >= 1 And x <= 5 And y >= 1 And y <= 5
+                    bmp.SetPixel(x, y, If(ring, System.Drawing.Color.Black, System.Drawing.Color.White))
+                Next
+            Next
+            TorlaBex.Flood.UnsafeFloodFill(bmp, 3, 3, System.Drawing.Color.Black)
+            Assert.Equal(System.Drawing.Color.Black.ToArgb(), bmp.GetPixel(2, 4).ToArgb())
+            Assert.Equal(System.Drawing.Color.Black.ToArgb(), bmp.GetPixel(4, 2).ToArgb())
+            Assert.Equal(System.Drawing.Color.White.ToArgb(), bmp.GetPixel(0, 0).ToArgb())
+            Assert.Equal(System.Drawing.Color.White.ToArgb(), bmp.GetPixel(6, 3).ToArgb())
+        End Using
     End Sub
 
 End Class
