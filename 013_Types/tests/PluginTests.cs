@@ -162,6 +162,11 @@ public class PluginTests
         plugin.InjectKeyCodeMessage(IKeyCodes.keyCodePaste);
         plugin.InjectKeyCodeMessage(IKeyCodes.keyCodePaste);
         Assert.Equal("ClipClip", box.Text.TrimEnd('\n')); // Mono pastes the copied paragraph mark too
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeUndo);
+        string undone = box.Text;
+        Assert.NotEqual("ClipClip", undone.TrimEnd('\n'));
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeRedo);
+        Assert.Equal("ClipClip", box.Text.TrimEnd('\n'));
     }
 
     [Fact]

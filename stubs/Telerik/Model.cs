@@ -131,6 +131,11 @@ namespace Telerik.WinControls.RichTextBox.Model
         private int pendingAt = -1;
         private int runStart;
         private int length;
+        // Mono's RichTextBox undoes little and redoes nothing: the document keeps its own history.
+        private readonly System.Collections.Generic.Stack<string> undo = new System.Collections.Generic.Stack<string>();
+        private readonly System.Collections.Generic.Stack<string> redo = new System.Collections.Generic.Stack<string>();
+        private string lastRtf;
+        private bool restoring;
 
         public RadDocument()
         {
@@ -142,6 +147,22 @@ namespace Telerik.WinControls.RichTextBox.Model
             Box.SelectionChanged += Box_SelectionChanged;
             Box.KeyPress += Box_KeyPress;
             Selection = new DocumentSelection(this);
+            lastRtf = Box.Rtf;
+        }
+
+        internal void Undo() { Restore(undo, redo); }
+
+        internal void Redo() { Restore(redo, undo); }
+
+        private void Restore(System.Collections.Generic.Stack<string> from, System.Collections.Generic.Stack<string> to)
+        {
+            if (from.Count == 0)
+                return;
+            to.Push(Box.Rtf);
+            restoring = true;
+            Box.Rtf = from.Pop();
+            lastRtf = Box.Rtf;
+            restoring = false;
         }
 
         public DocumentSelection Selection { get; private set; }
@@ -243,6 +264,13 @@ namespace Telerik.WinControls.RichTextBox.Model
 
         private void Box_TextChanged(object sender, System.EventArgs e)
         {
+            string rtf = Box.Rtf;
+            if (!restoring && rtf != lastRtf)
+            {
+                undo.Push(lastRtf);
+                redo.Clear();
+            }
+            lastRtf = rtf;
             Typed();
         }
 

@@ -92,9 +92,9 @@ namespace Telerik.WinControls.RichTextBox
 
         public void Paste() { document.Box.Paste(); }
 
-        public void Undo() { document.Box.Undo(); }
+        public void Undo() { document.Undo(); }
 
-        public void Redo() { document.Box.Redo(); }
+        public void Redo() { document.Redo(); }
 
         public void ToggleBold() { ToggleFontStyle(FontStyle.Bold); }
 
