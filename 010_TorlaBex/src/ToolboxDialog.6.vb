@@ -5,7 +5,7 @@ Partial Class ToolboxDialog
     ''' The dropdown item's text is either "All" or the client id to leave; it is read late-bound
     ''' from sender.
     ''' </summary>
-    Public Sub LeaveSessionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles LeaveSessionToolStripMenuItem.Click
+    Public Sub LeaveSessionToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
         If sender.text = "All" Then
             For Each member As String In TorlaBex.SessionCollection
                 TorlaBex.connectedIPID = ""
@@ -527,8 +527,18 @@ Partial Class ToolboxDialog
         SolvoTo.SolvoToDeviceID = numDevice.Value
     End Sub
 
-    Private Sub cbxNatNet_Click(sender As System.Object, e As System.EventArgs)
-
+    ''' <summary>
+    ''' Frames from a NatNet server move the corners of the FFD grid while this is checked.
+    ''' </summary>
+    Private Sub cbxNatNet_Click(sender As System.Object, e As System.EventArgs) Handles cbxNatNet.Click
+        If cbxNatNet.Checked Then
+            NatNet.NatNetReceiver = New UDPConnection(TorlaBex)
+            AddHandler NatNet.NatNetReceiver.NewMessage, AddressOf NatNet.NatNetNewMessage
+            NatNet.NatNetReceiver.StartConnectionMulticast(My.Settings.NatNetPort, My.Settings.NatNetMulticastIp)
+        ElseIf NatNet.NatNetReceiver IsNot Nothing Then
+            NatNet.NatNetReceiver.StopConnection()
+        End If
+        TorlaBex.NatNetTrackingActive = cbxNatNet.Checked
     End Sub
 
 End Class
