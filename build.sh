@@ -9,7 +9,8 @@ runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
 passed=0; failed=0
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do
-  out=$(cd "$(dirname "$dll")" && xvfb-run -a mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
+  # A test folder holding libSerialLines.so (stubs/SerialLines) runs with it preloaded, for its pseudo-terminals.
+  out=$(cd "$(dirname "$dll")" && LD_PRELOAD=$(ls "$PWD/libSerialLines.so" 2>/dev/null) xvfb-run -a mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
   echo "$out"
   summary=$(echo "$out" | grep -E "^ +$(basename "$dll" .dll) +Total:")
   if [ -z "$summary" ]; then failed=$((failed + 1)); continue; fi

@@ -74,7 +74,7 @@ Public Class COMConnection
 
     ' Any exception while reading InvokeRequired drops the message without raising anything.
     Try
-      If m_sync.InvokeRequired Then
+      If m_sync IsNot Nothing AndAlso m_sync.InvokeRequired Then
       Else
       End If
     Catch ex As Exception
@@ -251,6 +251,22 @@ Public Class COMConnection
 
 
       serialPort.Open()
+      ' Mono never raises DataReceived, so there a background thread hands on what arrives.
+      If Type.GetType("Mono.Runtime") IsNot Nothing Then
+        Dim port As System.IO.Ports.SerialPort = serialPort
+        Dim reader As New Thread(Sub()
+                                   Try
+                                     While port.IsOpen
+                                       If port.BytesToRead > 0 Then DataReceived(port, Nothing)
+                                       Thread.Sleep(10)
+                                     End While
+                                   Catch ex As Exception
+                                     ' The port was closed between the two checks.
+                                   End Try
+                                 End Sub)
+        reader.IsBackground = True
+        reader.Start()
+      End If
 
       ' The settings are stored only after Open succeeds. A failed start leaves the previous
       ' values for RestartConnection.

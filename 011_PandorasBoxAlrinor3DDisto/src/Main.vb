@@ -198,6 +198,7 @@ Public Class Main
         numDevice.Value = m_DistoDevice.GetInputSourceValue(12)
 
         m_updatethread = New System.Threading.Thread(AddressOf Me.getInputvalues)
+        m_updatethread.IsBackground = True
         m_updatethread.Start()
 
     End Sub
@@ -239,6 +240,8 @@ Public Class Main
     End Sub
 
     Private Sub Main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+
+        Apply()
 
         AutoUnInitialize()
 
@@ -804,10 +807,14 @@ Public Class Main
                                             txtRz.Text = reader.Value
 
                                         Case "lblFov"
-                                            ' The string is converted implicitly to Double. A
-                                            ' saved "value" makes it throw, and nothing in LoadXML
-                                            ' catches it.
-                                            SetFOV(reader.Value)
+                                            ' A file saved before the FOV was calculated holds
+                                            ' "value", which is shown as it is.
+                                            If IsNumeric(reader.Value) Then
+                                                SetFOV(reader.Value)
+                                            Else
+                                                lblFov.Text = reader.Value
+                                                lblLens.Text = "value"
+                                            End If
                                         Case "lblRoll"
                                             lblRoll.Text = reader.Value
 
