@@ -14,24 +14,21 @@ Public Class DeviceAlrinor3DDistoHelpDialog
 
         Me.txtGuide.Multiline = True
         Me.txtGuide.ReadOnly = True
+        Me.txtGuide.TabStop = False
         Me.txtGuide.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.txtGuide.Location = New System.Drawing.Point(12, 12)
         Me.txtGuide.Size = New System.Drawing.Size(456, 336)
-        Me.txtGuide.Text = String.Join(vbCrLf, New String() { _
+        Me.txtGuide.Text = String.Join(vbCrLf & vbCrLf, New String() { _
             "1. Connect the instrument: pick or type its serial port under Port and press Connect.", _
-            "2. Level it: Compensator On (or On Fine); Off switches the compensator off.", _
+            "2. Level it: Compensator On (or On Fine); Off switches the compensator off. GSI On / GSI Off switch the instrument's GSI output.", _
             "3. Laser On, then move the laser point with Up, Down, Left and Right. Fine and Coarse set the step.", _
             "4. Measure reads the point the laser hits: X, Y and Z in metres (1 m = 1 Unit), Pan and Tilt in degrees.", _
-            "5. Calibration: measure the origin and press Set under Origin; measure a point on the positive X axis and", _
-            "   press Set under Positive X Axis. Use Calibration gives every later point in that system.", _
-            "6. Projector: measure the lens center, the image center and the left and right edges of the image and press", _
-            "   Set in each group. Goto points the laser at a stored point (cover the lens before the View Point Goto).", _
+            "5. Calibration: measure the origin and press Set under Origin; measure a point on the positive X axis and press Set under Positive X Axis. Use Calibration gives every later point in that system.", _
+            "6. Projector: measure the lens center, the image center and the left and right edges of the image and press Set in each group. Goto points the laser at a stored point (cover the lens before the View Point Goto).", _
             "7. Calculate FOV and Calculate Roll work out the projector's field of view and roll.", _
             "8. Enter the media server's IP, Site and Device and press Update PB to send viewpoint, target, FOV and roll.", _
-            "9. Records: Add Line keeps the measured point, To ClipBoard copies it, x clears all records. Click a line and", _
-            "   press Goto to point the laser at it.", _
-            "10. File > Save Data and Load Data keep all points and settings in an XML file.", _
-            "GSI On / GSI Off switch the instrument's GSI output."})
+            "9. Records: Add Line keeps the measured point, To ClipBoard copies it, x clears all records. Click a line and press Goto to point the laser at it.", _
+            "10. File > Save Data and Load Data keep all points and settings in an XML file."})
 
         Me.btnOK.Text = "OK"
         Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -45,7 +42,7 @@ Public Class DeviceAlrinor3DDistoHelpDialog
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Quick Start Guide"
         Me.ResumeLayout(False)
         Me.PerformLayout()
