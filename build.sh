@@ -7,6 +7,9 @@ dotnet build All.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
+# Tests run in a fresh home folder: Mono keeps its file dialogs' last folder (~/.mono) and the programs their
+# settings there, which other runs on this machine change.
+home=$(mktemp -d); export HOME=$home; trap 'rm -rf "$home"' EXIT
 passed=0; failed=0
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do
   # A test folder holding libSerialLines.so (stubs/SerialLines) runs with it preloaded, for its pseudo-terminals.
