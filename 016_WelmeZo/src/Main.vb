@@ -105,6 +105,12 @@ Public Class Main
     Public AviOutFrameIndex As Integer = 1
     Public AbortExport As Boolean = False
     Public exporting As Boolean
+    'Subfolder export as the AVI export dialog reads it: this program exports one folder, so it stays off
+    Friend cbxIncludeSubFolders As New CheckBox
+    Public SubFolderFilesInRoot As Boolean
+    Public SubFolderStartFileName As String
+    Public SubFolderList() As String
+    Public SubFolderListIndex As Integer
     Private ABuffer As New Mitov.VideoLab.VideoBuffer
 
 
@@ -937,6 +943,7 @@ Public Class Main
 
             'Determine the save format and save the file into the target folder. 
             filename = SV_target & "\" & System.IO.Path.GetFileNameWithoutExtension(filename)
+            filename = filename.Replace("\"c, Path.DirectorySeparatorChar)
 
             Select Case SV_cmbFormatText
 
@@ -1484,7 +1491,7 @@ Public Class Main
             Dim addfile As Boolean = False
 
             'Search format loop
-            For Each file As FileInfo In fin.GetFiles()
+            For Each file As FileInfo In fin.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase) 'in name order, as Windows lists them
                 Select Case file.Extension.ToLower
                     Case ".bmp", ".png", ".jpeg", ".jpg", ".jp2", ".j2k", ".tiff", ".tif", ".tga", ".gif", ".dds", ".snp"
 
@@ -1677,6 +1684,7 @@ Public Class Main
 
         m_fileIndex = 0 'Reset index for each new batch run
         If btnBatch.Text = "Batch" Then
+            FillBatches(txtInputFolder.Text) 'the folder shown, also when it was restored at start
             isBatching = True
 
             PanelInput.Invalidate()
@@ -2326,7 +2334,7 @@ Public Class Main
                 ExportAviDialog.lblFrameCount.Text = m_fileCount
                 ExportAviDialog.TopMost = True
                 ExportAviDialog.Location = New Point(Location.X + Me.Width / 2 - ExportAviDialog.Width / 2, Location.Y + Me.Size.Height / 2 - ExportAviDialog.Height / 2)
-                ExportAviDialog.Show() 'Finish export within the dialog => StartLogging()
+                ExportAviDialog.Show() 'Finish export within the dialog => StartAVILogging()
 
             End If
 
@@ -2342,7 +2350,7 @@ Public Class Main
     End Sub
 
 
-    Public Sub StartLogging(ByVal outputfilename As String, ByVal framerate As Integer, ByVal AVIFormat As String)
+    Public Sub StartAVILogging(ByVal outputfilename As String, ByVal framerate As Integer, ByVal AVIFormat As String)
 
         btnToAVI.Text = "Stop Export"
 
@@ -2564,7 +2572,7 @@ Public Class Main
 
         Dim bmpdata As System.Drawing.Imaging.BitmapData = bitImage.LockBits(New Rectangle(0, 0, bitImage.Width, bitImage.Height), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
 
-        Dim ilin As Integer = bitImage.Width * 3 * bitImage.Height
+        Dim ilin As Integer = bmpdata.Stride * bitImage.Height
         Dim bufin As Byte() = New Byte(ilin - 1) {}
 
         Marshal.Copy(bmpdata.Scan0, bufin, 0, ilin)
@@ -2623,7 +2631,7 @@ Public Class Main
         Dim bmpdata As System.Drawing.Imaging.BitmapData = bitImage.LockBits(New Rectangle(0, 0, bitImage.Width, bitImage.Height), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
 
 
-        Dim ilin As Integer = bitImage.Width * 3 * bitImage.Height
+        Dim ilin As Integer = bmpdata.Stride * bitImage.Height
         Dim bufin As Byte() = New Byte(ilin - 1) {}
 
         Marshal.Copy(bmpdata.Scan0, bufin, 0, ilin)

@@ -11,6 +11,7 @@ namespace BitmapProcessing
     public class FastBitmap
     {
         private readonly Bitmap _bitmap;
+        private Bitmap _locked;
         private BitmapData _data;
 
         public FastBitmap(Bitmap bitmap)
@@ -21,13 +22,17 @@ namespace BitmapProcessing
         public void LockImage()
         {
             // Locked as 32-bit ARGB whatever the bitmap's own format; GDI+ converts on lock and unlock.
-            _data = _bitmap.LockBits(new Rectangle(0, 0, _bitmap.Width, _bitmap.Height), ImageLockMode.ReadWrite,
+            // Mono's GDI+ converts no indexed format (GIF, palette PNG) on lock: such a bitmap is read
+            // through a 32-bit copy, so what is written into it is not kept.
+            _locked = (_bitmap.PixelFormat & PixelFormat.Indexed) != 0 ? new Bitmap(_bitmap) : _bitmap;
+            _data = _locked.LockBits(new Rectangle(0, 0, _bitmap.Width, _bitmap.Height), ImageLockMode.ReadWrite,
                 PixelFormat.Format32bppArgb);
         }
 
         public void UnlockImage()
         {
-            _bitmap.UnlockBits(_data);
+            _locked.UnlockBits(_data);
+            if (_locked != _bitmap) _locked.Dispose();
             _data = null;
         }
 
