@@ -116,6 +116,11 @@ Public Class Main
 
 #Region "Form-VB functions"
 
+    'Magick.NET's native library (PSD through Graphics Mill) loads before anything else (see MagickNative)
+    Shared Sub New()
+        MagickNative.Load()
+    End Sub
+
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Apply skin
 
