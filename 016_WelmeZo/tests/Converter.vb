@@ -104,10 +104,16 @@ Friend Module Converter
     Private Sub AnswerDialogs(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse Not f.Modal Then Continue For
-            ' A file dialog fills its list in the background: it is answered once it has stood a while.
-            seen(f) = If(seen.ContainsKey(f), seen(f), 0) + 1
-            If seen(f) < 5 Then Continue For
             Dim controls = All(f)
+            ' Mono's file dialog draws thumbnails of the folder's images in a thread that holds a lock while
+            ' it calls into the window, and Open or Save waits for that lock: the thread is stopped first
+            ' (once the list is filled) and the dialog answered a few ticks later.
+            Dim view As Control = controls.FirstOrDefault(Function(c) c.GetType().Name = "MWFFileView")
+            Dim thumbs As Object = view?.GetType().GetField("thumbCreator", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view)
+            If view IsNot Nothing AndAlso thumbs Is Nothing AndAlso Not seen.ContainsKey(f) Then Continue For
+            thumbs?.GetType().GetField("stopped", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(thumbs, True)
+            seen(f) = If(seen.ContainsKey(f), seen(f), 0) + 1
+            If seen(f) < 3 Then Continue For
             Dim fileBox = controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
             Dim buttons = controls.OfType(Of Button).ToList()
             Dim ok As Button
