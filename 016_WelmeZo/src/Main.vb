@@ -962,8 +962,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10) 'outside the lock, so that the thread saving can take it to clear discbusy
                     Loop
 
                     t_outputImg.Save(filename & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
@@ -982,8 +982,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsPB_BMP32_RGBA(t_outputImg, filename & ".bmp")
@@ -1002,8 +1002,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
@@ -1023,8 +1023,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
@@ -1041,8 +1041,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGB(t_outputImg, filename & ".dds")
@@ -1059,8 +1059,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
 
                     Loop
 
@@ -1079,8 +1079,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGB_SNP(t_outputImg, filename & ".snp")
@@ -1097,8 +1097,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGBA_SNP(t_outputImg, filename & ".snp")
@@ -1117,8 +1117,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsJpeg(t_outputImg, filename & ".jpg", 100)
