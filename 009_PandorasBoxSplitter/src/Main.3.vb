@@ -381,6 +381,11 @@ Partial Public Class Main
 
 #Region "Set Source Image"
     Private Sub LoadImgSeq(ByVal FilePath As String)
+        ' A still is kept as a one-frame sequence whose path names the file itself (LoadImgStill).
+        If IO.File.Exists(FilePath) Then
+            LoadImgStill(FilePath)
+            Exit Sub
+        End If
         OutputMode = OutputModes.FromImageSequence
         ImageFilePath = FilePath
 
@@ -479,6 +484,8 @@ Partial Public Class Main
                             LoadSNPFile(SourceImg, imgInfo.FullName)
                         End If
                     Case ".bmp"
+                        i += 1
+                        If i = 1 Then
                         If CheckBMPFileFor32bit(imgInfo.FullName) Then
                             LoadPBbmapFile(SourceImg, imgInfo.FullName)
                         Else
@@ -488,6 +495,7 @@ Partial Public Class Main
                             ' locking the file.
                             SourceImg = New System.Drawing.Bitmap(Image.FromStream(fs))
                             fs.Close()
+                        End If
                         End If
                     Case Else
                         If FileExt.ToLower() = ".gif" Or
