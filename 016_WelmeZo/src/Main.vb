@@ -105,10 +105,21 @@ Public Class Main
     Public AviOutFrameIndex As Integer = 1
     Public AbortExport As Boolean = False
     Public exporting As Boolean
+    'Subfolder export as the AVI export dialog reads it: this program exports one folder, so it stays off
+    Friend cbxIncludeSubFolders As New CheckBox
+    Public SubFolderFilesInRoot As Boolean
+    Public SubFolderStartFileName As String
+    Public SubFolderList() As String
+    Public SubFolderListIndex As Integer
     Private ABuffer As New Mitov.VideoLab.VideoBuffer
 
 
 #Region "Form-VB functions"
+
+    'Magick.NET's native library (PSD through Graphics Mill) loads before anything else (see MagickNative)
+    Shared Sub New()
+        MagickNative.Load()
+    End Sub
 
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Apply skin
@@ -937,6 +948,7 @@ Public Class Main
 
             'Determine the save format and save the file into the target folder. 
             filename = SV_target & "\" & System.IO.Path.GetFileNameWithoutExtension(filename)
+            filename = filename.Replace("\"c, Path.DirectorySeparatorChar)
 
             Select Case SV_cmbFormatText
 
@@ -950,8 +962,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10) 'outside the lock, so that the thread saving can take it to clear discbusy
                     Loop
 
                     t_outputImg.Save(filename & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
@@ -970,8 +982,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsPB_BMP32_RGBA(t_outputImg, filename & ".bmp")
@@ -990,8 +1002,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
@@ -1011,8 +1023,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
@@ -1029,8 +1041,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGB(t_outputImg, filename & ".dds")
@@ -1047,8 +1059,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
 
                     Loop
 
@@ -1067,8 +1079,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGB_SNP(t_outputImg, filename & ".snp")
@@ -1085,8 +1097,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsDDS_RGBA_SNP(t_outputImg, filename & ".snp")
@@ -1105,8 +1117,8 @@ Public Class Main
                                 discbusy = True
                                 Exit Do
                             End If
-                            Sleep(10)
                         End SyncLock
+                        Sleep(10)
                     Loop
 
                     SaveAsJpeg(t_outputImg, filename & ".jpg", 100)
@@ -1484,7 +1496,7 @@ Public Class Main
             Dim addfile As Boolean = False
 
             'Search format loop
-            For Each file As FileInfo In fin.GetFiles()
+            For Each file As FileInfo In fin.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase) 'in name order, as Windows lists them
                 Select Case file.Extension.ToLower
                     Case ".bmp", ".png", ".jpeg", ".jpg", ".jp2", ".j2k", ".tiff", ".tif", ".tga", ".gif", ".dds", ".snp"
 
@@ -1677,6 +1689,7 @@ Public Class Main
 
         m_fileIndex = 0 'Reset index for each new batch run
         If btnBatch.Text = "Batch" Then
+            FillBatches(txtInputFolder.Text) 'the folder shown, also when it was restored at start
             isBatching = True
 
             PanelInput.Invalidate()
@@ -2326,7 +2339,7 @@ Public Class Main
                 ExportAviDialog.lblFrameCount.Text = m_fileCount
                 ExportAviDialog.TopMost = True
                 ExportAviDialog.Location = New Point(Location.X + Me.Width / 2 - ExportAviDialog.Width / 2, Location.Y + Me.Size.Height / 2 - ExportAviDialog.Height / 2)
-                ExportAviDialog.Show() 'Finish export within the dialog => StartLogging()
+                ExportAviDialog.Show() 'Finish export within the dialog => StartAVILogging()
 
             End If
 
@@ -2342,7 +2355,7 @@ Public Class Main
     End Sub
 
 
-    Public Sub StartLogging(ByVal outputfilename As String, ByVal framerate As Integer, ByVal AVIFormat As String)
+    Public Sub StartAVILogging(ByVal outputfilename As String, ByVal framerate As Integer, ByVal AVIFormat As String)
 
         btnToAVI.Text = "Stop Export"
 
@@ -2564,7 +2577,7 @@ Public Class Main
 
         Dim bmpdata As System.Drawing.Imaging.BitmapData = bitImage.LockBits(New Rectangle(0, 0, bitImage.Width, bitImage.Height), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
 
-        Dim ilin As Integer = bitImage.Width * 3 * bitImage.Height
+        Dim ilin As Integer = bmpdata.Stride * bitImage.Height
         Dim bufin As Byte() = New Byte(ilin - 1) {}
 
         Marshal.Copy(bmpdata.Scan0, bufin, 0, ilin)
@@ -2623,7 +2636,7 @@ Public Class Main
         Dim bmpdata As System.Drawing.Imaging.BitmapData = bitImage.LockBits(New Rectangle(0, 0, bitImage.Width, bitImage.Height), Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
 
 
-        Dim ilin As Integer = bitImage.Width * 3 * bitImage.Height
+        Dim ilin As Integer = bmpdata.Stride * bitImage.Height
         Dim bufin As Byte() = New Byte(ilin - 1) {}
 
         Marshal.Copy(bmpdata.Scan0, bufin, 0, ilin)
