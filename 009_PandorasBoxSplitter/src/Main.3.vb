@@ -395,9 +395,8 @@ Partial Public Class Main
         Invalidate()
 
         Dim imgSeqDirInfo As New System.IO.DirectoryInfo(FilePath)
-        ' GetFiles returns files in no guaranteed order, so the image that sets the size is
-        ' whichever comes first in this array.
-        ImgSeqFileInfos = imgSeqDirInfo.GetFiles()
+        ' Files in name order, as Windows lists them; the first one sets the size.
+        ImgSeqFileInfos = imgSeqDirInfo.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase).ToArray()
 
         'load first file in order to obtain image size
         LoadImgInfos()

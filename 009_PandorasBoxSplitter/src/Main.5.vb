@@ -467,7 +467,7 @@ Partial Public Class Main
             Dim dirinfo As New IO.DirectoryInfo(fpath)
             Dim counter As Integer = 0
 
-            For Each fi As IO.FileInfo In dirinfo.GetFiles()
+            For Each fi As IO.FileInfo In dirinfo.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase) 'in name order, as Windows lists them
 
                 ' The counter advances for every file GetFiles returns, non-image files included,
                 ' so StartImageIndex and EndImageIndex are positions in that listing rather than

@@ -385,6 +385,20 @@ Public Class SplitterJobs
     End Sub
 
     <Fact>
+    Public Sub ExportImageSequence_TakesTheChosenRangeInNameOrder()
+        For f As Integer = 3 To 9
+            File.Copy(Path.Combine(seq, "frame_0.png"), Path.Combine(seq, "frame_" & f & ".png"))
+        Next
+        Run("LoadImgSeq", seq)
+        AddScreen("A", 0, 0, 64, 48)
+        app.StartImageIndex = 4
+        app.EndImageIndex = 6
+        Export("PNG 24bit")
+        Assert.Equal({"Output_frame_4.png", "Output_frame_5.png", "Output_frame_6.png"},
+                     Directory.GetFiles(Path.Combine(out, "A")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+    End Sub
+
+    <Fact>
     Public Sub CancelExport_StopsTheBatchesAndGivesTheWindowBack()
         For f As Integer = 3 To 60
             File.Copy(Path.Combine(seq, "frame_0.png"), Path.Combine(seq, "frame_" & f & ".png"))

@@ -273,6 +273,7 @@ Public Class ConverterTests
         Wait("AVI export finished!")
 
         Assert.Equal(probed, Probe(file))
+        Assert.True(FirstFrameBrightness(file) < 86) ' the first picture (least green) comes first
     End Sub
 
     ' AVI export with sub folders: one file for each, named after it.
