@@ -10,8 +10,9 @@ namespace ArtNetMonitor.Tests
     public class ArtNetReceiverTests
     {
         /// <summary>
-        /// Sends the packets, then an end mark (subnet 15, universe 15), to a receiver on the loopback
-        /// address, again until the mark arrives, and returns the messages raised before it.
+        /// Sends end marks (subnet 15, universe 15) to a receiver on the loopback address until one
+        /// arrives (the receiver is bound), then the packets and a mark, again until the mark
+        /// arrives, and returns the messages raised before it.
         /// </summary>
         private static List<ArtNetMessage> Receive(params byte[][] packets)
         {
@@ -28,14 +29,19 @@ namespace ArtNetMonitor.Tests
             receiver.Start(IPAddress.Loopback);
             try
             {
-                for (var i = 0; i < 50 && !endMark.IsSet; i++)
+                foreach (var sendPackets in new[] { false, true })
                 {
-                    foreach (var packet in packets)
-                        Send(packet);
-                    Send(Dmx(0xFF, new byte[1]));
-                    endMark.Wait(100);
+                    endMark.Reset();
+                    for (var i = 0; i < 50 && !endMark.IsSet; i++)
+                    {
+                        if (sendPackets)
+                            foreach (var packet in packets)
+                                Send(packet);
+                        Send(Dmx(0xFF, new byte[1]));
+                        endMark.Wait(100);
+                    }
+                    Assert.True(endMark.IsSet, "The receiver took no packet.");
                 }
-                Assert.True(endMark.IsSet, "The receiver took no packet.");
             }
             finally
             {
