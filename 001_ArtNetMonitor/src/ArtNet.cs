@@ -88,6 +88,11 @@ namespace ArtNetMonitor
             lock(_lock)
             {
                 Stop();
+                // An adapter without an IPv4 address (null) has nothing to listen on.
+                if (localIp == null)
+                {
+                    return;
+                }
                 _cts = new CancellationTokenSource();
                 // 6454 is the Art-Net UDP port.
                 _thread = new Thread(() => RunConnection(new IPEndPoint(localIp, 6454), _cts.Token));

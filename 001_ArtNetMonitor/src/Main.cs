@@ -187,8 +187,10 @@ namespace ArtNetMonitor
 
         private void ToggleOverviewButton_Click(object sender, EventArgs e)
         {
-            // Any width other than WideSize switches to wide.
-            Width = Width == WideSize ? NarrowSize : WideSize;
+            // Both widths are designed for the font's 6-pixel average width (AutoScaleDimensions) and
+            // follow the form's font scaling. Any width other than the wide one switches to wide.
+            var scale = CurrentAutoScaleDimensions.Width / 6F;
+            Width = Width == (int)(WideSize * scale) ? (int)(NarrowSize * scale) : (int)(WideSize * scale);
         }
         
         private void ClearButton_Click(object sender, EventArgs e)

@@ -116,11 +116,19 @@ namespace ArtNetMonitor.Tests
                 Assert.Equal(2, Get<ComboBox>(form, "SubnetSelection").SelectedIndex);
                 Assert.Equal(3, Get<ComboBox>(form, "UniverseSelection").SelectedIndex);
 
+                // The widths follow the form's font scaling (Mono's fonts scale it up): the wide window
+                // shows the whole overview, the narrow one the channel grid with the toggle button,
+                // which opens the overview again.
                 var toggle = Get<Button>(form, "ToggleOverviewButton");
-                toggle.PerformClick();
-                Assert.Equal(1700, form.Width);
-                toggle.PerformClick();
-                Assert.Equal(1140, form.Width);
+                for (var i = 0; i < 2; i++)
+                {
+                    toggle.PerformClick();
+                    Assert.InRange(overview.Right, 0, form.ClientSize.Width);
+                    toggle.PerformClick();
+                    Assert.InRange(toggle.Right, 0, form.ClientSize.Width);
+                    Assert.InRange(grid.Right, 0, form.ClientSize.Width);
+                    Assert.True(form.ClientSize.Width < overview.Left);
+                }
             });
         }
 
@@ -171,6 +179,10 @@ namespace ArtNetMonitor.Tests
                         adapters.SelectedItem = card;
                         Thread.Sleep(300);
                     }
+                    // A card without an IPv4 address leaves nothing to listen on, and the program running.
+                    adapters.DataSource = adapters.Items.Cast<NetworkAdapterInfo>().Append(new NetworkAdapterInfo("no IPv4", null!)).ToArray();
+                    adapters.SelectedIndex = adapters.Items.Count - 1;
+                    Thread.Sleep(300);
                     adapters.SelectedIndex = 0;
                 }
                 Get<Button>(form, "ClearButton").PerformClick();

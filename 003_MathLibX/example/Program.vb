@@ -40,6 +40,8 @@ Module Program
                 For i As Integer = 0 To v.Length - 1
                     Console.WriteLine("X{0} = {1} {2:+0.####;-0.####}i", i, Fmt(v(i)), im(i))
                 Next
+                If fourier.ICFFT(v, im, v.Length) <> 0 Then Return Fail("inverse fft failed")
+                Console.WriteLine("inverse: " & Join(v))
             Case "kalman"
                 ' Constant-velocity model: state (position, velocity), position measured.
                 Dim x() As Double = {v(0), 0}

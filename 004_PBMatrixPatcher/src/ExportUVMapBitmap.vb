@@ -124,10 +124,7 @@ Module ExportUVMapBitmap
 
             If Export = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
                 bmp.Save(savefile.FileName)
-                ' Only the bare file name is passed on for spreading; the full path is used to add
-                ' the content.
-                PBAutomation.AutoAddContentFromLocalNodeToFolder(savefile.FileName)
-                PBAutomation.AutoSpreadResource(System.IO.Path.GetFileName(savefile.FileName))
+                HandMapToMediaServer(savefile.FileName)
             Else
                 Sellaza.Tools.Ui.MsgBox.Show("Export not possible, one or more fixtures are outside of the patch." & vbCrLf & "Please check that all fixtures are inside the patch region.", "Export Map Error", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 
@@ -140,6 +137,25 @@ Module ExportUVMapBitmap
             Main.Invalidate()
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands the saved map to the media server the way SavePatchData hands the patch: only when
+    ''' started from it (create or edit), over a connection opened for the handoff and closed after.
+    ''' Only the bare file name is passed on for spreading; the full path is used to add the content.
+    ''' </summary>
+    Private Sub HandMapToMediaServer(ByVal filename As String)
+        If Startup.PBLocalIP = "None" Or (Startup.StartMode <> Startup.StartModes.Create And Startup.StartMode <> Startup.StartModes.Edit) Then Exit Sub
+        PBAutomation.AutoInitializeTCP(Startup.PBLocalIP, Startup.PBStartDomain, True)
+        Dim starttime As DateTime = Now()
+        While PBAutomation.AutoGetIsConnected = False AndAlso starttime.AddSeconds(2) >= Now
+            System.Threading.Thread.Sleep(10)
+        End While
+        If PBAutomation.AutoGetIsConnected Then
+            PBAutomation.AutoAddContentFromLocalNodeToFolder(filename)
+            PBAutomation.AutoSpreadResource(System.IO.Path.GetFileName(filename))
+        End If
+        PBAutomation.AutoUnInitialize()
     End Sub
 
     'Load CSV Pixel Remap
@@ -295,8 +311,7 @@ Module ExportUVMapBitmap
 
                 If Export = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
                     bmp.Save(savefile.FileName)
-                    PBAutomation.AutoAddContentFromLocalNodeToFolder(savefile.FileName)
-                    PBAutomation.AutoSpreadResource(System.IO.Path.GetFileName(savefile.FileName))
+                    HandMapToMediaServer(savefile.FileName)
                 Else
                     Sellaza.Tools.Ui.MsgBox.Show("Export not possible, one or more fixtures are outside of the patch." & vbCrLf & "Please check that all fixtures are inside the patch region.", "Export Map Error", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 

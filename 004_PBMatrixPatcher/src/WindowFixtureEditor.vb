@@ -150,7 +150,8 @@ Public Class WindowFixtureEditor
         End If
 
 
-        Select Case DMXProtocol
+        ' WindowNewFixture appends "|Sync" to a KiNet protocol whose Sync box is ticked.
+        Select Case DMXProtocol.Split("|"c)(0)
             Case "Art-Net"
                 m_newfixture.DmxProtocol = DMXFixture.DMXProtocols.ArtNet
             Case "KiNet V1"
@@ -160,6 +161,7 @@ Public Class WindowFixtureEditor
             Case Else
                 m_newfixture.DmxProtocol = DMXFixture.DMXProtocols.ArtNet
         End Select
+        m_newfixture.KiSync = DMXProtocol.EndsWith("|Sync")
 
         m_newfixture.ColorDepth = ColorDepth
         m_newfixture.ChromASIC = ChromASIC

@@ -178,4 +178,33 @@ Friend Module Patcher
     Public Function Lines(file As String) As String()
         Return IO.File.ReadAllText(file).Split({vbCrLf, vbLf}, StringSplitOptions.None)
     End Function
+
+    ''' <summary>
+    ''' A stand-in media server on a free loopback port, made the program's PB_AUTOMATION_PORT: the
+    ''' command lines it receives land in received. Stop it when done.
+    ''' </summary>
+    Public Function MediaServer(received As List(Of String)) As Net.Sockets.TcpListener
+        Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        server.Start()
+        Dim reader As New Thread(Sub()
+                                     Try
+                                         Do
+                                             Using client = server.AcceptTcpClient(), r As New StreamReader(client.GetStream())
+                                                 Dim line = r.ReadLine()
+                                                 While line IsNot Nothing
+                                                     SyncLock received
+                                                         received.Add(line)
+                                                     End SyncLock
+                                                     line = r.ReadLine()
+                                                 End While
+                                             End Using
+                                         Loop
+                                     Catch ex As Exception
+                                     End Try
+                                 End Sub)
+        reader.IsBackground = True
+        reader.Start()
+        Environment.SetEnvironmentVariable("PB_AUTOMATION_PORT", CStr(CType(server.LocalEndpoint, Net.IPEndPoint).Port))
+        Return server
+    End Function
 End Module

@@ -153,6 +153,18 @@ Public Class PatcherJobs
                Assert.Equal({"Export Map Error"}, Answered.Skip(1))
                Assert.True(M.Enabled)
            End Sub)
+
+        ' From the menu: started plainly, the map goes nowhere; started by the media server
+        ' (create), it is handed over as a saved patch is.
+        Ui(Sub()
+               NewPatchOf(10, 5)
+               Place(MakeFixture("Bar", 2, 1, True), 3, 2)
+           End Sub)
+        HandsTheMapOverOnlyIn(Startup.StartModes.Create, Sub(file)
+                                                             Answer(file)
+                                                             M.ExportMapToolStripMenuItem.PerformClick()
+                                                             EndAnswers()
+                                                         End Sub)
     End Sub
 
     <Fact>
@@ -174,6 +186,17 @@ Public Class PatcherJobs
                    Assert.Equal(Color.FromArgb(0, 0, 1, 0).ToArgb(), map.GetPixel(9, 4).ToArgb())
                End Using
            End Sub)
+
+        ' From the menu: started plainly, the map goes nowhere; started by the media server
+        ' (edit), it is handed over as a saved patch is.
+        Dim remap = TempFile(".csv")
+        IO.File.WriteAllText(remap, "Size;10;5" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "0;0;300;2" & vbCrLf)
+        Ui(Sub() NewPatchOf(10, 5))
+        HandsTheMapOverOnlyIn(Startup.StartModes.Edit, Sub(file)
+                                                           Answer(remap, file)
+                                                           M.ConvertCSVToReMapFXToolStripMenuItem.PerformClick()
+                                                           EndAnswers()
+                                                       End Sub)
     End Sub
 
     <Fact>
@@ -206,30 +229,40 @@ Public Class PatcherJobs
            End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Runs the map job (which saves the map it is given), started plainly and then in mode: the
+    ''' first map is only written, the second is handed to the stand-in media server.
+    ''' </summary>
+    Private Sub HandsTheMapOverOnlyIn(mode As Startup.StartModes, job As Action(Of String))
+        Dim received As New List(Of String)
+        Dim server = MediaServer(received)
+        Dim plain = TempFile(".png"), sent = TempFile(".png")
+        Try
+            Ui(Sub()
+                   Startup.PBLocalIP = "127.0.0.1"
+                   job(plain)
+                   Startup.StartMode = mode
+                   job(sent)
+               End Sub)
+            Threading.Thread.Sleep(500)
+        Finally
+            Ui(Sub()
+                   Startup.PBLocalIP = "None"
+                   Startup.StartMode = Startup.StartModes.None
+               End Sub)
+            server.Stop()
+        End Try
+        Assert.True(IO.File.Exists(plain))
+        SyncLock received
+            Assert.Equal({"AutoInitializeTCP ""127.0.0.1"" -1 True", "AutoAddContentFromLocalNodeToFolder """ & sent & """",
+                          "AutoSpreadResource """ & Path.GetFileName(sent) & """", "AutoUnInitialize"}, received)
+        End SyncLock
+    End Sub
+
     <Fact>
     Public Sub SaveSendsThePatchToTheMediaServer()
-        Dim server As New TcpListener(IPAddress.Loopback, 0)
-        server.Start()
         Dim received As New List(Of String)
-        Dim reader As New Threading.Thread(Sub()
-                                               Try
-                                                   Do
-                                                       Using client = server.AcceptTcpClient(), r As New StreamReader(client.GetStream())
-                                                           Dim line = r.ReadLine()
-                                                           While line IsNot Nothing
-                                                               SyncLock received
-                                                                   received.Add(line)
-                                                               End SyncLock
-                                                               line = r.ReadLine()
-                                                           End While
-                                                       End Using
-                                                   Loop
-                                               Catch ex As Exception
-                                               End Try
-                                           End Sub)
-        reader.IsBackground = True
-        reader.Start()
-        Environment.SetEnvironmentVariable("PB_AUTOMATION_PORT", CStr(CType(server.LocalEndpoint, IPEndPoint).Port))
+        Dim server = MediaServer(received)
         Dim file = TempFile(".pbx")
         Try
             Ui(Sub()
@@ -315,11 +348,42 @@ Public Class PatcherJobs
                    Mouse(ed.pbGrid, "Down", cellX * 20 - 10, 10)
                Next
                ed.btnSave.PerformClick()
+
+               ' New Fixture dialog: KiNet V2 with Sync.
+               ed.btnNew.PerformClick()
+               Dim dlg = PB_Matrix_Patcher.My.MyProject.Forms.WindowNewFixture
+               dlg.txtVendor.Text = "Test"
+               dlg.txtName.Text = "Synced"
+               dlg.cmbDmxProtocol.SelectedItem = "KiNet V2"
+               dlg.cbxSync.Checked = True
+               dlg.btnOK.PerformClick()
+               ed.btnSave.PerformClick()
                ed.Close()
                Dim saved = CType(M.DMXFixturelist("Painted"), DMXFixture)
                Assert.Equal(4, saved.GetIDfromPixelInfo("1,1"))
                Assert.Equal(1, saved.GetIDfromPixelInfo("2,1"))
                Assert.True(IO.File.Exists(Path.Combine(Library, "Painted.mfx")))
+
+               ' The .mfx keeps the protocol (after 2 x 1 pixels of 6 lines and 13 more), not the sync.
+               Assert.Equal(CStr(DMXFixture.DMXProtocols.KiNetv2), Lines(Path.Combine(Library, "Synced.mfx"))(2 * 1 * 6 + 13))
+               ' Placed on the patch, it shows KiNet V2 with sync, and the saved patch keeps both.
+               NewPatchOf(40, 20)
+               M.CreateFixtureName = "Synced"
+               M.InputMode = Main.Inputmodes.addItem
+               M.txtStartAddress.Text = "1"
+               M.txtSubnet.Text = "0"
+               M.txtUniverse.Text = "0"
+               Mouse(M.Panel1, "Down", 45, 45)
+               Mouse(M.Panel1, "Up", 45, 45)
+               Assert.Equal("KiNet V2", M.cmbDMXProtocol.Text)
+               Assert.True(M.cbxKiSync.Checked)
+               Dim pbx = TempFile(".pbx")
+               SavePatchFile.SavePatchData(pbx)
+               LoadPatchFile.CreateNewPatch()
+               LoadPatchFile.LoadPatchByFileName(pbx)
+               Dim placed = M.DMXPatchList.Values.Single()
+               Assert.Equal(DMXFixture.DMXProtocols.KiNetv2, placed.DmxProtocol)
+               Assert.True(placed.KiSync)
            End Sub)
     End Sub
 

@@ -65,10 +65,10 @@ Partial Public Class Main
         Dim dInfo As DirectoryInfo = New DirectoryInfo(fpath)
         Dim imageSeqFound As Boolean = False
 
-        ' Counts every file in the order GetFiles returns, image or not, so other files in the
-        ' folder shift the index range.
+        ' Counts every file in name order, as Windows lists them, image or not, so other files in
+        ' the folder shift the index range.
         Dim blackFramesAtBeginning As Integer = 0
-        For Each fInfo As FileInfo In dInfo.GetFiles()
+        For Each fInfo As FileInfo In dInfo.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase)
             ' For example, with StartImageIndex 2 and EndImageIndex 4, positions 0 and 1 are
             ' skipped, 2 to 4 are checked, and 5 onward are skipped.
             If blackFramesAtBeginning < StartImageIndex Then

@@ -150,6 +150,15 @@ Public Class SplitterJobs
             Return ffprobe.StandardOutput.ReadToEnd().Split(ChrW(10))(0).Trim().TrimEnd(","c)
         End Using
     End Function
+
+    ''' <summary>The blue of each frame of a video, the frame scaled to one pixel.</summary>
+    Private Shared Function Blues(file As String) As Byte()
+        Dim info As New ProcessStartInfo("ffmpeg", $"-v error -i ""{file}"" -vf scale=1:1 -f rawvideo -pix_fmt rgb24 -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using ffmpeg As Process = Process.Start(info), data As New MemoryStream()
+            ffmpeg.StandardOutput.BaseStream.CopyTo(data)
+            Return data.ToArray().Where(Function(b, i) i Mod 3 = 2).ToArray()
+        End Using
+    End Function
 #End Region
 
     <Fact>
@@ -416,6 +425,11 @@ Public Class SplitterJobs
 
     <Fact>
     Public Sub ExportImageSequencePlusMpeg_WritesOneMpegPerRegionAtTheChosenRate()
+        For f As Integer = 3 To 6
+            Using frame As Bitmap = Picture(f)
+                frame.Save(Path.Combine(seq, "frame_" & f & ".png"), Imaging.ImageFormat.Png)
+            End Using
+        Next
         AddScreen("A", 8, 8, 32, 16)
         AddScreen("B", 40, 32, 48, 32)
         Answer(Of MpegExportDialog)(Sub(d)
@@ -427,8 +441,10 @@ Public Class SplitterJobs
         Run("LoadImgSeq", seq)
         Export("PNG 24bit")
         Pump(Function() File.Exists(Path.Combine(out, "B.mpg")) AndAlso Not app.PanelExport.Visible)
-        Assert.Equal("mpeg2video,32,16,yuv420p,30/1,3", Probe(Path.Combine(out, "A.mpg")))
-        Assert.Equal("mpeg2video,48,32,yuv420p,30/1,3", Probe(Path.Combine(out, "B.mpg")))
+        Assert.Equal("mpeg2video,32,16,yuv420p,30/1,7", Probe(Path.Combine(out, "A.mpg")))
+        Assert.Equal("mpeg2video,48,32,yuv420p,30/1,7", Probe(Path.Combine(out, "B.mpg")))
+        ' The frames in name order: frame f is blue 40 f.
+        Assert.Equal(Enumerable.Range(0, 7), Blues(Path.Combine(out, "A.mpg")).Select(Function(b) CInt(Math.Round(b / 40))))
     End Sub
 
     <Theory>

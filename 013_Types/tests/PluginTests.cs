@@ -54,6 +54,13 @@ public class PluginTests
         plugin.GetType().GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(plugin, new object[] { plugin, EventArgs.Empty });
     }
 
+    /// <summary>Types the text into the editor key by key.</summary>
+    private static void Type(object plugin, string text)
+    {
+        foreach (char typed in text)
+            typeof(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Box(plugin), new object[] { new KeyPressEventArgs(typed) });
+    }
+
     private static RichTextBox Box(object plugin)
     {
         return (RichTextBox)((Control)Field(plugin, "rtbInput")).Controls[0];
@@ -144,8 +151,21 @@ public class PluginTests
         Click(plugin, "btnClearPending_Click");
         Assert.Equal(1, host.Ints[IInteropMeanings.meaningClear]);
         Box(plugin).SelectedText = "Once";
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeSelectAll);
+        Click(plugin, "btnUnderline_Click");
+        Click(plugin, "btnCrossed_Click");
         Assert.Contains(">Once</Span>", Applied(host, plugin));
         Assert.Equal(0, Box(plugin).TextLength);
+        // The style sent and shown after the Commit is the one the next typed text gets; Undo of
+        // typing brings the text back in the style it was typed in.
+        Assert.Equal(12, host.Style.Value.fontStyles);
+        Assert.Equal(System.Drawing.Color.RoyalBlue, ((Button)Field(plugin, "btnUnderline")).BackColor);
+        Type(plugin, "N");
+        Click(plugin, "btnBold_Click");
+        Type(plugin, "ow");
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeUndo);
+        Assert.Matches("FontStyle=\"Regular\" UnderlineType=\"Line\" Strikethrough=\"True\" [^>]*>N</Span><Span [^>]*FontStyle=\"Bold\" UnderlineType=\"Line\" Strikethrough=\"True\" [^>]*>o</Span></Paragraph>", Applied(host, plugin));
+        Assert.Equal(12, host.Style.Value.fontStyles);
     }
 
     [Fact]
@@ -167,6 +187,30 @@ public class PluginTests
         Assert.NotEqual("ClipClip", undone.TrimEnd('\n'));
         plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeRedo);
         Assert.Equal("ClipClip", box.Text.TrimEnd('\n'));
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeSelectAll);
+        Assert.Equal(box.Text, box.SelectedText);
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeCut);
+        Assert.Equal("", box.Text);
+        // An alignment and a style change are a step each; Undo and Redo bring the alignment back with the text.
+        box.SelectedText = "Hi there";
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeSelectAll);
+        Click(plugin, "btnTextAlignCenter_Click");
+        Click(plugin, "btnBold_Click");
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeUndo);
+        Assert.Equal("Hi there", box.Text);
+        Assert.Equal(0, host.Style.Value.fontStyles);
+        Assert.Matches("^<RadDocument><Paragraph TextAlignment=\"Center\"><Span [^>]*FontStyle=\"Regular\"[^>]*>Hi there</Span></Paragraph></RadDocument>$", Applied(host, plugin));
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeUndo);
+        Assert.Matches("^<RadDocument><Paragraph TextAlignment=\"Left\"><Span [^>]*FontStyle=\"Regular\"[^>]*>Hi there</Span></Paragraph></RadDocument>$", Applied(host, plugin));
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeRedo);
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeRedo);
+        Assert.Equal("Hi there", box.Text);
+        Assert.Matches("^<RadDocument><Paragraph TextAlignment=\"Center\"><Span [^>]*FontStyle=\"Bold\"[^>]*>Hi there</Span></Paragraph></RadDocument>$", Applied(host, plugin));
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeUndo);
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeSelectAll);
+        Assert.Equal("Hi there", box.SelectedText);
+        plugin.InjectKeyCodeMessage(IKeyCodes.keyCodeCut);
+        Assert.Equal("", box.Text);
     }
 
     [Fact]

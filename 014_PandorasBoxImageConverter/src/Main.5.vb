@@ -266,7 +266,7 @@ Partial Public Class Main
 
                 ' Read
                 Using magickimage As New MagickImage(fileName)
-                    magickimage.Format = MagickFormat.Bmp
+                    magickimage.Format = MagickFormat.Png
                     magickimage.Write(ms)
 
                     inputImage = New Bitmap(System.Drawing.Image.FromStream(ms))

@@ -269,8 +269,8 @@ Partial Public Class Main
 
 
 ' Pause and Stop are checked before each file. GoTo and Exit Sub leave the SyncLock, which
-' releases m_sync. During a pause the 10 ms sleep happens while the lock is held, so UI handlers
-' that take m_sync may wait that long.
+' releases m_sync. During a pause the 10 ms wait gives m_sync up (Monitor.Wait), so UI handlers
+' that take it, Resume among them, get it at once.
 checkpause:
             SyncLock m_sync
                 Dim OutputFormatCopy = t_cmbFormatText
@@ -286,7 +286,7 @@ checkpause:
                     Case BatchModes.Run
 
                     Case BatchModes.Pause
-                        System.Threading.Thread.Sleep(10)
+                        System.Threading.Monitor.Wait(m_sync, 10) 'not Sleep: the lock is free while it waits
 
                         GoTo checkpause
 
@@ -401,7 +401,7 @@ checkpause:
                     Case BatchModes.Run
 
                     Case BatchModes.Pause
-                        System.Threading.Thread.Sleep(10)
+                        System.Threading.Monitor.Wait(m_sync, 10) 'not Sleep: the lock is free while it waits
 
                         GoTo checkpause
 

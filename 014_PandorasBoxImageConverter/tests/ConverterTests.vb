@@ -144,6 +144,9 @@ Public Class ConverterTests
             End Using
         End If
         If extension = ".dpx" Then
+            ' Reopened with its alpha: the right half is half transparent.
+            m.Preview11ToolStripMenuItem.PerformClick()
+            Assert.InRange(CInt(CType(Preview("Original 1:1 Preview").Panel1.BackgroundImage, Bitmap).GetPixel(25, 10).A), If(alpha, 126, 255), If(alpha, 130, 255))
             Using image As New ImageMagick.MagickImage(file)
                 Assert.Equal(CInt(format.Substring(4, format.IndexOf("bit") - 4)), CInt(image.Depth))
                 Assert.Equal(alpha, image.HasAlpha)
@@ -203,22 +206,35 @@ Public Class ConverterTests
         Assert.Equal({2, 2, 1, 0}, items.Take(4).Select(Function(b) b.Batchlist.Count).ToArray())
     End Sub
 
-    ' Pause holds the batch, resume goes on, stop ends it and gives the form back.
-    <Fact>
-    Public Sub PauseHoldsTheBatchAndStopEndsIt()
+    ' Pause holds the batch, resume answers at once and goes on, stop ends it and gives the form back; in
+    ' one thread and in several.
+    <Theory>
+    <InlineData(0)>
+    <InlineData(3)>
+    Public Sub PauseHoldsTheBatchAndStopEndsIt(ByVal threads As Integer)
         Dim input As String = Folder(), output As String = Folder()
         For i As Integer = 10 To 39
             Picture(Path.Combine(input, "f" & i & ".png"), 600, 400)
         Next
-        Dim m As Main = Start(Settings(input, output, "DPX 10bit (RGBA)", overwrite:=True))
+        Dim m As Main = Start(Settings(input, output, "DPX 10bit (RGBA)", threads:=threads, overwrite:=True))
         Dim written As Func(Of Integer) = Function() Directory.GetFiles(output).Length
 
         m.btnBatch.PerformClick()
         m.btnPauseResume.PerformClick()
         Idle(1500)
-        Assert.InRange(written(), 0, 1)
+        Assert.InRange(written(), 0, Math.Max(threads, 1))
 
+        ' Resume answers at once (the paused workers leave the lock free), five times over.
+        Dim slowest As Double = 0
+        For i As Integer = 1 To 5
+            Dim clicked As DateTime = Now
+            m.btnPauseResume.PerformClick()
+            slowest = Math.Max(slowest, (Now - clicked).TotalMilliseconds)
+            m.btnPauseResume.PerformClick()
+            Idle(1000)
+        Next
         m.btnPauseResume.PerformClick()
+        Assert.InRange(slowest, 0, 50)
         Pump(Function() written() >= 4)
         m.btnStop.PerformClick()
         Idle(1000)

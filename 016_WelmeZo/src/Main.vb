@@ -1689,7 +1689,7 @@ Public Class Main
 
         m_fileIndex = 0 'Reset index for each new batch run
         If btnBatch.Text = "Batch" Then
-            FillBatches(txtInputFolder.Text) 'the folder shown, also when it was restored at start
+            If Not FillBatches(txtInputFolder.Text) Then Exit Sub 'the folder shown, also when it was restored at start; no images, no batch
             isBatching = True
 
             PanelInput.Invalidate()
@@ -1782,6 +1782,10 @@ Public Class Main
     Private Sub Main_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         LoadSettings()
         meloaded = True 'Mark form as loaded (used for numerical updowns)
+        SyncLock Me
+            t_numWidthValue = Convert.ToInt32(numWidth.Value) 'the batch starts with the size shown
+            t_numHeightValue = Convert.ToInt32(numHeight.Value)
+        End SyncLock
 
     End Sub
 

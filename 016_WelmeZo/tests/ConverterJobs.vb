@@ -149,9 +149,25 @@ Public Class ConverterJobs
         Restart()
         IO.File.WriteAllText("ImageConverterSettings.dat", "" & vbLf & input & vbLf & output & vbLf & "False" & vbLf & "False" & vbLf, Text.Encoding.Unicode)
         Answer()
-        Ui(Sub() M.btnBatch.PerformClick())
+        ' Resize on, with the size the boxes show at start.
+        Dim shown As Size = Ui(Function()
+                                   M.cbxResize.Checked = True
+                                   M.btnBatch.PerformClick()
+                                   Return New Size(CInt(M.numWidth.Value), CInt(M.numHeight.Value))
+                               End Function)
         Assert.True(WaitFor(Function() Answered.Contains("Batch completed!"), 30), "the batch never finished")
-        Assert.True(IO.File.Exists(Path.Combine(output, "a.png")))
+        Ui(Sub() M.cbxResize.Checked = False)
+        Using strip As New Bitmap(Path.Combine(output, "a.png"))
+            Assert.Equal(shown, strip.Size)
+        End Using
+
+        ' The restored folder emptied since: nothing to batch, the button stays.
+        IO.File.Delete(Path.Combine(input, "a.png"))
+        Restart()
+        Answer()
+        Ui(Sub() M.btnBatch.PerformClick())
+        Assert.Equal(input, Ui(Function() M.txtInputFolder.Text))
+        Assert.Equal("Batch", Ui(Function() M.btnBatch.Text))
     End Sub
 
     <Fact>

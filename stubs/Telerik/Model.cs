@@ -107,7 +107,8 @@ namespace Telerik.WinControls.RichTextBox.Model
 
         internal DocumentSelection(RadDocument document) { this.document = document; }
 
-        public void SelectAll() { document.Box.SelectAll(); }
+        /// <summary>Mono's RichTextBox.SelectAll just after its Rtf is set selects nothing.</summary>
+        public void SelectAll() { document.Box.Select(0, document.Box.TextLength); }
     }
 
     public class DocumentStatisticsInfo
@@ -132,10 +133,20 @@ namespace Telerik.WinControls.RichTextBox.Model
         private int runStart;
         private int length;
         // Mono's RichTextBox undoes little and redoes nothing: the document keeps its own history.
-        private readonly System.Collections.Generic.Stack<string> undo = new System.Collections.Generic.Stack<string>();
-        private readonly System.Collections.Generic.Stack<string> redo = new System.Collections.Generic.Stack<string>();
-        private string lastRtf;
+        private readonly System.Collections.Generic.Stack<Step> undo = new System.Collections.Generic.Stack<Step>();
+        private readonly System.Collections.Generic.Stack<Step> redo = new System.Collections.Generic.Stack<Step>();
+        private Step last;
         private bool restoring;
+
+        /// <summary>The document at one step of its history: its RTF, the length of its text (Mono's
+        /// RTF may end in a paragraph mark that reads back as one more paragraph) and the alignment
+        /// of each paragraph, which Mono's RTF leaves out.</summary>
+        private class Step
+        {
+            public string Rtf;
+            public int Length;
+            public HorizontalAlignment[] Alignments;
+        }
 
         public RadDocument()
         {
@@ -147,22 +158,60 @@ namespace Telerik.WinControls.RichTextBox.Model
             Box.SelectionChanged += Box_SelectionChanged;
             Box.KeyPress += Box_KeyPress;
             Selection = new DocumentSelection(this);
-            lastRtf = Box.Rtf;
+            last = Now();
         }
 
         internal void Undo() { Restore(undo, redo); }
 
         internal void Redo() { Restore(redo, undo); }
 
-        private void Restore(System.Collections.Generic.Stack<string> from, System.Collections.Generic.Stack<string> to)
+        private void Restore(System.Collections.Generic.Stack<Step> from, System.Collections.Generic.Stack<Step> to)
         {
             if (from.Count == 0)
                 return;
-            to.Push(Box.Rtf);
+            to.Push(Now());
             restoring = true;
-            Box.Rtf = from.Pop();
-            lastRtf = Box.Rtf;
+            Step step = from.Pop();
+            Quiet++;
+            Box.Rtf = step.Rtf;
+            Box.Select(step.Length, Box.TextLength - step.Length);
+            Box.SelectedText = "";
+            string text = Box.Text;
+            for (int at = 0, i = 0; i < step.Alignments.Length; at = text.IndexOf('\n', at) + 1, i++)
+            {
+                Box.Select(at, 0);
+                Box.SelectionAlignment = step.Alignments[i];
+            }
+            Box.Select(Box.TextLength, 0);
+            Quiet--;
+            last = step;
             restoring = false;
+        }
+
+        /// <summary>The document as it is now, for the history.</summary>
+        private Step Now()
+        {
+            string rtf = Box.Rtf, text = Box.Text;
+            List<HorizontalAlignment> alignments = new List<HorizontalAlignment>();
+            int start = Box.SelectionStart, selected = Box.SelectionLength;
+            Quiet++;
+            for (int at = 0; alignments.Count == 0 || at > 0; at = text.IndexOf('\n', at) + 1)
+            {
+                Box.Select(at, 0);
+                alignments.Add(Box.SelectionAlignment);
+            }
+            Box.Select(start, selected);
+            Quiet--;
+            return new Step { Rtf = rtf, Length = text.Length, Alignments = alignments.ToArray() };
+        }
+
+        /// <summary>Makes a change of style or alignment one step of the history.</summary>
+        internal void Change(System.Action change)
+        {
+            undo.Push(Now());
+            redo.Clear();
+            change();
+            last = Now();
         }
 
         public DocumentSelection Selection { get; private set; }
@@ -182,10 +231,8 @@ namespace Telerik.WinControls.RichTextBox.Model
         {
             if (Box.SelectionLength == 0)
                 return;
-            Font font = CaretFont;
-            Color color = CaretColor;
+            SetPending(CaretFont, CaretColor, Box.SelectionStart);
             Box.SelectedText = "";
-            SetPending(font, color, Box.SelectionStart);
         }
 
         private bool HasPending
@@ -229,10 +276,11 @@ namespace Telerik.WinControls.RichTextBox.Model
         internal void ApplyStyle(Font font, Color color)
         {
             if (Box.SelectionLength > 0)
-            {
-                Box.SelectionFont = font;
-                Box.SelectionColor = color;
-            }
+                Change(() =>
+                {
+                    Box.SelectionFont = font;
+                    Box.SelectionColor = color;
+                });
             else
                 SetPending(font, color, Box.SelectionStart);
         }
@@ -264,13 +312,13 @@ namespace Telerik.WinControls.RichTextBox.Model
 
         private void Box_TextChanged(object sender, System.EventArgs e)
         {
-            string rtf = Box.Rtf;
-            if (!restoring && rtf != lastRtf)
+            Step now = Now();
+            if (!restoring && now.Rtf != last.Rtf)
             {
-                undo.Push(lastRtf);
+                undo.Push(last);
                 redo.Clear();
             }
-            lastRtf = rtf;
+            last = now;
             Typed();
         }
 
@@ -304,13 +352,14 @@ namespace Telerik.WinControls.RichTextBox.Model
             Box.SelectionFont = pendingFont;
             Box.SelectionColor = pendingColor;
             Box.Select(pendingAt, 0);
+            last = Now();
             Quiet--;
         }
 
         private void Typed()
         {
-            // Other changes of the text drop the chosen style.
-            if (Quiet == 0 && Box.TextLength != length)
+            // Other changes of the text drop the chosen style, unless the caret is still where it was chosen.
+            if (Quiet == 0 && Box.TextLength != length && !HasPending)
                 pendingFont = null;
             length = Box.TextLength;
         }

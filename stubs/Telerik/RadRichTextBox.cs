@@ -92,9 +92,9 @@ namespace Telerik.WinControls.RichTextBox
 
         public void Paste() { document.Box.Paste(); }
 
-        public void Undo() { document.Undo(); }
+        public void Undo() { document.Undo(); OnCurrentEditingStyleChanged(); }
 
-        public void Redo() { document.Redo(); }
+        public void Redo() { document.Redo(); OnCurrentEditingStyleChanged(); }
 
         public void ToggleBold() { ToggleFontStyle(FontStyle.Bold); }
 
@@ -125,8 +125,8 @@ namespace Telerik.WinControls.RichTextBox
         /// <summary>A RichTextBox has no justified layout: Justify is laid out, and read back, as Left.</summary>
         public void ChangeTextAlignment(RadTextAlignment alignment)
         {
-            document.Box.SelectionAlignment = alignment == RadTextAlignment.Center ? HorizontalAlignment.Center
-                : alignment == RadTextAlignment.Right ? HorizontalAlignment.Right : HorizontalAlignment.Left;
+            document.Change(() => document.Box.SelectionAlignment = alignment == RadTextAlignment.Center ? HorizontalAlignment.Center
+                : alignment == RadTextAlignment.Right ? HorizontalAlignment.Right : HorizontalAlignment.Left);
             OnCurrentEditingStyleChanged();
         }
 
