@@ -146,12 +146,7 @@ Module ExportUVMapBitmap
     ''' </summary>
     Private Sub HandMapToMediaServer(ByVal filename As String)
         If Startup.PBLocalIP = "None" Or (Startup.StartMode <> Startup.StartModes.Create And Startup.StartMode <> Startup.StartModes.Edit) Then Exit Sub
-        PBAutomation.AutoInitializeTCP(Startup.PBLocalIP, Startup.PBStartDomain, True)
-        Dim starttime As DateTime = Now()
-        While PBAutomation.AutoGetIsConnected = False AndAlso starttime.AddSeconds(2) >= Now
-            System.Threading.Thread.Sleep(10)
-        End While
-        If PBAutomation.AutoGetIsConnected Then
+        If SavePatchFile.ConnectToMediaServer() Then
             PBAutomation.AutoAddContentFromLocalNodeToFolder(filename)
             PBAutomation.AutoSpreadResource(System.IO.Path.GetFileName(filename))
         End If

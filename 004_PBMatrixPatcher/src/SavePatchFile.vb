@@ -214,17 +214,8 @@ Module SavePatchFile
         ' The media server handoff is skipped only when PBLocalIP is exactly "None".
         If Startup.PBLocalIP <> "None" Then
 
-            PBAutomation.AutoInitializeTCP(Startup.PBLocalIP, Startup.PBStartDomain, True)
-            Dim starttime As DateTime = Now()
-            ' Polls for up to 2 seconds in 10 ms steps on the calling thread. If no connection
-            ' comes up, nothing is sent.
-            While PBAutomation.AutoGetIsConnected = False
-                If starttime.AddSeconds(2) < Now Then
-                    Exit While
-                End If
-                System.Threading.Thread.Sleep(10)
-            End While
-            If (PBAutomation.AutoGetIsConnected = True) Then
+            ' If no connection comes up, nothing is sent.
+            If ConnectToMediaServer() Then
 
 
                 Select Case Startup.StartMode
@@ -268,6 +259,23 @@ Module SavePatchFile
 
         Return True
 
+    End Function
+
+    ''' <summary>
+    ''' Opens the connection to the media server and tells whether it came up. AutoUnInitialize
+    ''' closes it either way.
+    ''' </summary>
+    Public Function ConnectToMediaServer() As Boolean
+        PBAutomation.AutoInitializeTCP(Startup.PBLocalIP, Startup.PBStartDomain, True)
+        Dim starttime As DateTime = Now()
+        ' Polls for up to 2 seconds in 10 ms steps on the calling thread.
+        While PBAutomation.AutoGetIsConnected = False
+            If starttime.AddSeconds(2) < Now Then
+                Exit While
+            End If
+            System.Threading.Thread.Sleep(10)
+        End While
+        Return PBAutomation.AutoGetIsConnected
     End Function
 
 End Module

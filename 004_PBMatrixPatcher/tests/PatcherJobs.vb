@@ -368,13 +368,7 @@ Public Class PatcherJobs
                Assert.Equal(CStr(DMXFixture.DMXProtocols.KiNetv2), Lines(Path.Combine(Library, "Synced.mfx"))(2 * 1 * 6 + 13))
                ' Placed on the patch, it shows KiNet V2 with sync, and the saved patch keeps both.
                NewPatchOf(40, 20)
-               M.CreateFixtureName = "Synced"
-               M.InputMode = Main.Inputmodes.addItem
-               M.txtStartAddress.Text = "1"
-               M.txtSubnet.Text = "0"
-               M.txtUniverse.Text = "0"
-               Mouse(M.Panel1, "Down", 45, 45)
-               Mouse(M.Panel1, "Up", 45, 45)
+               AddWithMouse("Synced", "1", "0")
                Assert.Equal("KiNet V2", M.cmbDMXProtocol.Text)
                Assert.True(M.cbxKiSync.Checked)
                Dim pbx = TempFile(".pbx")
@@ -387,19 +381,24 @@ Public Class PatcherJobs
            End Sub)
     End Sub
 
+    ''' <summary>Adds the library fixture with the mouse at (45, 45) of the patch, subnet 0.</summary>
+    Private Sub AddWithMouse(name As String, startAddress As String, universe As String)
+        M.CreateFixtureName = name
+        M.InputMode = Main.Inputmodes.addItem
+        M.txtStartAddress.Text = startAddress
+        M.txtSubnet.Text = "0"
+        M.txtUniverse.Text = universe
+        Mouse(M.Panel1, "Down", 45, 45)
+        Mouse(M.Panel1, "Up", 45, 45)
+    End Sub
+
     <Fact>
     Public Sub MouseAddsThenMovesAFixtureOnTheMap()
         Ui(Sub()
                NewPatchOf(40, 20)
                M.DMXFixturelist.Clear()
                M.DMXFixturelist.Add(MakeFixture("Bar", 4, 2, True), "Bar")
-               M.CreateFixtureName = "Bar"
-               M.InputMode = Main.Inputmodes.addItem
-               M.txtStartAddress.Text = "10"
-               M.txtSubnet.Text = "0"
-               M.txtUniverse.Text = "2"
-               Mouse(M.Panel1, "Down", 45, 45)
-               Mouse(M.Panel1, "Up", 45, 45)
+               AddWithMouse("Bar", "10", "2")
                Dim added = M.DMXPatchList.Values.Single()
                Assert.Equal(New PointF(4, 4), added.Position)
                Assert.Equal({10, 2}, {added.StartAddress, added.ArtnetDMXUniverse})

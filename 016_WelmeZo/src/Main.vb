@@ -1782,10 +1782,8 @@ Public Class Main
     Private Sub Main_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         LoadSettings()
         meloaded = True 'Mark form as loaded (used for numerical updowns)
-        SyncLock Me
-            t_numWidthValue = Convert.ToInt32(numWidth.Value) 'the batch starts with the size shown
-            t_numHeightValue = Convert.ToInt32(numHeight.Value)
-        End SyncLock
+        numWidth_ValueChanged(numWidth, EventArgs.Empty) 'the batch starts with the size shown
+        numHeight_ValueChanged(numHeight, EventArgs.Empty)
 
     End Sub
 
