@@ -41,8 +41,9 @@ namespace ArtNetMonitor
             {
                 try
                 {
-                    var client = new UdpClient(localEndPoint) { EnableBroadcast = true };
+                    using var client = new UdpClient(localEndPoint.AddressFamily) { EnableBroadcast = true };
                     client.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, true);
+                    client.Client.Bind(localEndPoint);
                     
                     // Closing the socket on cancellation unblocks the blocking Receive. The
                     // exception it throws is caught, and the outer loop then sees the cancelled
