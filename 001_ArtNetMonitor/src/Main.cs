@@ -475,7 +475,7 @@ namespace ArtNetMonitor
                 ? (Name ?? "")
                 : $"{Name} ({Address})";
 
-            return string.Format(displayFormat);
+            return displayFormat;
         }
     }
 }

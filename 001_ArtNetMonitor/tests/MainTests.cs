@@ -179,9 +179,10 @@ namespace ArtNetMonitor.Tests
                         adapters.SelectedItem = card;
                         Thread.Sleep(300);
                     }
-                    // A card without an IPv4 address leaves nothing to listen on, and the program running.
-                    adapters.DataSource = adapters.Items.Cast<NetworkAdapterInfo>().Append(new NetworkAdapterInfo("no IPv4", null!)).ToArray();
+                    // A card without an IPv4 address (its name with a brace) leaves nothing to listen on, and the program running.
+                    adapters.DataSource = adapters.Items.Cast<NetworkAdapterInfo>().Append(new NetworkAdapterInfo("no IPv4 {0}", null!)).ToArray();
                     adapters.SelectedIndex = adapters.Items.Count - 1;
+                    Draw(adapters).Dispose();
                     Thread.Sleep(300);
                     adapters.SelectedIndex = 0;
                 }
