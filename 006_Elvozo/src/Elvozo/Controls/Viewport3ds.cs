@@ -337,6 +337,8 @@ namespace Elvozo.Controls
         [DebuggerBrowsable(DebuggerBrowsableState.Never)]
         private Camera _originalCamera;
         [DebuggerBrowsable(DebuggerBrowsableState.Never)]
+        private Camera _freeCamera;
+        [DebuggerBrowsable(DebuggerBrowsableState.Never)]
         private bool _attachedToCompositionTargetRendering;
         [DebuggerBrowsable(DebuggerBrowsableState.Never)]
         private bool _settingFromAnimatior;
@@ -436,9 +438,10 @@ namespace Elvozo.Controls
                     AfterReading3dsFile(this, null);
 
                 // If camera is not set then use 
-                if (Camera == _originalCamera && reader3ds.Cameras.Count == 0 && reader3ds.RootModel3DGroup != null)
+                if ((Camera == _originalCamera || Camera == _freeCamera) && reader3ds.Cameras.Count == 0 && reader3ds.RootModel3DGroup != null)
                 {
-                    Camera = CreateFreeCamera(reader3ds.RootModel3DGroup);
+                    _freeCamera = CreateFreeCamera(reader3ds.RootModel3DGroup);
+                    Camera = _freeCamera;
                 }
 
                 // A FrameNumber set before loading is applied only once the animation data exists.
