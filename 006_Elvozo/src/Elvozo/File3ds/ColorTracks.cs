@@ -70,8 +70,8 @@ namespace Elvozo.File3ds
 
             Color retColor;
 
-            // Frames at or before 0 clamp to the first key, not to StartFrame.
-            if (targetFrame <= 0 || Keys.Length == 1)
+            // Frames at or before 0, or at or before the first key, clamp to the first key.
+            if (targetFrame <= 0 || targetFrame <= Keys[0].Header.FrameNumber || Keys.Length == 1)
             {
                 retColor = Keys[0].KeyColor;
             }
