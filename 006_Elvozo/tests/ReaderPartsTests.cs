@@ -79,8 +79,8 @@ public class ReaderPartsTests
         var header = new KeyFrameHeader(reader);
 
         Assert.Equal(12, header.FrameNumber);
-        Assert.Equal(2, header.Tension);                  // whole numbers only
-        Assert.Equal(-1, header.EaseFrom);
+        Assert.Equal(2.7f, header.Tension);
+        Assert.Equal(-1.5f, header.EaseFrom);
         Assert.Equal(0, header.Continuity + header.Bias + header.EaseTo);
         Assert.Equal(99f, reader.ReadSingle());
     }

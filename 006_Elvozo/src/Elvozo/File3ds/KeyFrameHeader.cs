@@ -31,27 +31,27 @@ namespace Elvozo.File3ds
             Flags = theflags;
 
             if ((theflags & TensionFlag) != 0)
-                Tension = (int)reader.ReadSingle();
+                Tension = reader.ReadSingle();
             else
                 Tension = 0;
 
             if ((theflags & ContinuityFlag) != 0)
-                Continuity = (int)reader.ReadSingle();
+                Continuity = reader.ReadSingle();
             else
                 Continuity = 0;
 
             if ((theflags & BiasFlag) != 0)
-                Bias = (int)reader.ReadSingle();
+                Bias = reader.ReadSingle();
             else
                 Bias = 0;
 
             if ((theflags & EaseToFlag) != 0)
-                EaseTo = (int)reader.ReadSingle();
+                EaseTo = reader.ReadSingle();
             else
                 EaseTo = 0;
 
             if ((theflags & EaseFromFlag) != 0)
-                EaseFrom = (int)reader.ReadSingle();
+                EaseFrom = reader.ReadSingle();
             else
                 EaseFrom = 0;
         }
