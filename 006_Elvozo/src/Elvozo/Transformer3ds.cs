@@ -54,9 +54,8 @@ namespace Elvozo
             if (!_usedReader3ds.NamedObjects.ContainsKey(objectName))
                 return;
 
-            // Only GeometryModel3D entries are handled by name here, so a named Model3DGroup or
-            // Light is silently left unchanged by this overload.
-            var model = _usedReader3ds.NamedObjects[objectName] as GeometryModel3D;
+            // Any named Model3D is handled here; a mesh is resolved to its group when it has one.
+            var model = _usedReader3ds.NamedObjects[objectName] as Model3D;
 
             if (model == null)
                 return;
@@ -106,11 +105,10 @@ namespace Elvozo
         {
             foreach (var objectValue in _usedReader3ds.NamedObjects.Values)
             {
-                // Only named groups are cleared; named GeometryModel3D entries keep their
-                // transforms, whereas ClearTransformations(string) resolves a mesh to its group
-                // first.
-                if (objectValue is Model3DGroup)
-                    ClearTransformations((Model3DGroup)objectValue);
+                // Named groups and named GeometryModel3D entries are both cleared, so transforms
+                // set on a mesh without children are removed as well.
+                if (objectValue is Model3D)
+                    ClearTransformations((Model3D)objectValue);
             }
         }
         #endregion
