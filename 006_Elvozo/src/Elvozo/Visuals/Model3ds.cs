@@ -174,6 +174,7 @@ namespace Elvozo.Visuals
             Uri newUri = (Uri)e.NewValue;
             model3ds3ds.LoadFileStream(newUri);
             model3ds3ds._sourceModelIsNotReadYet = true;
+            model3ds3ds._is3dFileRead = false;
 
             model3ds3ds.UpdateContentIfNotInizializing();
         }
@@ -489,7 +490,7 @@ namespace Elvozo.Visuals
             if (this._sourceModelIsNotReadYet || forceReload)
             {
                 // Load resources content file if needed and use it
-                if (IsReader3dsShared || forceReload)
+                if (IsReader3dsShared)
                 {
                     UsedReader3ds = ReaderCache.Instance.GetReader(Source);
 
@@ -569,6 +570,11 @@ namespace Elvozo.Visuals
                     // not attached to ReadingComplete events.
                     if (UsedReader3ds == null)
                         UsedReader3ds = new Reader3ds();
+
+                    if (!string.IsNullOrEmpty(TexturesPath))
+                        UsedReader3ds.TexturesPath = TexturesPath;
+                    else
+                        UsedReader3ds.TexturesPath = this._source3dsPath;
 
                     UsedReader3ds.ReadFile(this._source3dsStream);
                 }
@@ -654,12 +660,11 @@ namespace Elvozo.Visuals
             // With empty bounds the scale is left unchanged, since there is no size to divide by.
             if (!this._sourceModelBounds.IsEmpty)
             {
-                // Only negative sizes count as not defined, so a size of zero gives a scale of 0
-                // and flattens the model on that axis, or on all axes when the aspect ratio is
-                // preserved.
-                bool isSizeXNotDefined = SizeX < 0;
-                bool isSizeYNotDefined = SizeY < 0;
-                bool isSizeZNotDefined = SizeZ < 0;
+                // Sizes of zero or less count as not defined, so no scaling is performed on
+                // that axis.
+                bool isSizeXNotDefined = SizeX <= 0;
+                bool isSizeYNotDefined = SizeY <= 0;
+                bool isSizeZNotDefined = SizeZ <= 0;
 
                 if (isSizeXNotDefined && isSizeYNotDefined && isSizeZNotDefined)
                 {
