@@ -89,11 +89,11 @@ class ObjectNode : KeyframeTrackGroup
     {
         get
         {
-            // An object counts as non-static only when all three tracks exist and each goes past
-            // frame 0. If any one is missing, the object is treated as static.
-            if (PositionTrack != null && PositionTrack.LastFrame > 0 &&
-                RotationTrack != null && RotationTrack.LastFrame > 0 &&
-                ScaleTrack != null && ScaleTrack.LastFrame > 0)
+            // An object counts as non-static when any of its tracks exists and goes past
+            // frame 0. Otherwise, the object is treated as static.
+            if ((PositionTrack != null && PositionTrack.LastFrame > 0) ||
+                (RotationTrack != null && RotationTrack.LastFrame > 0) ||
+                (ScaleTrack != null && ScaleTrack.LastFrame > 0))
             {
                 return false;
             }
