@@ -100,10 +100,21 @@ class CameraKeyframes : KeyframeTrackGroup
 class PositionKeyframes : KeyframeTrackGroup
 {
     /// <summary>
-    /// Only a position track is held here, yet the kind is Mesh, and LastFrame is not overridden,
-    /// so it reports 0.
+    /// Only a position track is held here, yet the kind is Mesh, and LastFrame reports
+    /// the last frame of that track, or 0 when it is null.
     /// </summary>
     public PositionTracks Position;
+
+    public override int LastFrame
+    {
+        get
+        {
+            if (Position != null && Position.LastFrame > 0)
+                return Position.LastFrame;
+
+            return 0;
+        }
+    }
 
     public PositionKeyframes()
         :base(KeyframeKind.Mesh)
