@@ -34,6 +34,7 @@ static class NormalCalculator
         if (triangleIndices == null || triangleIndices.Count == 0)
             return;
 
+        triangleIndices = new List<int>(triangleIndices);
         int numberOfPositions = positionsList.Count;
         List<Point3D> newPositions       = new List<Point3D>(numberOfPositions);
 
@@ -173,6 +174,7 @@ static class NormalCalculator
 
         // Set new data
         meshGeometry.Positions = newPositions;
+        meshGeometry.TriangleIndices = triangleIndices;
         // Stays null when the mesh has no texture coordinates.
         meshGeometry.TextureCoordinates = editTextureCoordinates;
     }
