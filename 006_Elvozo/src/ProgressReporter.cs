@@ -139,7 +139,7 @@ internal class ProgressReporter
         ProgressRegion region;
         if (string.IsNullOrEmpty(regionName))
         {
-            region = defaultRegion;
+            region = currentRegion ?? defaultRegion;
         }
         else
         {
