@@ -841,12 +841,12 @@ internal class WpfXamlWriter : XamlWriterBase
                         }
 
                         // While override levels remain, Width and Height take the override strings
-                        // as written. A null override gives an empty attribute value.
+                        // as written. A null override keeps the element's own value.
                         if (_useRefPosition && _remainingSizeOverrideLevels > 0)
                         {
-                            if (propertyName == "Width")
+                            if (propertyName == "Width" && _widthStr != null)
                                 value = _widthStr;
-                            else if (propertyName == "Height")
+                            else if (propertyName == "Height" && _heightStr != null)
                                 value = _heightStr;
                             else
                                 value = GetDoubleStringValue(obj);
@@ -1020,8 +1020,8 @@ internal class WpfXamlWriter : XamlWriterBase
             if (((TextBox)rootObject).TextDecorations == TextDecorations.Underline)
                 sb.Append(" TextDecorations=\"Underline\"");
 
-            // TextBox text is written as typed, with no XML encoding, unlike TextBlock Text.
-            sb.Append(string.Format(" Text=\"{0}\"", ((TextBox)rootObject).Text));
+            // TextBox text is XML-encoded, like TextBlock Text.
+            sb.Append(string.Format(" Text=\"{0}\"", GetXmlStringValue(((TextBox)rootObject).Text)));
             contentProperty = null;
         }
         else if (rootObject is TextBlock && ((TextBlock)rootObject).TextDecorations == TextDecorations.Underline)
@@ -1037,7 +1037,7 @@ internal class WpfXamlWriter : XamlWriterBase
             // written as x:Name.
             string objName = ((DependencyObject)rootObject).GetValue(FrameworkElement.NameProperty) as string;
 
-            if (!string.IsNullOrEmpty(objName))
+            if (!hasElementName && !string.IsNullOrEmpty(objName))
             {
                 sb.AppendFormat(" x:Name=\"{0}\"", objName);
             }
