@@ -27,6 +27,7 @@ internal class XmlEscaper
             else if (theChar == '<') stringBuilder.Append("&lt;");
             else if (theChar == '>') stringBuilder.Append("&gt;");
             else if (theChar >= ' ' && theChar < 256) stringBuilder.Append(theChar);
+            else if (char.IsSurrogatePair(xmlString, i)) { stringBuilder.Append("&#" + char.ConvertToUtf32(xmlString, i).ToString(System.Globalization.NumberFormatInfo.InvariantInfo) + ";"); ++i; }
             else stringBuilder.Append("&#" + ((int)theChar).ToString(System.Globalization.NumberFormatInfo.InvariantInfo) + ";");
         }
 
