@@ -32,7 +32,7 @@ namespace Fbx2XFile
 			XmlMaterialList object_ = null;
 			System.Xml.Serialization.XmlSerializer xmlSerializer = new System.Xml.Serialization.XmlSerializer(typeof(XmlMaterialList));
 			// Throws if the file is missing.
-			using (System.IO.Stream stream = System.IO.File.Open(url, System.IO.FileMode.Open))
+			using (System.IO.Stream stream = System.IO.File.Open(url, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read))
 			{
 				object_ = (XmlMaterialList)xmlSerializer.Deserialize(stream);
 			}
