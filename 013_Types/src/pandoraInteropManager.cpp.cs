@@ -205,17 +205,18 @@ namespace CL_InteropManager
 		/// <summary>
 		/// Returns the first public, non-abstract IPbPlugin type that passes a version check and
 		/// derives from PbPluginFormAbstract; types with neither version interface are skipped.
-		/// Assembly.Load sits outside the try, so a file that is not a loadable assembly throws to
-		/// the caller.
+		/// A file that is not a loadable assembly yields null.
 		/// </summary>
 		protected GuiPlugin LoadPlugin(string pluginPath, bool isDarkSkin, PbPluginHost pHost)
 		{
 			/*Load assembly from the current file.*/
-			AssemblyName assemblyName = AssemblyName.GetAssemblyName(pluginPath);
-			Assembly objAsmbly = Assembly.Load(assemblyName);
+			AssemblyName assemblyName = null;
 
 			try
 			{
+				assemblyName = AssemblyName.GetAssemblyName(pluginPath);
+				Assembly objAsmbly = Assembly.Load(assemblyName);
+
 				// Get all the type present in the assembly
 				Type[] objTypes = objAsmbly.GetTypes();
 
@@ -303,7 +304,7 @@ namespace CL_InteropManager
 			catch (Exception)
 			{
 				// If somethig goes wrong then just ignore the exception.
-				Console.WriteLine("One or more types of assembly \"{0}\" could not be loaded.\r\n", assemblyName);
+				Console.WriteLine("One or more types of assembly \"{0}\" could not be loaded.\r\n", (object)assemblyName ?? pluginPath);
 			}
 
 			return null;

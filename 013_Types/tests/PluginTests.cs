@@ -236,10 +236,12 @@ public class PluginTests
         Compile(folder, "public abstract class Abstract : PbPluginFormConcrete, IPbPluginVersion { public int GetVersion() { return 1; } }"
             + " public class NoForm : IPbPlugin, IPbPluginVersion { public PbPluginHost host { get; set; } public string name { get; set; }"
             + " public int pluginId { get; set; } public int GetVersion() { return 1; } }");
+        // A native DLL beside them is no assembly.
+        File.WriteAllBytes(Path.Combine(folder, "native.dll"), new byte[] { 0x4D, 0x5A, 0x90, 0 });
         LogHost host = new LogHost();
         Assert.Equal(0, Load(folder, host).GetPluginList().Count);
         Assert.Contains("SVN Revision mismatch: PandorasBox: 8800000 , Plugin: 8799999", host.Log);
-        Assert.Equal(2, host.Log.Split(new[] { ".dll, " }, StringSplitOptions.None).Length - 1);
+        Assert.Equal(3, host.Log.Split(new[] { ".dll, " }, StringSplitOptions.None).Length - 1);
     }
 
     [Fact]
