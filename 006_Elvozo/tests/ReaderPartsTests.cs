@@ -131,6 +131,7 @@ public class ReaderPartsTests
         Assert.Equal(45, track.GetFovForFrame(20));
         Assert.Equal(60, track.GetFovForFrame(15));
         Assert.Equal(40, track.GetFovForFrame(0));
+        Assert.Equal(40, track.GetFovForFrame(2));
         Assert.Equal(30, track.GetFovForFrame(100));
         Assert.Throws<ArgumentOutOfRangeException>(() => FovTrack().GetFovForFrame(1));
     }

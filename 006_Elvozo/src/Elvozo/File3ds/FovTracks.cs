@@ -75,9 +75,9 @@ namespace Elvozo.File3ds
 
             double retFov;
 
-            // Same clamping rule as the other tracks: a frame at or below 0, or a single key,
-            // returns the first key.
-            if (targetFrame <= 0 || Keys.Length == 1)
+            // Same clamping rule as the other tracks: a frame at or below 0 or the first key, or a
+            // single key, returns the first key.
+            if (targetFrame <= 0 || targetFrame <= Keys[0].Header.FrameNumber || Keys.Length == 1)
             {
                 retFov = Keys[0].Fov;
             }

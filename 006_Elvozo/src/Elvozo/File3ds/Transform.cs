@@ -97,7 +97,7 @@ namespace Elvozo.File3ds
 
             Point3D retPosition;
 
-            if (targetFrame <= 0 || Keys.Length == 1)
+            if (targetFrame <= 0 || targetFrame <= Keys[0].Header.FrameNumber || Keys.Length == 1)
             {
                 retPosition = Keys[0].GetPoint3D();
             }
@@ -277,7 +277,7 @@ namespace Elvozo.File3ds
 
             var endFrame = Keys[Keys.Length - 1].Header.FrameNumber;
 
-            if (targetFrame <= 0 || Keys.Length == 1)
+            if (targetFrame <= 0 || targetFrame <= Keys[0].Header.FrameNumber || Keys.Length == 1)
             {
                 // The first key is used raw rather than from the accumulated totals. For that key
                 // the two are the same unless its axis is zero.
@@ -430,7 +430,7 @@ namespace Elvozo.File3ds
 
             Vector3D retScale;
 
-            if (targetFrame <= 0 || Keys.Length == 1)
+            if (targetFrame <= 0 || targetFrame <= Keys[0].Header.FrameNumber || Keys.Length == 1)
             {
                 retScale = Keys[0].GetScaleVector();
             }
