@@ -1136,7 +1136,7 @@ internal class WpfXamlWriter : XamlWriterBase
         // gathered child elements are not written.
         if (primaryPropertyValue != "")
         {
-            sb.AppendFormat(">{0}</{1}>{2}", primaryPropertyValue, tagName, Environment.NewLine);
+            sb.AppendFormat(">{0}</{1}>{2}", System.Security.SecurityElement.Escape(primaryPropertyValue), tagName, Environment.NewLine);
         }
         else if (objectElements.Length == 0)
         {
