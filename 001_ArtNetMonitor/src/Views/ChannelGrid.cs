@@ -62,7 +62,7 @@ namespace ArtNetMonitor.Views
         {
             var graphics = e.Graphics;
             var values = Universe?.Values;
-            var startBrush = Universe?.IsActive ?? false ? Brushes.DodgerBlue : Brushes.Gray;
+            var barBrush = Universe?.IsActive ?? false ? Brushes.DodgerBlue : Brushes.Gray;
 
             // 18 rows of 30 give 540 cells. Drawing stops at slot 512, which is column 1 of row 17
             // (17 * 30 + 1 + 1).
@@ -83,7 +83,7 @@ namespace ArtNetMonitor.Views
                     // Scales 0..255 to a bar of 0..35 pixels. For example, 255 gives 35 and 128
                     // gives about 17.6. The bar grows upward from the cell's bottom edge.
                     var value = channel * 35 / 255f ?? 0;
-                    graphics.FillRectangle(startBrush, 1 + x * 37, 1 + y * 37 + 35 - value, 35, value);
+                    graphics.FillRectangle(barBrush, 1 + x * 37, 1 + y * 37 + 35 - value, 35, value);
 
                     // 16 is the horizontal centre of a 35-pixel cell starting at 1. The value is
                     // drawn mid-cell and the slot number along the top.

@@ -38,24 +38,24 @@ namespace ArtNetMonitor.Views
       {
          // Holds whether it was inactive before, so the event fires only on the transition to
          // active.
-         var isActive = !IsActive;
-         var hasData = (Values == null);
+         var wasInactive = !IsActive;
+         var hadNoData = (Values == null);
          _timestamp = DateTime.Now;
          Values = newValues;
-         if (isActive)
+         if (wasInactive)
             OnPropertyChanged("IsActive");
-         if (hasData)
+         if (hadNoData)
             OnPropertyChanged("HasData");
          OnPropertyChanged("Values");
       }
 
       public void Clear()
       {
-         var isActive = !IsActive;
+         var wasInactive = !IsActive;
          var hasData = Values != null;
          _timestamp = DateTime.MinValue;
          Values = null;
-         if (isActive)
+         if (wasInactive)
             OnPropertyChanged("IsActive");
          if (hasData)
             OnPropertyChanged("HasData");

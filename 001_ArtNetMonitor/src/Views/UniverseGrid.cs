@@ -55,7 +55,7 @@ namespace ArtNetMonitor.Views
             {
                foreach (var u in _universeStates)
                {
-                  u.PropertyChanged -= UOnPropertyChanged;
+                  u.PropertyChanged -= UniverseOnPropertyChanged;
                }
             }
             _universeStates = value;
@@ -63,13 +63,13 @@ namespace ArtNetMonitor.Views
             {
                foreach (var u in _universeStates)
                {
-                  u.PropertyChanged += UOnPropertyChanged;
+                  u.PropertyChanged += UniverseOnPropertyChanged;
                }
             }
          }
       }
 
-      private void UOnPropertyChanged(object sender, PropertyChangedEventArgs e)
+      private void UniverseOnPropertyChanged(object sender, PropertyChangedEventArgs e)
       {
          // Painting reads only HasData and IsActive, which change rarely; Values changes on every
          // update.
@@ -206,9 +206,9 @@ namespace ArtNetMonitor.Views
 
       protected virtual void OnPropertyChanged(string propertyName)
       {
-         var a = PropertyChanged;
-         if (a != null)
-            a(this, new PropertyChangedEventArgs(propertyName));
+         var handler = PropertyChanged;
+         if (handler != null)
+            handler(this, new PropertyChangedEventArgs(propertyName));
       }
 
       protected override void Dispose(bool disposing)
