@@ -471,11 +471,9 @@ namespace ArtNetMonitor
         {
             // The "Any" entry shows only its name; adapters show their name followed by the
             // address in brackets.
-            var displayFormat = System.Net.IPAddress.Any.Equals(Address)
+            return System.Net.IPAddress.Any.Equals(Address)
                 ? (Name ?? "")
                 : $"{Name} ({Address})";
-
-            return displayFormat;
         }
     }
 }
