@@ -683,7 +683,7 @@ namespace TextInputPlugin
             /////////////
             //// set font to Arial
 
-            rtbInput.ChangeFontFamily(Convert.ToString("Arial"));
+            rtbInput.ChangeFontFamily("Arial");
 
             // cmbFontSize is in points and needs to be converted to DIPs
             float fontSize = float.Parse("36");
