@@ -27,7 +27,7 @@ namespace Fbx2XFile {
 
 		    int num_args = args.Length;
 		    string arg = "";
-		    string arg2 = "";
+		    string fileName = "";
 
 		    // Later flags override earlier ones, so "/xt /x" ends up as binary output.
 		    for(int i=0; i< num_args; ++i)
@@ -63,9 +63,9 @@ namespace Fbx2XFile {
 					    // flag comes last, it is an error instead.
 					    if( i+1 < num_args )
 					    {
-						    arg2 = args[++i];
+						    fileName = args[++i];
 						    setting.bOutputFileProvided = true;
-						    setting.strOutputFile = GetAbsoluteFileName(arg2.Trim());
+						    setting.strOutputFile = GetAbsoluteFileName(fileName.Trim());
 					    }
 					    else
 					    {
@@ -120,9 +120,9 @@ namespace Fbx2XFile {
 				    {
 					    if( i+1 < num_args )
 					    {
-						    arg2 = args[++i];
+						    fileName = args[++i];
 						    setting.bAnimationFileProvided = true;
-						    setting.strOutputAnimationFile = GetAbsoluteFileName(arg2.Trim());
+						    setting.strOutputAnimationFile = GetAbsoluteFileName(fileName.Trim());
 					    }
 					    else
 					    {
@@ -134,9 +134,9 @@ namespace Fbx2XFile {
 				    {
 					    if( i+1 < num_args )
 					    {
-						    arg2 = args[++i];
+						    fileName = args[++i];
 						    setting.bMaterialFileProvided = true;
-						    setting.strOutputMaterialFile = GetAbsoluteFileName(arg2.Trim());
+						    setting.strOutputMaterialFile = GetAbsoluteFileName(fileName.Trim());
 					    }
 					    else
 					    {
@@ -235,10 +235,10 @@ namespace Fbx2XFile {
 
             // Only relative names get invalid path characters replaced with '_'. The result is
             // then resolved against the current working directory.
-            char[] invalidFileNameChars = System.IO.Path.GetInvalidPathChars();
+            char[] invalidPathChars = System.IO.Path.GetInvalidPathChars();
 
-            for ( int i = 0; i < invalidFileNameChars.Length; ++i )
-                filename = filename.Replace( invalidFileNameChars[i], '_' );
+            for ( int i = 0; i < invalidPathChars.Length; ++i )
+                filename = filename.Replace( invalidPathChars[i], '_' );
 
             return System.IO.Path.Combine( System.IO.Directory.GetCurrentDirectory(), filename );
         }

@@ -68,15 +68,15 @@ namespace Fbx2XFile
             byte[] buffer = new byte[Marshal.SizeOf(t)];
 
             int rawsize = Marshal.SizeOf(t);
-            IntPtr buffer2 = Marshal.AllocHGlobal(rawsize);
+            IntPtr memory = Marshal.AllocHGlobal(rawsize);
             try
             {
-                Marshal.StructureToPtr(t, buffer2, false);
-                Marshal.Copy(buffer2, buffer, 0, rawsize);
+                Marshal.StructureToPtr(t, memory, false);
+                Marshal.Copy(memory, buffer, 0, rawsize);
             }
             finally
             {
-                Marshal.FreeHGlobal(buffer2);
+                Marshal.FreeHGlobal(memory);
             }
             return buffer;
         }
@@ -87,13 +87,13 @@ namespace Fbx2XFile
         public static byte[] ToBytes(string t)
         {
             int len = t.Length + 1;
-            char[] strTemp = new char[len];
-            t.CopyTo(0, strTemp, 0, len - 1);
+            char[] chars = new char[len];
+            t.CopyTo(0, chars, 0, len - 1);
 
             byte[] bytes = new byte[len];
             for (int i = 0; i < len - 1; ++i)
             {
-                bytes[i] = (byte)strTemp[i];
+                bytes[i] = (byte)chars[i];
             }
             bytes[len-1] = (byte)'\0';
             return bytes;

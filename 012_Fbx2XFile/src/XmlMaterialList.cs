@@ -29,14 +29,14 @@ namespace Fbx2XFile
 
 		public static XmlMaterialList Load(String url)
 		{
-			XmlMaterialList object_ = null;
+			XmlMaterialList list = null;
 			System.Xml.Serialization.XmlSerializer xmlSerializer = new System.Xml.Serialization.XmlSerializer(typeof(XmlMaterialList));
 			// Throws if the file is missing.
 			using (System.IO.Stream stream = System.IO.File.Open(url, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read))
 			{
-				object_ = (XmlMaterialList)xmlSerializer.Deserialize(stream);
+				list = (XmlMaterialList)xmlSerializer.Deserialize(stream);
 			}
-			return object_;
+			return list;
 		}
 	}
 }
