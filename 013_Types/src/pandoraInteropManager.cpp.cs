@@ -148,13 +148,13 @@ namespace CL_InteropManager
 			int i;
 
 			bool plugin_load_failure = false;
-			string[] directoryNames = Directory.GetFiles(pluginFolder, "*.dll");
+			string[] paths = Directory.GetFiles(pluginFolder, "*.dll");
 
 			// Only .dll files directly in this folder are loaded here; subfolders are handled by
 			// the recursive call below, each with its own error message.
-			for (i = 0; i < directoryNames.Length; i++)
+			for (i = 0; i < paths.Length; i++)
 			{
-				plugin = LoadPlugin(directoryNames[i], isDarkSkin, pHost);
+				plugin = LoadPlugin(paths[i], isDarkSkin, pHost);
 
 				if (plugin != null)
 				{
@@ -162,9 +162,9 @@ namespace CL_InteropManager
 					// form's window.
 					plugin.Instance.host = pHost;
 					IntPtr handle = plugin.Instance.mainInterface.Handle;
-					int pl = plugin.Instance.pluginId;
-					string pn = plugin.Instance.name;
-					pHost.SendHwndToHost(handle, pn, pl);
+					int pluginId = plugin.Instance.pluginId;
+					string pluginName = plugin.Instance.name;
+					pHost.SendHwndToHost(handle, pluginName, pluginId);
 					m_plugins.Add(plugin);
 				}
 				else
@@ -172,7 +172,7 @@ namespace CL_InteropManager
 					string[] strings;
 					char[] chars = "\\".ToCharArray();
 
-					strings = directoryNames[i].Split(chars);
+					strings = paths[i].Split(chars);
 					// Only the file name after the last backslash is listed, e.g. "a.dll, b.dll, "
 					// followed by a line break.
 					errMsg += strings[strings.Length - 1];
@@ -183,11 +183,11 @@ namespace CL_InteropManager
 
 			// Recursion visits every subfolder depth-first, so plugin ids follow folder order:
 			// files of a folder before those of its subfolders.
-			directoryNames = Directory.GetDirectories(pluginFolder);
+			paths = Directory.GetDirectories(pluginFolder);
 
-			for (i = 0; i < directoryNames.Length; ++i)
+			for (i = 0; i < paths.Length; ++i)
 			{
-				LoadPlugins(directoryNames[i], pHost, isDarkSkin);
+				LoadPlugins(paths[i], pHost, isDarkSkin);
 			}
 
 			if (plugin_load_failure == true)
@@ -245,17 +245,17 @@ namespace CL_InteropManager
 
 							if (Plugin != null)
 							{
-								int temp = Plugin.GetVersion();
+								int pluginVersion = Plugin.GetVersion();
 								// The host revision must parse as an integer; an exact match is
 								// required, so a plugin one revision older or newer is rejected.
 								int PBversion = Convert.ToInt32(new string(InteropGlobals.SvnRevision));
 
-								if (temp != PBversion)
+								if (pluginVersion != PBversion)
 								{
 									string err = "SVN Revision mismatch: PandorasBox: ";
 									err += Convert.ToString(PBversion);
 									err += " , Plugin: ";
-									err += Convert.ToString(temp);
+									err += Convert.ToString(pluginVersion);
 									err += "\r\n";
 									pHost.LogMessage(err);
 									return null;
@@ -310,9 +310,9 @@ namespace CL_InteropManager
 			return null;
 		}
 
-		protected virtual void Dispose(bool A_0)
+		protected virtual void Dispose(bool disposing)
 		{
-			if (A_0)
+			if (disposing)
 			{
 				this.UnloadPluginsFromFolder();
 			}
