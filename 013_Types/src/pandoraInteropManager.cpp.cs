@@ -20,9 +20,8 @@ internal static partial class InteropGlobals
 		for (int i = 0; i < assemblyArray.Length; i++)
 		{
 			Assembly targetAssembly = assemblyArray[i];
-			string temp = args.Name;
 			// Return the found assembly.
-			if (targetAssembly.FullName == temp) return targetAssembly;
+			if (targetAssembly.FullName == args.Name) return targetAssembly;
 		}
 
 		return null;
@@ -36,10 +35,8 @@ internal static partial class InteropGlobals
 			MessageBox.Show("A method called from a plugin could not be found. Please update your files. The application will terminate", "Missing Method Exception");
 		}
 		// Assumes ExceptionObject is an Exception; a non-exception object makes this throw.
-		string temp = (args.ExceptionObject as Exception).Message;
-		Console.WriteLine("MyHandler caught : {0}", temp);
-		ValueType value = args.IsTerminating;
-		Console.WriteLine("Runtime terminating: {0}", value);
+		Console.WriteLine("MyHandler caught : {0}", (args.ExceptionObject as Exception).Message);
+		Console.WriteLine("Runtime terminating: {0}", args.IsTerminating);
 	}
 }
 
