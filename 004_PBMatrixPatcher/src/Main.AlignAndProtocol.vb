@@ -10,27 +10,27 @@ Partial Public Class Main
   ''' selection, on the Patch or Map view, whichever is active.
   ''' </summary>
   Private Sub AlignRightToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AlignRightToolStripMenuItem.Click
-    ' Despite the names, MinX collects the largest right edge (X + width) and MaxX the smallest
-    ' left X. The ±10,000,000 starting values only work while the layout stays inside that range.
-    Dim MaxX As Double = 10000000
-    Dim MinX As Double = -10000000
+    ' MostRight collects the largest right edge (X + width) and MostLeft the smallest left X. The
+    ' ±10,000,000 starting values only work while the layout stays inside that range.
+    Dim MostLeft As Double = 10000000
+    Dim MostRight As Double = -10000000
 
-    For Each DMXFixture As DMXFixture In selectionCollection
+    For Each Fixture As DMXFixture In selectionCollection
       If cmbViewText = "Patch" Then
-        If (DMXFixture.Position.X + DMXFixture.DrawingSize.Width) > MinX Then MinX = (DMXFixture.Position.X + DMXFixture.DrawingSize.Width)
-        If DMXFixture.Position.X < MaxX Then MaxX = DMXFixture.Position.X
+        If (Fixture.Position.X + Fixture.DrawingSize.Width) > MostRight Then MostRight = (Fixture.Position.X + Fixture.DrawingSize.Width)
+        If Fixture.Position.X < MostLeft Then MostLeft = Fixture.Position.X
       End If
       If cmbViewText = "Map" Then
-        If (DMXFixture.MapPosition.X + DMXFixture.MapDrawingSize.Width) > MinX Then MinX = (DMXFixture.MapPosition.X + DMXFixture.MapDrawingSize.Width)
-        If DMXFixture.MapPosition.X < MaxX Then MaxX = DMXFixture.MapPosition.X
+        If (Fixture.MapPosition.X + Fixture.MapDrawingSize.Width) > MostRight Then MostRight = (Fixture.MapPosition.X + Fixture.MapDrawingSize.Width)
+        If Fixture.MapPosition.X < MostLeft Then MostLeft = Fixture.MapPosition.X
       End If
     Next
 
     ' Example: fixtures at X=10 width 20 (edge 30) and X=50 width 5 (edge 55). Both right edges
     ' end up at 55, so the first moves to X=35.
-    For Each DMXFixture As DMXFixture In selectionCollection
-      If cmbViewText = "Patch" Then DMXFixture.Position = New PointF(MinX - DMXFixture.DrawingSize.Width, DMXFixture.Position.Y)
-      If cmbViewText = "Map" Then DMXFixture.MapPosition = New PointF(MinX - DMXFixture.MapDrawingSize.Width, DMXFixture.MapPosition.Y)
+    For Each Fixture As DMXFixture In selectionCollection
+      If cmbViewText = "Patch" Then Fixture.Position = New PointF(MostRight - Fixture.DrawingSize.Width, Fixture.Position.Y)
+      If cmbViewText = "Map" Then Fixture.MapPosition = New PointF(MostRight - Fixture.MapDrawingSize.Width, Fixture.MapPosition.Y)
     Next
 
     ' The undo entry is stored after the move, so it holds the aligned layout.
@@ -40,28 +40,28 @@ Partial Public Class Main
   End Sub
 
   ''' <summary>
-  ''' Puts every selected fixture's top at the smallest Y in the selection. Here MaxY collects that
-  ''' smallest Y.
+  ''' Puts every selected fixture's top at the smallest Y in the selection. Here MostTop collects
+  ''' that smallest Y.
   ''' </summary>
   Private Sub AlignTopToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AlignTopToolStripMenuItem.Click
 
-    Dim MaxY As Double = 10000000
-    Dim MinY As Double = -10000000
+    Dim MostTop As Double = 10000000
+    Dim MostBottom As Double = -10000000
 
-    For Each DMXFixture As DMXFixture In selectionCollection
+    For Each Fixture As DMXFixture In selectionCollection
       If cmbViewText = "Patch" Then
-        If (DMXFixture.Position.Y + DMXFixture.DrawingSize.Height) > MinY Then MinY = (DMXFixture.Position.Y + DMXFixture.DrawingSize.Height)
-        If DMXFixture.Position.Y < MaxY Then MaxY = DMXFixture.Position.Y
+        If (Fixture.Position.Y + Fixture.DrawingSize.Height) > MostBottom Then MostBottom = (Fixture.Position.Y + Fixture.DrawingSize.Height)
+        If Fixture.Position.Y < MostTop Then MostTop = Fixture.Position.Y
       End If
       If cmbViewText = "Map" Then
-        If (DMXFixture.MapPosition.Y + DMXFixture.MapDrawingSize.Height) > MinY Then MinY = (DMXFixture.MapPosition.Y + DMXFixture.MapDrawingSize.Height)
-        If DMXFixture.MapPosition.Y < MaxY Then MaxY = DMXFixture.MapPosition.Y
+        If (Fixture.MapPosition.Y + Fixture.MapDrawingSize.Height) > MostBottom Then MostBottom = (Fixture.MapPosition.Y + Fixture.MapDrawingSize.Height)
+        If Fixture.MapPosition.Y < MostTop Then MostTop = Fixture.MapPosition.Y
       End If
     Next
 
-    For Each DMXFixture As DMXFixture In selectionCollection
-      If cmbViewText = "Patch" Then DMXFixture.Position = New PointF(DMXFixture.Position.X, MaxY)
-      If cmbViewText = "Map" Then DMXFixture.MapPosition = New PointF(DMXFixture.MapPosition.X, MaxY)
+    For Each Fixture As DMXFixture In selectionCollection
+      If cmbViewText = "Patch" Then Fixture.Position = New PointF(Fixture.Position.X, MostTop)
+      If cmbViewText = "Map" Then Fixture.MapPosition = New PointF(Fixture.MapPosition.X, MostTop)
     Next
 
     Invalidate()
@@ -71,26 +71,26 @@ Partial Public Class Main
 
   ''' <summary>
   ''' Moves each selected fixture so its bottom edge (Y + height) meets the lowest bottom edge in
-  ''' the selection. Here MinY collects that largest bottom edge.
+  ''' the selection. Here MostBottom collects that largest bottom edge.
   ''' </summary>
   Private Sub AlignBottomToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AlignBottomToolStripMenuItem.Click
-    Dim MaxY As Double = 10000000
-    Dim MinY As Double = -10000000
+    Dim MostTop As Double = 10000000
+    Dim MostBottom As Double = -10000000
 
-    For Each DMXFixture As DMXFixture In selectionCollection
+    For Each Fixture As DMXFixture In selectionCollection
       If cmbViewText = "Patch" Then
-        If (DMXFixture.Position.Y + DMXFixture.DrawingSize.Height) > MinY Then MinY = (DMXFixture.Position.Y + DMXFixture.DrawingSize.Height)
-        If DMXFixture.Position.Y < MaxY Then MaxY = DMXFixture.Position.Y
+        If (Fixture.Position.Y + Fixture.DrawingSize.Height) > MostBottom Then MostBottom = (Fixture.Position.Y + Fixture.DrawingSize.Height)
+        If Fixture.Position.Y < MostTop Then MostTop = Fixture.Position.Y
       End If
       If cmbViewText = "Map" Then
-        If (DMXFixture.MapPosition.Y + DMXFixture.MapDrawingSize.Height) > MinY Then MinY = (DMXFixture.MapPosition.Y + DMXFixture.MapDrawingSize.Height)
-        If DMXFixture.MapPosition.Y < MaxY Then MaxY = DMXFixture.MapPosition.Y
+        If (Fixture.MapPosition.Y + Fixture.MapDrawingSize.Height) > MostBottom Then MostBottom = (Fixture.MapPosition.Y + Fixture.MapDrawingSize.Height)
+        If Fixture.MapPosition.Y < MostTop Then MostTop = Fixture.MapPosition.Y
       End If
     Next
 
-    For Each DMXFixture As DMXFixture In selectionCollection
-      If cmbViewText = "Patch" Then DMXFixture.Position = New PointF(DMXFixture.Position.X, MinY - DMXFixture.DrawingSize.Height)
-      If cmbViewText = "Map" Then DMXFixture.MapPosition = New PointF(DMXFixture.MapPosition.X, MinY - DMXFixture.MapDrawingSize.Height)
+    For Each Fixture As DMXFixture In selectionCollection
+      If cmbViewText = "Patch" Then Fixture.Position = New PointF(Fixture.Position.X, MostBottom - Fixture.DrawingSize.Height)
+      If cmbViewText = "Map" Then Fixture.MapPosition = New PointF(Fixture.MapPosition.X, MostBottom - Fixture.MapDrawingSize.Height)
     Next
 
     Invalidate()
@@ -102,16 +102,16 @@ Partial Public Class Main
   ''' Hiding only sets a flag on each fixture, and no undo entry is stored.
   ''' </summary>
   Private Sub HideSelectionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideSelectionToolStripMenuItem.Click
-    For Each DMXFixture As DMXFixture In selectionCollection
-      DMXFixture.Hidden = True
+    For Each Fixture As DMXFixture In selectionCollection
+      Fixture.Hidden = True
     Next
     Invalidate()
     Panel1.Refresh()
   End Sub
 
   Private Sub UnHideAllToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UnHideAllToolStripMenuItem.Click
-    For Each DMXFixture As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-      DMXFixture.Value.Hidden = False
+    For Each Fixture As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+      Fixture.Value.Hidden = False
     Next
     Invalidate()
     Panel1.Refresh()
@@ -181,13 +181,13 @@ Partial Public Class Main
   End Sub
 
   Private Sub ConvertCSVToReMapFXToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConvertCSVToReMapFXToolStripMenuItem.Click
-    Dim fileSize As System.Drawing.Size
-    Dim fileMap As Point() = Nothing
-    Dim fileLook As Point() = Nothing
+    Dim mapSize As System.Drawing.Size
+    Dim sourcePixels As Point() = Nothing
+    Dim targetPixels As Point() = Nothing
     ' Loading must run first. Converting reads the size and the two point arrays that loading
     ' sets.
-    ExportUVMapBitmap.LoadCSVRemapFile(fileSize, fileMap, fileLook)
-    ExportUVMapBitmap.ConvertCSVToMap(fileSize, fileMap, fileLook)
+    ExportUVMapBitmap.LoadCSVRemapFile(mapSize, sourcePixels, targetPixels)
+    ExportUVMapBitmap.ConvertCSVToMap(mapSize, sourcePixels, targetPixels)
   End Sub
 
   Private Sub cbxSizeLink_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxSizeLink.CheckedChanged

@@ -186,15 +186,15 @@ Partial Public Class Main
         End If
         If mousehit = True Then
             If InputMode = Inputmodes.moveItem And m_MouseInUse = True And e.Button = Windows.Forms.MouseButtons.Left Then
-                Dim delta As Point
+                Dim newPosition As Point
                 For Each item As DMXFixture In Me.selectionCollection
                     If item.Selected = True Then
                         If cmbViewText = "Patch" Then
                             ' The move is the change in grid cells since the previous move event,
                             ' so lastXpos and lastYpos must be stored at the end of this handler.
                             ' Dragging two cells right adds 2 to X.
-                            delta = New Point(item.Position.X + CurrentPositionX - lastXpos, item.Position.Y + CurrentPositionY - lastYpos)
-                            item.Position = delta
+                            newPosition = New Point(item.Position.X + CurrentPositionX - lastXpos, item.Position.Y + CurrentPositionY - lastYpos)
+                            item.Position = newPosition
                             ' The text boxes show coordinates only for a single selection.
                             If Me.selectionCollection.Count <= 1 Then
                                 txtLocX.Text = item.Position.X
@@ -202,8 +202,8 @@ Partial Public Class Main
                             End If
                         End If
                         If cmbViewText = "Map" Then
-                            delta = New Point(item.MapPosition.X + CurrentPositionX - lastXpos, item.MapPosition.Y + CurrentPositionY - lastYpos)
-                            item.MapPosition = delta
+                            newPosition = New Point(item.MapPosition.X + CurrentPositionX - lastXpos, item.MapPosition.Y + CurrentPositionY - lastYpos)
+                            item.MapPosition = newPosition
                             If Me.selectionCollection.Count <= 1 Then
                                 txtLocX.Text = item.MapPosition.X
                                 txtLocY.Text = item.MapPosition.Y
@@ -229,14 +229,14 @@ Partial Public Class Main
                     Dim factor As Double
                     mousedelta = New Point(x - mousedeltastart.X, y - mousedeltastart.Y)
 
-                    Dim BothForDeltas As Integer
+                    Dim combinedDelta As Integer
                     ' The factor grows as the mouse moves right or up from mousedeltastart. For
                     ' example, dx 40 and dy -10 give 1 + 50 / 200 = 1.25.
-                    BothForDeltas = mousedelta.X - mousedelta.Y
+                    combinedDelta = mousedelta.X - mousedelta.Y
                     If mousedelta.X > 0 Then
-                        factor = 1 + (BothForDeltas / 200)
+                        factor = 1 + (combinedDelta / 200)
                     Else
-                        factor = 1 + (BothForDeltas / 200)
+                        factor = 1 + (combinedDelta / 200)
                     End If
                     For Each item As DMXFixture In Me.selectionCollection
                         If item.Selected Then
@@ -246,14 +246,14 @@ Partial Public Class Main
                                 ' outside 1..2047 keeps its size for this event.
                                 If CInt(item.DrawingStartSize.Width * factor) > 0 And CInt(item.DrawingStartSize.Width * factor) < 2048 Then
                                     If CInt(item.DrawingStartSize.Height * factor) > 0 And CInt(item.DrawingStartSize.Height * factor) < 2048 Then
-                                        Dim wstart, hstart As Double
+                                        Dim widthGrowth, heightGrowth As Double
                                         ' This is the growth since the last event. Shifting the
                                         ' position back by half of it keeps the centre fixed. For
                                         ' example, a width of 40 growing to 50 moves X left by 5.
-                                        wstart = (item.DrawingStartSize.Width * factor) - item.DrawingSize.Width
-                                        hstart = (item.DrawingStartSize.Height * factor) - item.DrawingSize.Height
+                                        widthGrowth = (item.DrawingStartSize.Width * factor) - item.DrawingSize.Width
+                                        heightGrowth = (item.DrawingStartSize.Height * factor) - item.DrawingSize.Height
                                         item.DrawingSize = New SizeF(item.DrawingStartSize.Width * factor, item.DrawingStartSize.Height * factor)
-                                        item.Position = New PointF(item.Position.X - (wstart / 2), item.Position.Y - (hstart / 2))
+                                        item.Position = New PointF(item.Position.X - (widthGrowth / 2), item.Position.Y - (heightGrowth / 2))
                                         If Me.selectionCollection.Count <= 1 Then
                                             ' The size is shown as a percent of the fixture's
                                             ' Size. A DrawingSize width of 150 with a Size width
@@ -267,13 +267,13 @@ Partial Public Class Main
                             If cmbViewText = "Map" Then
                                 If CInt(item.MapDrawingStartSize.Width * factor) > 0 And CInt(item.MapDrawingStartSize.Width * factor) < 2048 Then
                                     If CInt(item.MapDrawingStartSize.Height * factor) > 0 And CInt(item.MapDrawingStartSize.Height * factor) < 2048 Then
-                                        Dim wstart, hstart As Double
-                                        wstart = (item.MapDrawingStartSize.Width * factor) - item.MapDrawingSize.Width
-                                        hstart = (item.MapDrawingStartSize.Height * factor) - item.MapDrawingSize.Height
+                                        Dim widthGrowth, heightGrowth As Double
+                                        widthGrowth = (item.MapDrawingStartSize.Width * factor) - item.MapDrawingSize.Width
+                                        heightGrowth = (item.MapDrawingStartSize.Height * factor) - item.MapDrawingSize.Height
                                         ' New Size rounds the map size to whole pixels, while the
                                         ' patch view keeps fractions in a SizeF.
                                         item.MapDrawingSize = New Size(item.MapDrawingStartSize.Width * factor, item.MapDrawingStartSize.Height * factor)
-                                        item.MapPosition = New PointF(item.MapPosition.X - (wstart / 2), item.MapPosition.Y - (hstart / 2))
+                                        item.MapPosition = New PointF(item.MapPosition.X - (widthGrowth / 2), item.MapPosition.Y - (heightGrowth / 2))
                                         If Me.selectionCollection.Count <= 1 Then
                                             txtSizeW.Text = item.MapDrawingSize.Width / (item.MapSize.Width / 100)
                                             txtSizeH.Text = item.MapDrawingSize.Height / (item.MapSize.Height / 100)
@@ -300,14 +300,14 @@ Partial Public Class Main
                     Dim factor As Double
                     mousedelta = New Point(x - mousedeltastart.X, y - mousedeltastart.Y)
 
-                    Dim BothForDeltas As Integer
+                    Dim combinedDelta As Integer
                     ' Group scaling uses dx + dy. For example, 20 and 20 give a factor of 1.2.
                     ' Only sizes change here and positions stay put.
-                    BothForDeltas = mousedelta.X + mousedelta.Y
+                    combinedDelta = mousedelta.X + mousedelta.Y
                     If mousedelta.X > 0 Then
-                        factor = 1 + (BothForDeltas / 200)
+                        factor = 1 + (combinedDelta / 200)
                     Else
-                        factor = 1 + (BothForDeltas / 200)
+                        factor = 1 + (combinedDelta / 200)
                     End If
                     For Each item As DMXFixture In Me.selectionCollection
                         If item.Selected Then
@@ -394,17 +394,17 @@ Partial Public Class Main
                         If item.Selected Then
                             If cmbViewText = "Patch" Then
                                 ' Each position is rotated from its start position about
-                                ' CenterRotateGourpPT rather than from its current position, so
+                                ' CenterRotateGroupPT rather than from its current position, so
                                 ' repeated events add no drift. The fixture's own angle turns by
                                 ' the same amount, so its orientation follows its orbit.
-                                item.Position = Rotate(item.PositionStart, CenterRotateGourpPT, angledelta)
+                                item.Position = Rotate(item.PositionStart, CenterRotateGroupPT, angledelta)
                                 item.Rotation = item.RotationStart + angledelta
                                 If Me.selectionCollection.Count <= 1 Then
                                     txtAngle.Text = item.Rotation
                                 End If
                             End If
                             If cmbViewText = "Map" Then
-                                item.MapPosition = Rotate(item.MapPositionStart, CenterRotateGourpPT, angledelta)
+                                item.MapPosition = Rotate(item.MapPositionStart, CenterRotateGroupPT, angledelta)
                                 item.MapRotation = item.MapRotationStart + angledelta
                                 If Me.selectionCollection.Count <= 1 Then
                                     txtAngle.Text = item.MapRotation
@@ -464,16 +464,16 @@ Partial Public Class Main
     ''' </summary>
     Private Function Rotate(ByVal FixturePos As PointF, ByVal CenterPos As PointF, ByVal angle As Double) As PointF
 
-        Dim tempX, tempY As Double
+        Dim relativeX, relativeY As Double
         Dim angleInRadians As Double
         Dim rotatedX, rotatedY As Double
 
-        tempX = FixturePos.X - CenterPos.X
-        tempY = FixturePos.Y - CenterPos.Y
+        relativeX = FixturePos.X - CenterPos.X
+        relativeY = FixturePos.Y - CenterPos.Y
 
         angleInRadians = (Math.PI * angle) / 180
-        rotatedX = ((tempX * Math.Cos(angleInRadians)) - (tempY * Math.Sin(angleInRadians)))
-        rotatedY = ((tempX * Math.Sin(angleInRadians)) + (tempY * Math.Cos(angleInRadians)))
+        rotatedX = ((relativeX * Math.Cos(angleInRadians)) - (relativeY * Math.Sin(angleInRadians)))
+        rotatedY = ((relativeX * Math.Sin(angleInRadians)) + (relativeY * Math.Cos(angleInRadians)))
 
         Return New PointF(rotatedX + CenterPos.X, rotatedY + CenterPos.Y)
     End Function

@@ -124,15 +124,15 @@ Partial Public Class Main
 
                 ' A type's cached images are dropped only when no remaining patched fixture uses
                 ' that name.
-                Dim othersARE As Boolean = False
+                Dim typeStillUsed As Boolean = False
                 For Each F As String In selectedFixtureTypes
-                    othersARE = False
+                    typeStillUsed = False
                     For Each P As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
                         If P.Value.Name = F Then
-                            othersARE = True
+                            typeStillUsed = True
                         End If
                     Next
-                    If othersARE = False Then
+                    If typeStillUsed = False Then
                         If FixturePixelImageList.ContainsKey(F) Then
                             FixturePixelImageList.Remove(F)
                         End If
@@ -241,22 +241,22 @@ Partial Public Class Main
             ElseIf e.Shift = True And e.KeyCode = Keys.Left Then
                 ' Shift+arrow nudges every selected fixture by one pixel in the current view. It
                 ' moves Position in Patch view and MapPosition in Map view.
-                Dim newPoint1 As Point
+                Dim newPoint As Point
                 For Each F As DMXFixture In selectionCollection
                     If F.Selected = True Then
                         If cmbViewText = "Patch" Then
-                            newPoint1 = New Point((F.Position.X - 1), F.Position.Y)
-                            F.Position = newPoint1
+                            newPoint = New Point((F.Position.X - 1), F.Position.Y)
+                            F.Position = newPoint
                         End If
                         If cmbViewText = "Map" Then
-                            newPoint1 = New Point((F.MapPosition.X - 1), F.MapPosition.Y)
-                            F.MapPosition = newPoint1
+                            newPoint = New Point((F.MapPosition.X - 1), F.MapPosition.Y)
+                            F.MapPosition = newPoint
                         End If
                         ' The location boxes follow the fixture only when a single one is
                         ' selected.
                         If selectionCollection.Count <= 1 Then
-                            txtLocX.Text = newPoint1.X
-                            txtLocY.Text = newPoint1.Y
+                            txtLocX.Text = newPoint.X
+                            txtLocY.Text = newPoint.Y
                         End If
                     End If
                 Next
@@ -395,9 +395,9 @@ Partial Public Class Main
 
         ' This is a snapshot of the combo box items, so it must follow ResetAdapterList. With no
         ' adapters the array is empty.
-        ReDim Me.NetworkAdpaterList(Me.txtAdapter.Items.Count - 1)
+        ReDim Me.NetworkAdapterList(Me.txtAdapter.Items.Count - 1)
         For i = 0 To Me.txtAdapter.Items.Count - 1
-            Me.NetworkAdpaterList(i) = txtAdapter.Items(i)
+            Me.NetworkAdapterList(i) = txtAdapter.Items(i)
         Next
 
         'Startup initiate collections and variables:
@@ -480,14 +480,14 @@ Partial Public Class Main
     ''' </summary>
     Public Sub FixtureListChanged()
         trvFixtures.Nodes.Clear()
-        Dim FolderData As New SortedList
+        Dim Manufacturers As New SortedList
 
         For Each FixtureData As DMXFixture In DMXFixturelist
-            If FolderData.ContainsKey(FixtureData.Manufacturer) = False AndAlso FixtureData.Manufacturer <> "" Then
-                FolderData.Add(FixtureData.Manufacturer, FixtureData.Manufacturer)
+            If Manufacturers.ContainsKey(FixtureData.Manufacturer) = False AndAlso FixtureData.Manufacturer <> "" Then
+                Manufacturers.Add(FixtureData.Manufacturer, FixtureData.Manufacturer)
             End If
         Next
-        Dim nodeList As IDictionaryEnumerator = FolderData.GetEnumerator()
+        Dim nodeList As IDictionaryEnumerator = Manufacturers.GetEnumerator()
         Dim nodeItem As DictionaryEntry
         Do While nodeList.MoveNext
             nodeItem = nodeList.Current
@@ -496,13 +496,13 @@ Partial Public Class Main
 
         For Each FixtureData As DMXFixture In DMXFixturelist
             If FixtureData.Manufacturer <> "" AndAlso Me.trvFixtures.Nodes.ContainsKey(FixtureData.Manufacturer) = True Then
-                Dim FolderDirectory As System.Windows.Forms.TreeNode = Me.trvFixtures.Nodes(FixtureData.Manufacturer)
+                Dim ManufacturerNode As System.Windows.Forms.TreeNode = Me.trvFixtures.Nodes(FixtureData.Manufacturer)
                 ' Node Name and Text both hold the fixture name, and the parent node is the one
                 ' keyed by its manufacturer.
-                Dim lvitem As New TreeNode(FixtureData.Name)
-                lvitem.Name = FixtureData.Name
-                lvitem.Text = FixtureData.Name
-                FolderDirectory.Nodes.Add(lvitem)
+                Dim fixtureNode As New TreeNode(FixtureData.Name)
+                fixtureNode.Name = FixtureData.Name
+                fixtureNode.Text = FixtureData.Name
+                ManufacturerNode.Nodes.Add(fixtureNode)
             End If
         Next
     End Sub

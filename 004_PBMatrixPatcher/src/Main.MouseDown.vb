@@ -109,7 +109,7 @@ Partial Public Class Main
         If InputMode = Inputmodes.addItem Then
 
             Dim myFixture As New DMXFixture
-            Dim s As String
+            Dim imagePath As String
             Dim fimg As Image
             Dim sfimg As Image
             Dim mimg As Image
@@ -166,29 +166,29 @@ Partial Public Class Main
                 myFixture.MapSize = myFixture.Size
                 myFixture.MapDrawingSize = New Size(myFixture.InitDrawingSizeWidth, myFixture.InitDrawingSizeHeight)
 
-                s = Application.StartupPath & "\data\matrixtypes\"
+                imagePath = Application.StartupPath & "\data\matrixtypes\"
 
                 'Loads normal and selected pixel matrix image
-                If (Not FixturePixelImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(s & myFixture.Name & "_px.png")) Then
+                If (Not FixturePixelImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_px.png")) Then
                     ' Images are cached per fixture type name and read from data\matrixtypes
                     ' under the startup folder. A type is loaded the first time it is placed;
                     ' a missing file leaves no cache entry and is looked for again on the next
                     ' placement.
-                    fms = New FileStream(s & myFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
+                    fms = New FileStream(imagePath & myFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
                     fimg = Image.FromStream(fms)
                     fms.Close()
                     FixturePixelImageList.Add(myFixture.Name, CType(fimg, Bitmap))
                 End If
 
-                If (Not FixturePixelSelectedImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(s & myFixture.Name & "_pxSel.png")) Then
-                    fms = New FileStream(s & myFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
+                If (Not FixturePixelSelectedImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_pxSel.png")) Then
+                    fms = New FileStream(imagePath & myFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
                     sfimg = Image.FromStream(fms)
                     fms.Close()
                     FixturePixelSelectedImageList.Add(myFixture.Name, CType(sfimg, Bitmap))
                 End If
                 'Loads normal and selected matrix image for map view
-                If (Not FixtureMapImageList.Contains(myFixture.Name)) AndAlso (File.Exists(s & myFixture.Name & "_map.png")) Then
-                    fms = New FileStream(s & myFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
+                If (Not FixtureMapImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_map.png")) Then
+                    fms = New FileStream(imagePath & myFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
                     mimg = Image.FromStream(fms)
                     fms.Close()
                     ' The two map lists are checked with Contains and take the image first and
@@ -196,8 +196,8 @@ Partial Public Class Main
                     FixtureMapImageList.Add(mimg, myFixture.Name)
                 End If
 
-                If (Not FixtureMapSelectedImageList.Contains(myFixture.Name)) AndAlso (File.Exists(s & myFixture.Name & "_mapSel.png")) Then
-                    fms = New FileStream(s & myFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
+                If (Not FixtureMapSelectedImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_mapSel.png")) Then
+                    fms = New FileStream(imagePath & myFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
                     smimg = Image.FromStream(fms)
                     fms.Close()
                     FixtureMapSelectedImageList.Add(smimg, myFixture.Name)
@@ -303,69 +303,69 @@ Partial Public Class Main
                 Dim bx As Integer = x
                 Dim by As Integer = y
 
-                Dim fvrect As Boolean = False
+                Dim fixtureHit As Boolean = False
                 ' search for intersection with
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                    fvrect = False
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                    fixtureHit = False
 
                     'verifies panel view to select the correct parameters for the spatial detection of the points
                     If cmbViewText = "Patch" Then
-                        Dim p1 As New Point(kvp2.Value.Position.X, kvp2.Value.Position.Y)
-                        Dim s1 As New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.Position.X, kvp.Value.Position.Y)
+                        Dim s1 As New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
                     End If
 
                     If cmbViewText = "Map" Then
-                        Dim p1 As New Point(kvp2.Value.MapPosition.X, kvp2.Value.MapPosition.Y)
-                        Dim s1 As New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.MapPosition.X, kvp.Value.MapPosition.Y)
+                        Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                     End If
 
                     ' The hit test uses the press in pixels, not the snapped grid cell,
                     ' against the outline of the view that was pressed.
-                    If (cmbViewText = "Patch") AndAlso (Pointinpolygon(kvp2.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by)) Then
-                        fvrect = True
+                    If (cmbViewText = "Patch") AndAlso (Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by)) Then
+                        fixtureHit = True
                     End If
 
-                    If (cmbViewText = "Map") AndAlso (Pointinpolygon(kvp2.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by)) Then
-                        fvrect = True
+                    If (cmbViewText = "Map") AndAlso (Pointinpolygon(kvp.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by)) Then
+                        fixtureHit = True
                     End If
 
-                    ' evaluates each of the two fvrect cases
-                    If fvrect Then
+                    ' evaluates each of the two fixtureHit cases
+                    If fixtureHit Then
                         ' yes - select the Fixture
-                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Patch)
-                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Map)
+                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Patch)
+                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Map)
 
                         mousehit = True
                         ' store the last index
-                        SelectionIndex = kvp2.Value.index
+                        SelectionIndex = kvp.Value.index
 
                         ' if shift button is pressed then ...
                         If multiselect Then
                             ' With multiselect the hit fixture is toggled and the rest of the
                             ' selection is left alone.
-                            If selectionCollection.Contains(kvp2.Value.index) Then
+                            If selectionCollection.Contains(kvp.Value.index) Then
 
-                                selectionCollection.Remove(kvp2.Value.index)
-                                kvp2.Value.Selected = False
+                                selectionCollection.Remove(kvp.Value.index)
+                                kvp.Value.Selected = False
                             Else
 
-                                selectionCollection.Add(kvp2.Value, kvp2.Value.index)
-                                kvp2.Value.Selected = True
+                                selectionCollection.Add(kvp.Value, kvp.Value.index)
+                                kvp.Value.Selected = True
                             End If
                         Else ' no shift button pressed
                             ' test if selection is present in selection collection
-                            If Not selectionCollection.Contains(kvp2.Value.index) Then
+                            If Not selectionCollection.Contains(kvp.Value.index) Then
                                 ' otherwise add current Fixture at start of collection
-                                selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                                selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                                 ' set selected to true
-                                kvp2.Value.Selected = True
+                                kvp.Value.Selected = True
 
                                 ' remove all other elements from selection
                                 ' with index different from current selected Fixture Index
                                 For Each sel As DMXFixture In selectionCollection
                                     ' test for different Fixture indizes in selection list
-                                    If sel.index <> kvp2.Value.index Then
+                                    If sel.index <> kvp.Value.index Then
                                         ' is Fixture in collection?
                                         If selectionCollection.Contains(sel.index) Then
                                             ' yes Fixture is in collection
@@ -390,15 +390,15 @@ Partial Public Class Main
                         ' single selection here. A selection of two or more is left untouched.
                         If selectionCollection.Count < 2 Then
 
-                            If selectionCollection.Contains(kvp2.Value.index) Then
+                            If selectionCollection.Contains(kvp.Value.index) Then
 
-                                selectionCollection.Remove(kvp2.Value.index)
-                                kvp2.Value.Selected = False
+                                selectionCollection.Remove(kvp.Value.index)
+                                kvp.Value.Selected = False
                             End If
                         End If
                     End If
 
-                Next kvp2
+                Next kvp
 
             ElseIf InputMode = Inputmodes.scaleItem Then
 
@@ -420,59 +420,59 @@ Partial Public Class Main
 
                 ' search for intersection , check selection collection from last to first selection
 
-                Dim fvrect As Boolean = False
+                Dim fixtureHit As Boolean = False
 
                 ' search for intersection with
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
                     'verifies panel view to select the correct parameters for the spatial detection of the points
-                    fvrect = False
+                    fixtureHit = False
                     If cmbViewText = "Patch" Then
-                        Dim p1 As New Point(kvp2.Value.Position.X, kvp2.Value.Position.Y)
-                        Dim s1 As New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.Position.X, kvp.Value.Position.Y)
+                        Dim s1 As New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
                     End If
 
                     If cmbViewText = "Map" Then
-                        Dim p1 As New Point(kvp2.Value.MapPosition.X, kvp2.Value.MapPosition.Y)
-                        Dim s1 As New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.MapPosition.X, kvp.Value.MapPosition.Y)
+                        Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                     End If
 
-                    If (cmbViewText = "Patch") AndAlso Pointinpolygon(kvp2.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
-                        fvrect = True
+                    If (cmbViewText = "Patch") AndAlso Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
+                        fixtureHit = True
                     End If
 
-                    If cmbViewText = "Map" AndAlso Pointinpolygon(kvp2.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
-                        fvrect = True
+                    If cmbViewText = "Map" AndAlso Pointinpolygon(kvp.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
+                        fixtureHit = True
                     End If
 
-                    ' evaluates each of the two fvrect cases
-                    If fvrect Then
+                    ' evaluates each of the two fixtureHit cases
+                    If fixtureHit Then
 
-                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Patch)
-                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Map)
+                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Patch)
+                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Map)
 
                         mousehit = True
                         ' store last array index of selected Fixture
                         ' store the last index
-                        SelectionIndex = kvp2.Value.index
+                        SelectionIndex = kvp.Value.index
 
                         ' test if selection is present in selection collection
-                        If Not selectionCollection.Contains(kvp2.Value.index) Then
+                        If Not selectionCollection.Contains(kvp.Value.index) Then
                             ' yes
-                            selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                            selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                             ' set selected to true
-                            kvp2.Value.Selected = True
+                            kvp.Value.Selected = True
                             ' set DrawingStart and DrawingStartSize for all resizable items
-                            kvp2.Value.DrawingStartSize = New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
+                            kvp.Value.DrawingStartSize = New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
                             ' Both views' sizes are stored as the scale baseline, whichever
                             ' view was pressed.
-                            kvp2.Value.MapDrawingStartSize = New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
+                            kvp.Value.MapDrawingStartSize = New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                         End If
                         Exit For
 
                     End If
 
-                Next kvp2
+                Next kvp
                 ' test if no pattern was hit, if not then clear selection
                 If Not mousehit Then
                     ClearSelection()
@@ -480,21 +480,21 @@ Partial Public Class Main
 
                 ' Start position and rotation are stored only for the pressed view, after the
                 ' selection is final.
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                    If kvp2.Value.Selected Then
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                    If kvp.Value.Selected Then
                         If cmbViewText = "Patch" Then
-                            kvp2.Value.PositionStart = kvp2.Value.Position
-                            kvp2.Value.RotationStart = kvp2.Value.Rotation
+                            kvp.Value.PositionStart = kvp.Value.Position
+                            kvp.Value.RotationStart = kvp.Value.Rotation
                         End If
                         If cmbViewText = "Map" Then
-                            kvp2.Value.MapPositionStart = kvp2.Value.MapPosition
-                            kvp2.Value.MapRotationStart = kvp2.Value.MapRotation
+                            kvp.Value.MapPositionStart = kvp.Value.MapPosition
+                            kvp.Value.MapRotationStart = kvp.Value.MapRotation
                         End If
 
                         mousehit = True
 
                     End If
-                Next kvp2
+                Next kvp
 
             ElseIf InputMode = Inputmodes.rotateItem Then
 
@@ -516,60 +516,60 @@ Partial Public Class Main
 
                 ' search for intersection , check selection collection from last to first selection
 
-                Dim fvrect As Boolean = False
+                Dim fixtureHit As Boolean = False
 
                 ' search for intersection with
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
                     'verifies panel view to select the correct parameters for the spatial detection of the points
-                    fvrect = False
+                    fixtureHit = False
                     If cmbViewText = "Patch" Then
-                        Dim p1 As New Point(kvp2.Value.Position.X, kvp2.Value.Position.Y)
-                        Dim s1 As New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.Position.X, kvp.Value.Position.Y)
+                        Dim s1 As New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
                     End If
 
                     If cmbViewText = "Map" Then
-                        Dim p1 As New Point(kvp2.Value.MapPosition.X, kvp2.Value.MapPosition.Y)
-                        Dim s1 As New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.MapPosition.X, kvp.Value.MapPosition.Y)
+                        Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                     End If
 
-                    If cmbViewText = "Patch" AndAlso Pointinpolygon(kvp2.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
-                        fvrect = True
+                    If cmbViewText = "Patch" AndAlso Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
+                        fixtureHit = True
                     End If
 
-                    If cmbViewText = "Map" AndAlso Pointinpolygon(kvp2.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
-                        fvrect = True
+                    If cmbViewText = "Map" AndAlso Pointinpolygon(kvp.Value.Map_ImagePointsSelectionCheck(m_GridSpace), bx, by) Then
+                        fixtureHit = True
                     End If
 
-                    ' evaluates each of the two fvrect cases
-                    If fvrect Then
+                    ' evaluates each of the two fixtureHit cases
+                    If fixtureHit Then
 
-                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Patch)
-                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Map)
+                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Patch)
+                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Map)
 
                         mousehit = True
                         ' store last array index of selected Fixture
                         ' store the last index
-                        SelectionIndex = kvp2.Value.index
+                        SelectionIndex = kvp.Value.index
 
                         ' test if selection is present in selection collection
-                        If Not selectionCollection.Contains(kvp2.Value.index) Then
+                        If Not selectionCollection.Contains(kvp.Value.index) Then
                             ' yes
-                            selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                            selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                             ' set selected to true
-                            kvp2.Value.Selected = True
+                            kvp.Value.Selected = True
                             ' Both rotation baselines are stored here, unlike the scale
                             ' branch, which stores only the pressed view's start after the
                             ' loop.
-                            kvp2.Value.RotationStart = kvp2.Value.Rotation
+                            kvp.Value.RotationStart = kvp.Value.Rotation
 
-                            kvp2.Value.MapRotationStart = kvp2.Value.MapRotation
+                            kvp.Value.MapRotationStart = kvp.Value.MapRotation
 
                         End If
                         Exit For
 
                     End If
-                Next kvp2
+                Next kvp
 
             ElseIf InputMode = Inputmodes.rotateGroup Then
 
@@ -590,48 +590,48 @@ Partial Public Class Main
                 mousehit = False
 
                 ' Loop that cycles through all the patches objects (Fixtures).  
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
 
                     ' In group rotation every fixture is tested. There is no Exit For, so
                     ' later hits are processed as well.
                     If cmbViewText = "Patch" Then
-                        Dim p1 As New Point(kvp2.Value.Position.X, kvp2.Value.Position.Y)
-                        Dim s1 As New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
-                        If Pointinpolygon(kvp2.Value.ImagePointsSelectionCheck(m_GridSpace), x, y) Then
+                        Dim p1 As New Point(kvp.Value.Position.X, kvp.Value.Position.Y)
+                        Dim s1 As New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
+                        If Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), x, y) Then
 
                             ' store last array index of selected Fixture
                             ' store the last index
                             ' Flag is set here to indicate successful click
                             mousehit = True
-                            SelectionIndex = kvp2.Value.index
+                            SelectionIndex = kvp.Value.index
 
                             ' if shift button is pressed then ...
                             If multiselect Then
                                 ' yes controll select
                                 ' unselect previous selsected Fixture
-                                If selectionCollection.Contains(kvp2.Value.index) Then
+                                If selectionCollection.Contains(kvp.Value.index) Then
 
-                                    selectionCollection.Remove(kvp2.Value.index)
-                                    kvp2.Value.Selected = False
+                                    selectionCollection.Remove(kvp.Value.index)
+                                    kvp.Value.Selected = False
                                 Else
                                     ' add Fixture to collection
-                                    selectionCollection.Add(kvp2.Value, kvp2.Value.index)
-                                    kvp2.Value.Selected = True
+                                    selectionCollection.Add(kvp.Value, kvp.Value.index)
+                                    kvp.Value.Selected = True
                                 End If
                                 ' no controll select
                             Else
                                 ' test if actual point in selection
-                                If Not selectionCollection.Contains(kvp2.Value.index) Then
+                                If Not selectionCollection.Contains(kvp.Value.index) Then
                                     ' yes
-                                    selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                                    selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                                     ' set selected to true
-                                    kvp2.Value.Selected = True
+                                    kvp.Value.Selected = True
                                     'added extra logic Jan 24 2013. Without this code now, the select object will be
                                     'out of sync every other click unless the mouse is actuall hitting the object
                                     For Each sel As DMXFixture In selectionCollection
                                         ' test for different Fixture indizes in selection list
-                                        If sel.index <> kvp2.Value.index Then
+                                        If sel.index <> kvp.Value.index Then
                                             ' is Fixture in collection?
                                             If selectionCollection.Contains(sel.index) Then
                                                 ' yes Fixture is in collection
@@ -645,16 +645,16 @@ Partial Public Class Main
                                 End If
                             End If
                             'Updates the text fields.
-                            Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Patch)
+                            Call UpdateTextFields(kvp.Value, Main.FixtureModes.Patch)
                         Else
                             ' A miss drops a lone selection only when multiselect is off.
                             If selectionCollection.Count < 2 Then
                                 If Not multiselect Then
                                     ' test if actual point in selection
-                                    If selectionCollection.Contains(kvp2.Value.index) Then
+                                    If selectionCollection.Contains(kvp.Value.index) Then
 
-                                        selectionCollection.Remove(kvp2.Value.index)
-                                        kvp2.Value.Selected = False
+                                        selectionCollection.Remove(kvp.Value.index)
+                                        kvp.Value.Selected = False
                                     End If
                                 End If
                             End If
@@ -662,42 +662,42 @@ Partial Public Class Main
                     End If
 
                     If cmbViewText = "Map" Then
-                        Dim p1 As New Point(kvp2.Value.MapPosition.X, kvp2.Value.MapPosition.Y)
-                        Dim s1 As New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
-                        If Pointinpolygon(kvp2.Value.Map_ImagePointsSelectionCheck(m_GridSpace), x, y) Then
+                        Dim p1 As New Point(kvp.Value.MapPosition.X, kvp.Value.MapPosition.Y)
+                        Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
+                        If Pointinpolygon(kvp.Value.Map_ImagePointsSelectionCheck(m_GridSpace), x, y) Then
 
                             ' Flag is set here to indicate successful click
                             mousehit = True
                             ' store last array Index of selected fixture
-                            SelectionIndex = kvp2.Value.index
+                            SelectionIndex = kvp.Value.index
 
                             ' If CTRL=down then
                             If multiselect Then
                                 ' test if actual point in selection
-                                If selectionCollection.Contains(kvp2.Value.index) Then
+                                If selectionCollection.Contains(kvp.Value.index) Then
 
                                     ' remove from selection
-                                    selectionCollection.Remove(kvp2.Value.index)
-                                    kvp2.Value.Selected = False
+                                    selectionCollection.Remove(kvp.Value.index)
+                                    kvp.Value.Selected = False
                                 Else
                                     ' otherwise add Fixture to current selection
-                                    selectionCollection.Add(kvp2.Value, kvp2.Value.index)
-                                    kvp2.Value.Selected = True
+                                    selectionCollection.Add(kvp.Value, kvp.Value.index)
+                                    kvp.Value.Selected = True
                                 End If
                             Else ' no control select
                                 ' test if actual point is in Selection
-                                If Not selectionCollection.Contains(kvp2.Value.index) Then
+                                If Not selectionCollection.Contains(kvp.Value.index) Then
                                     ' add Fixture to selection colleciton at collection start
-                                    selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                                    selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                                     ' set selected to true
-                                    kvp2.Value.Selected = True
+                                    kvp.Value.Selected = True
 
                                     ' remove all other elements from selection
                                     ' with Index different from current selected Index
                                     For Each sel As DMXFixture In selectionCollection
                                         ' test for different Fixture indizes in selection list
-                                        If sel.index <> kvp2.Value.index Then
+                                        If sel.index <> kvp.Value.index Then
                                             ' is Fixture in collection?
                                             If selectionCollection.Contains(sel.index) Then
                                                 ' yes
@@ -710,15 +710,15 @@ Partial Public Class Main
                                 End If
                             End If
                             'Updates the text fields.
-                            Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Map)
+                            Call UpdateTextFields(kvp.Value, Main.FixtureModes.Map)
                         Else
                             If selectionCollection.Count < 2 Then
                                 If Not multiselect Then
                                     ' test if actual point in selection
-                                    If selectionCollection.Contains(kvp2.Value.index) Then
+                                    If selectionCollection.Contains(kvp.Value.index) Then
 
-                                        selectionCollection.Remove(kvp2.Value.index)
-                                        kvp2.Value.Selected = False
+                                        selectionCollection.Remove(kvp.Value.index)
+                                        kvp.Value.Selected = False
                                     End If
                                 End If
                             End If
@@ -754,8 +754,8 @@ Partial Public Class Main
                     Next
 
                     ' Saves the eye of the "rotation storm" in the form of a new point.
-                    CenterRotateGourpPT = New PointF(mostLeft + (mostRight - mostLeft) / 2, mostTop + (mostBottom - mostTop) / 2)
-                Next kvp2
+                    CenterRotateGroupPT = New PointF(mostLeft + (mostRight - mostLeft) / 2, mostTop + (mostBottom - mostTop) / 2)
+                Next kvp
 
                 ' mousehit was reset at the start of this branch, so a miss here clears the
                 ' selection.
@@ -763,19 +763,19 @@ Partial Public Class Main
                     ClearSelection()
                 End If
 
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
                     ' Search for selected objects - (if selected = true)
-                    If kvp2.Value.Selected Then
+                    If kvp.Value.Selected Then
 
                         'selecting patch values such as x, y, xy and rotation.
                         If cmbViewText = "Patch" Then
                             ' Store the current point in patchlist collection
                             ' as new initial Point, used later in mouse move function
                             ' to get the displacement foctor in screen coordinates
-                            kvp2.Value.PositionStart = kvp2.Value.Position
+                            kvp.Value.PositionStart = kvp.Value.Position
 
                             'Store the current rotation of the fixture
-                            kvp2.Value.RotationStart = kvp2.Value.Rotation
+                            kvp.Value.RotationStart = kvp.Value.Rotation
 
                         End If
 
@@ -784,14 +784,14 @@ Partial Public Class Main
                             ' Store the current point in patchlist collection
                             ' as new initial Point, used later in mouse move function
                             ' to get the displacement foctor in screen coordinates
-                            kvp2.Value.MapPositionStart = kvp2.Value.MapPosition
+                            kvp.Value.MapPositionStart = kvp.Value.MapPosition
 
                             'Store the current rotation of the fixture
-                            kvp2.Value.MapRotationStart = kvp2.Value.MapRotation
+                            kvp.Value.MapRotationStart = kvp.Value.MapRotation
                         End If
                         mousehit = True
                     End If
-                Next kvp2
+                Next kvp
 
             ElseIf InputMode = Inputmodes.dragall Then
                 ' Only the press point and the current view offset are recorded; the selection
@@ -804,8 +804,8 @@ Partial Public Class Main
                 ' Save mouse down point
                 mousedeltastart = New Point(x, y)
 
-                Dim xxy As Integer
-                Dim xxy2 As Integer
+                Dim hitX As Integer
+                Dim hitY As Integer
 
                 ' start rubber band for this point
                 If (cmbViewText = "Map") And (cmbView.Text <> "Map") Then
@@ -813,52 +813,52 @@ Partial Public Class Main
                     ' Panel1 shift as the rubber band.
                     selectionArea.Start(x + Panel1.Location.X, y)
                     ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
-                    xxy = x + Panel1.Location.X
-                    xxy2 = y
+                    hitX = x + Panel1.Location.X
+                    hitY = y
                 Else
                     selectionArea.Start(x, y)
                     ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
-                    xxy = x
-                    xxy2 = y
+                    hitX = x
+                    hitY = y
                 End If
 
                 ' search for intersection with
-                For Each kvp2 As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
+                For Each kvp As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
 
                     If cmbViewText = "Patch" Then
-                        Dim p1 As New Point(kvp2.Value.Position.X, kvp2.Value.Position.Y)
-                        Dim s1 As New Size(kvp2.Value.DrawingSize.Width, kvp2.Value.DrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.Position.X, kvp.Value.Position.Y)
+                        Dim s1 As New Size(kvp.Value.DrawingSize.Width, kvp.Value.DrawingSize.Height)
                     End If
 
                     If cmbViewText = "Map" Then
-                        Dim p1 As New Point(kvp2.Value.MapPosition.X, kvp2.Value.MapPosition.Y)
-                        Dim s1 As New Size(kvp2.Value.MapDrawingSize.Width, kvp2.Value.MapDrawingSize.Height)
+                        Dim p1 As New Point(kvp.Value.MapPosition.X, kvp.Value.MapPosition.Y)
+                        Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                     End If
 
-                    If (Pointinpolygon(kvp2.Value.ImagePointsSelectionCheck(m_GridSpace), xxy, xxy2)) Then
+                    If (Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), hitX, hitY)) Then
 
                         ' Address, subnet and universe are always overwritten. IP and adapter
                         ' are overwritten only when the quick-patch values are non-empty, so
                         ' an empty field keeps the fixture's own value.
-                        kvp2.Value.StartAddress = QP_DMXAddress
-                        kvp2.Value.ArtnetSubnet = QP_DMXSubnet
-                        kvp2.Value.ArtnetDMXUniverse = QP_DMXUniverse
+                        kvp.Value.StartAddress = QP_DMXAddress
+                        kvp.Value.ArtnetSubnet = QP_DMXSubnet
+                        kvp.Value.ArtnetDMXUniverse = QP_DMXUniverse
                         If Not QP_DMXIP = "" Then
-                            kvp2.Value.TargetIP = QP_DMXIP
+                            kvp.Value.TargetIP = QP_DMXIP
                         End If
 
                         If Not QP_DMXNetAdapter = "" Then
-                            kvp2.Value.ArtnetAdapter = QP_DMXNetAdapter
+                            kvp.Value.ArtnetAdapter = QP_DMXNetAdapter
                         End If
                         'Quickpatches its settings replacing existing settings
 
-                        QP_DMXAddress += kvp2.Value.DMXChannelCount
+                        QP_DMXAddress += kvp.Value.DMXChannelCount
 
                         ' This uses the same wrap as auto-patch, but assumes the next fixture
                         ' has the channel count of the one just pressed. Past subnet 15 the
                         ' pressed fixture keeps its new values, but the fields, selection and
                         ' hit flag are not updated, and QP_DMXSubnet is left at 16.
-                        If QP_DMXAddress > 512 Or QP_DMXAddress + kvp2.Value.DMXChannelCount > 513 Then
+                        If QP_DMXAddress > 512 Or QP_DMXAddress + kvp.Value.DMXChannelCount > 513 Then
                             QP_DMXAddress = 1
                             QP_DMXUniverse += 1
 
@@ -874,12 +874,12 @@ Partial Public Class Main
 
                         End If
 
-                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Patch)
-                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp2.Value, Main.FixtureModes.Map)
+                        If cmbViewText = "Patch" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Patch)
+                        If cmbViewText = "Map" Then Call UpdateTextFields(kvp.Value, Main.FixtureModes.Map)
 
                         mousehit = True
                         ' store last array index of selected Fixture
-                        SelectionIndex = kvp2.Value.index
+                        SelectionIndex = kvp.Value.index
 
                         ' Quick patch always replaces the selection with the pressed fixture.
                         ' multiselect stays False after this press, including for the clear at
@@ -888,28 +888,28 @@ Partial Public Class Main
                         If multiselect Then
                             ' yes
                             ' unselect previous selsected Fixture
-                            If selectionCollection.Contains(kvp2.Value.index) Then
+                            If selectionCollection.Contains(kvp.Value.index) Then
 
-                                selectionCollection.Remove(kvp2.Value.index)
-                                kvp2.Value.Selected = False
+                                selectionCollection.Remove(kvp.Value.index)
+                                kvp.Value.Selected = False
                             Else
-                                selectionCollection.Add(kvp2.Value, kvp2.Value.index)
-                                kvp2.Value.Selected = True
+                                selectionCollection.Add(kvp.Value, kvp.Value.index)
+                                kvp.Value.Selected = True
                             End If
                         Else
                             ' test if actual point in selection
-                            If Not selectionCollection.Contains(kvp2.Value.index) Then
+                            If Not selectionCollection.Contains(kvp.Value.index) Then
                                 ' yes
-                                selectionCollection.Add(kvp2.Value, kvp2.Value.index)
+                                selectionCollection.Add(kvp.Value, kvp.Value.index)
 
                                 ' set selected to true
-                                kvp2.Value.Selected = True
+                                kvp.Value.Selected = True
 
                                 ' remove all other elements from selection
                                 ' with Index different from current selected Index
                                 For Each sel As DMXFixture In selectionCollection
                                     ' test for different Fixture indizes in selection list
-                                    If sel.index <> kvp2.Value.index Then
+                                    If sel.index <> kvp.Value.index Then
                                         ' is Fixture in collection? - Im removing possible multiple objects selected. Needs to be unique.
                                         If selectionCollection.Contains(sel.index) Then
                                             ' yes
@@ -929,16 +929,16 @@ Partial Public Class Main
                         If selectionCollection.Count < 2 Then
                             If Not multiselect Then
                                 ' test if actual point in selection
-                                If selectionCollection.Contains(kvp2.Value.index) Then
+                                If selectionCollection.Contains(kvp.Value.index) Then
 
-                                    selectionCollection.Remove(kvp2.Value.index)
-                                    kvp2.Value.Selected = False
+                                    selectionCollection.Remove(kvp.Value.index)
+                                    kvp.Value.Selected = False
                                 End If
                             End If
                         End If
                     End If
 
-                Next kvp2
+                Next kvp
 
             End If
         End If

@@ -117,34 +117,33 @@ Partial Public Class Main
             Next
         End If
 
-        ' Build the bounding box of the selected items in the active view. Despite the names, maxX
-        ' and maxY track the smallest values and minX and minY the largest. With an empty
-        ' selection they keep their start values and give no finite center.
+        ' Build the bounding box of the selected items in the active view. With an empty
+        ' selection the bounds keep their start values and give no finite center.
         If InputMode = Inputmodes.rotateGroup Then
-            Dim maxX As Double = Double.MaxValue
-            Dim minX As Double = Double.MinValue
-            Dim maxY As Double = Double.MaxValue
-            Dim minY As Double = Double.MinValue
+            Dim mostLeft As Double = Double.MaxValue
+            Dim mostRight As Double = Double.MinValue
+            Dim mostTop As Double = Double.MaxValue
+            Dim mostBottom As Double = Double.MinValue
 
             For Each item As DMXFixture In selectionCollection
                 If item.Selected Then
                     If cmbViewText = "Patch" Then
-                        If item.Position.X < maxX Then maxX = item.Position.X
-                        If item.Position.Y < maxY Then maxY = item.Position.Y
-                        If item.Position.X > minX Then minX = item.Position.X
-                        If item.Position.Y > minY Then minY = item.Position.Y
+                        If item.Position.X < mostLeft Then mostLeft = item.Position.X
+                        If item.Position.Y < mostTop Then mostTop = item.Position.Y
+                        If item.Position.X > mostRight Then mostRight = item.Position.X
+                        If item.Position.Y > mostBottom Then mostBottom = item.Position.Y
                     End If
                     If cmbViewText = "Map" Then
-                        If item.MapPosition.X < maxX Then maxX = item.MapPosition.X
-                        If item.MapPosition.Y < maxY Then maxY = item.MapPosition.Y
-                        If item.MapPosition.X > minX Then minX = item.MapPosition.X
-                        If item.MapPosition.Y > minY Then minY = item.MapPosition.Y
+                        If item.MapPosition.X < mostLeft Then mostLeft = item.MapPosition.X
+                        If item.MapPosition.Y < mostTop Then mostTop = item.MapPosition.Y
+                        If item.MapPosition.X > mostRight Then mostRight = item.MapPosition.X
+                        If item.MapPosition.Y > mostBottom Then mostBottom = item.MapPosition.Y
                     End If
                 End If
             Next
             ' The rotation pivot is the middle of the box. For example, X from 2 to 8 and Y from 4
             ' to 10 gives a pivot of (5, 7).
-            CenterRotateGourpPT = New PointF(maxX + (((minX - maxX) / 2)), maxY + (((minY - maxY) / 2)))
+            CenterRotateGroupPT = New PointF(mostLeft + (((mostRight - mostLeft) / 2)), mostTop + (((mostBottom - mostTop) / 2)))
         End If
 
         If InputMode = Inputmodes.scaleItem Then
@@ -542,13 +541,13 @@ Partial Public Class Main
         Dim num_points As Integer = points.Length
 
         ' Start with the closing edge, from the last point back to the first.
-        Dim prev_angle As Single = GetAngle(points(num_points - 1).X, points(num_points - 1).Y, X, Y, points(0).X, points(0).Y)
+        Dim total_angle As Single = GetAngle(points(num_points - 1).X, points(num_points - 1).Y, X, Y, points(0).X, points(0).Y)
 
         For i As Integer = 0 To num_points - 2
-            prev_angle += GetAngle(points(i).X, points(i).Y, X, Y, points(i + 1).X, points(i + 1).Y)
+            total_angle += GetAngle(points(i).X, points(i).Y, X, Y, points(i + 1).X, points(i + 1).Y)
         Next
 
-        Return (Math.Abs(prev_angle) > 0.000001)
+        Return (Math.Abs(total_angle) > 0.000001)
     End Function
 
     ''' <summary>
@@ -611,27 +610,27 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Collect the topmost Y and the lowest bottom edge, position plus drawing height, in the
-    ''' active view. As elsewhere, maxY holds the smallest value and minY the largest.
+    ''' active view.
     ''' </summary>
     Private Sub AlignVerticalToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AlignVerticalToolStripMenuItem.Click
-        Dim maxY As Double = 1.0E+07
-        Dim minY As Double = -(1.0E+07)
+        Dim mostTop As Double = 1.0E+07
+        Dim mostBottom As Double = -(1.0E+07)
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then
-                If item.Position.Y + item.DrawingSize.Height > minY Then minY = item.Position.Y + item.DrawingSize.Height
-                If item.Position.Y < maxY Then maxY = item.Position.Y
+                If item.Position.Y + item.DrawingSize.Height > mostBottom Then mostBottom = item.Position.Y + item.DrawingSize.Height
+                If item.Position.Y < mostTop Then mostTop = item.Position.Y
             End If
             If cmbViewText = "Map" Then
-                If item.MapPosition.Y + item.MapDrawingSize.Height > minY Then minY = item.MapPosition.Y + item.MapDrawingSize.Height
-                If item.MapPosition.Y < maxY Then maxY = item.MapPosition.Y
+                If item.MapPosition.Y + item.MapDrawingSize.Height > mostBottom Then mostBottom = item.MapPosition.Y + item.MapDrawingSize.Height
+                If item.MapPosition.Y < mostTop Then mostTop = item.MapPosition.Y
             End If
         Next
 
         ' Every item is centered on the middle line. For example, tops 10 and 30 with heights 10
         ' and 20 give a span of 10 to 50 and a target of 30. The item 10 high is then placed at Y
         ' 25.
-        Dim Y_Target = maxY + ((minY - maxY) / 2)
+        Dim Y_Target = mostTop + ((mostBottom - mostTop) / 2)
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then
@@ -651,21 +650,21 @@ Partial Public Class Main
     ''' the middle of the leftmost left edge and the rightmost right edge.
     ''' </summary>
     Private Sub AlignHorizontalToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AlignHorizontalToolStripMenuItem.Click
-        Dim maxX As Double = 1.0E+07
-        Dim minX As Double = -(1.0E+07)
+        Dim mostLeft As Double = 1.0E+07
+        Dim mostRight As Double = -(1.0E+07)
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then
-                If item.Position.X + item.DrawingSize.Width > minX Then minX = item.Position.X + item.DrawingSize.Width
-                If item.Position.X < maxX Then maxX = item.Position.X
+                If item.Position.X + item.DrawingSize.Width > mostRight Then mostRight = item.Position.X + item.DrawingSize.Width
+                If item.Position.X < mostLeft Then mostLeft = item.Position.X
             End If
             If cmbViewText = "Map" Then
-                If item.MapPosition.X + item.MapDrawingSize.Width > minX Then minX = item.MapPosition.X + item.MapDrawingSize.Width
-                If item.MapPosition.X < maxX Then maxX = item.MapPosition.X
+                If item.MapPosition.X + item.MapDrawingSize.Width > mostRight Then mostRight = item.MapPosition.X + item.MapDrawingSize.Width
+                If item.MapPosition.X < mostLeft Then mostLeft = item.MapPosition.X
             End If
         Next
 
-        Dim x_target = maxX + ((minX - maxX) / 2)
+        Dim x_target = mostLeft + ((mostRight - mostLeft) / 2)
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then
@@ -684,21 +683,21 @@ Partial Public Class Main
     ''' Every selected item's left edge moves to the leftmost left edge found in the active view.
     ''' </summary>
     Private Sub AlignLeftToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AlignLeftToolStripMenuItem.Click
-        Dim maxX As Double = 1.0E+07
-        Dim minX As Double = -(1.0E+07)
+        Dim mostLeft As Double = 1.0E+07
+        Dim mostRight As Double = -(1.0E+07)
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then
-                If item.Position.X + item.DrawingSize.Width > minX Then minX = item.Position.X + item.DrawingSize.Width
-                If item.Position.X < maxX Then maxX = item.Position.X
+                If item.Position.X + item.DrawingSize.Width > mostRight Then mostRight = item.Position.X + item.DrawingSize.Width
+                If item.Position.X < mostLeft Then mostLeft = item.Position.X
             End If
             If cmbViewText = "Map" Then
-                If item.MapPosition.X + item.MapDrawingSize.Width > minX Then minX = item.MapPosition.X + item.MapDrawingSize.Width
-                If item.MapPosition.X < maxX Then maxX = item.MapPosition.X
+                If item.MapPosition.X + item.MapDrawingSize.Width > mostRight Then mostRight = item.MapPosition.X + item.MapDrawingSize.Width
+                If item.MapPosition.X < mostLeft Then mostLeft = item.MapPosition.X
             End If
         Next
 
-        Dim x_target = maxX
+        Dim x_target = mostLeft
 
         For Each item As DMXFixture In selectionCollection
             If cmbViewText = "Patch" Then

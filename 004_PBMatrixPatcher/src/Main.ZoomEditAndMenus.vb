@@ -322,8 +322,8 @@ Partial Public Class Main
     'Edit Selected Fixture(s)
     Private Sub ApplyEditChanges()
         Dim stepsDMX As Integer
-        Dim MultiSelect As Boolean = False
-        If selectionCollection.Count > 1 Then MultiSelect = True
+        Dim severalSelected As Boolean = False
+        If selectionCollection.Count > 1 Then severalSelected = True
         ' The selection count is checked before the loop, but which fixtures get changed is
         ' decided by each fixture's Selected flag.
         If selectionCollection.Count = 0 Then Exit Sub
@@ -379,7 +379,7 @@ Partial Public Class Main
 
                 ' The alias is only written when a single fixture is selected, so a
                 ' multi-selection does not give every fixture the same alias.
-                If MultiSelect = False Then fix.Value.AliasName = txtAlias.Text
+                If severalSelected = False Then fix.Value.AliasName = txtAlias.Text
 
                 If txtStartAddress.Text <> "" And IsNumeric(txtStartAddress.Text) Then
                     m_DMXAddress = txtStartAddress.Text
@@ -551,18 +551,18 @@ Partial Public Class Main
 
     Private Sub Main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If PatchSaved = False Then
-            Dim g As Boolean = False
+            Dim saved As Boolean = False
             ' After Yes, the question is asked again until SavePatch returns True. No leaves
             ' without saving, and Cancel keeps the form open.
-            While g = False
-                Dim s As DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to save your current changes?", "Application Closing", MessageBoxButtons.YesNoCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
-                If s = Windows.Forms.DialogResult.Yes Then
-                    g = SavePatchFile.SavePatch(False)
+            While saved = False
+                Dim answer As DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to save your current changes?", "Application Closing", MessageBoxButtons.YesNoCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+                If answer = Windows.Forms.DialogResult.Yes Then
+                    saved = SavePatchFile.SavePatch(False)
                 End If
-                If s = Windows.Forms.DialogResult.No Then
+                If answer = Windows.Forms.DialogResult.No Then
                     Exit While
                 End If
-                If s = Windows.Forms.DialogResult.Cancel Then
+                If answer = Windows.Forms.DialogResult.Cancel Then
                     e.Cancel = True
                     Exit Sub
                 End If

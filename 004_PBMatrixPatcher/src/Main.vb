@@ -35,7 +35,7 @@ Partial Public Class Main
     ''' This array is declared without bounds, so it is Nothing until it is assigned. Reading its
     ''' Length or an element before then throws NullReferenceException.
     ''' </summary>
-    Public NetworkAdpaterList() As String
+    Public NetworkAdapterList() As String
     Private m_ImgAttr As Imaging.ImageAttributes
     Private mousedeltastart As Point
     Private mousedelta As Point
@@ -45,7 +45,7 @@ Partial Public Class Main
     Public showBG As Boolean
     Public BGimage As Bitmap
     Private ViewOffsetStart As PointF
-    Private CenterRotateGourpPT As PointF
+    Private CenterRotateGroupPT As PointF
 
 #End Region
 

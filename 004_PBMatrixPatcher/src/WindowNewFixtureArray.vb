@@ -7,7 +7,7 @@ Public Class WindowNewFixtureArray
     Private Sub WindowNewFixtureArray_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
         txtAdapter.Items.Clear()
-        txtAdapter.Items.AddRange(Main.NetworkAdpaterList)
+        txtAdapter.Items.AddRange(Main.NetworkAdapterList)
 
     End Sub
 
@@ -22,12 +22,12 @@ Public Class WindowNewFixtureArray
         Main.selectionCollection.Clear()
 
         Dim tempfixture As New DMXFixture
-        Dim dxstartaddress As Integer
+        Dim dmxstartaddress As Integer
         ' Non-numeric text falls back to DMX address 1, subnet 0, universe 0 and offset 0, so a
         ' blank box never stops the array from being placed.
         If IsNumeric(txtStartAddress.Text) Then
-            dxstartaddress = txtStartAddress.Text
-        Else : dxstartaddress = 1
+            dmxstartaddress = txtStartAddress.Text
+        Else : dmxstartaddress = 1
         End If
         Dim artnetsubnet As Integer
         If IsNumeric(txtSubnet.Text) Then
@@ -80,7 +80,7 @@ Public Class WindowNewFixtureArray
                         ' These values are written even without auto patch or for a non-DMX
                         ' fixture. In that case every fixture in the array keeps the same start
                         ' address, subnet and universe.
-                        tempfixture.StartAddress = dxstartaddress
+                        tempfixture.StartAddress = dmxstartaddress
                         tempfixture.ArtnetSubnet = artnetsubnet
                         tempfixture.ArtnetDMXUniverse = artnetuniverse
                         tempfixture.TargetIP = targetip
@@ -89,14 +89,14 @@ Public Class WindowNewFixtureArray
                         ' on, so each fixture takes the values that were current when it was
                         ' reached.
                         If cbxAutoPatch.Checked = True And tempfixture.IsDMXFixture = True Then
-                            tempfixture.StartAddress = dxstartaddress
+                            tempfixture.StartAddress = dmxstartaddress
                             tempfixture.ArtnetSubnet = artnetsubnet
                             tempfixture.ArtnetDMXUniverse = artnetuniverse
                             tempfixture.TargetIP = targetip
                             tempfixture.ArtnetAdapter = targetnic
                             ' In this branch the address is advanced before the offset reset
                             ' below, so a reset leaves the next fixture's address at 1.
-                            dxstartaddress += tempfixture.DMXChannelCount
+                            dmxstartaddress += tempfixture.DMXChannelCount
                             artnetuniverse += artnetuniverseoffset
                             ' Universe stays within 0 to 15 and carries into the subnet, which
                             ' itself wraps to 0 after 15. Example: universe 14 plus offset 3 gives
@@ -109,15 +109,15 @@ Public Class WindowNewFixtureArray
                                 End If
                             End If
                             If artnetuniverseoffset > 0 And cbxUNiverseOffsetResetDMXStart.Checked = True Then
-                                dxstartaddress = 1
+                                dmxstartaddress = 1
                             End If
 
                             ' A DMX universe has 512 channels. When the next fixture fails this
                             ' test, it starts at address 1 on the next universe. Example:
                             ' 16-channel fixtures from address 1 give 17, 33, and so on. Once the
                             ' address reaches 497, 497 + 16 = 513 triggers the rollover.
-                            If dxstartaddress > 512 Or dxstartaddress + tempfixture.DMXChannelCount > 512 Then
-                                dxstartaddress = 1
+                            If dmxstartaddress > 512 Or dmxstartaddress + tempfixture.DMXChannelCount > 512 Then
+                                dmxstartaddress = 1
                                 artnetuniverse = (artnetuniverse + 1)
                                 If artnetuniverse > 15 Then
                                     artnetuniverse -= 16
@@ -127,7 +127,7 @@ Public Class WindowNewFixtureArray
                                     End If
                                 End If
                             ElseIf artnetuniverseoffset > 0 Then
-                                dxstartaddress = 1
+                                dmxstartaddress = 1
                                 artnetuniverse = (artnetuniverse + 1)
                                 If artnetuniverse > 15 Then
                                     artnetuniverse -= 16
@@ -164,13 +164,13 @@ Public Class WindowNewFixtureArray
                         'New FixtureLocation
                         tempfixture.Position = New Point(numLocX.Value, CInt(numLocY.Value + (i * (tempfixture.DrawingSize.Height + num1DX.Value))))
                         tempfixture.MapPosition = New Point(numLocX.Value, CInt(numLocY.Value + (i * (tempfixture.DrawingSize.Height + num1DX.Value))))
-                        tempfixture.StartAddress = dxstartaddress
+                        tempfixture.StartAddress = dmxstartaddress
                         tempfixture.ArtnetSubnet = artnetsubnet
                         tempfixture.ArtnetDMXUniverse = artnetuniverse
                         tempfixture.TargetIP = targetip
                         tempfixture.ArtnetAdapter = targetnic
                         If cbxAutoPatch.Checked = True And tempfixture.IsDMXFixture = True Then
-                            tempfixture.StartAddress = dxstartaddress
+                            tempfixture.StartAddress = dmxstartaddress
                             tempfixture.ArtnetSubnet = artnetsubnet
                             tempfixture.ArtnetDMXUniverse = artnetuniverse
                             tempfixture.TargetIP = targetip
@@ -185,15 +185,15 @@ Public Class WindowNewFixtureArray
                                 End If
                             End If
                             If artnetuniverseoffset > 0 And cbxUNiverseOffsetResetDMXStart.Checked = True Then
-                                dxstartaddress = 1
+                                dmxstartaddress = 1
                             End If
                             ' Added after the optional reset above, so a reset followed by no
                             ' rollover leaves the next address at 1 plus this fixture's channel
                             ' count.
-                            dxstartaddress += tempfixture.DMXChannelCount
+                            dmxstartaddress += tempfixture.DMXChannelCount
 
-                            If dxstartaddress > 512 Or dxstartaddress + tempfixture.DMXChannelCount > 512 Then
-                                dxstartaddress = 1
+                            If dmxstartaddress > 512 Or dmxstartaddress + tempfixture.DMXChannelCount > 512 Then
+                                dmxstartaddress = 1
                                 artnetuniverse = (artnetuniverse + 1)
                                 If artnetuniverse > 15 Then
                                     artnetuniverse -= 16
@@ -203,7 +203,7 @@ Public Class WindowNewFixtureArray
                                     End If
                                 End If
                             ElseIf artnetuniverseoffset > 0 Then
-                                dxstartaddress = 1
+                                dmxstartaddress = 1
                                 artnetuniverse = (artnetuniverse + 1)
                                 If artnetuniverse > 15 Then
                                     artnetuniverse -= 16
@@ -246,13 +246,13 @@ Public Class WindowNewFixtureArray
                             'New FixtureLocation
                             tempfixture.Position = New Point(CInt(numLocX.Value + (x * (tempfixture.DrawingSize.Width + num2Dx.Value))), CInt(numLocY.Value + (y * (tempfixture.DrawingSize.Height + num2Dy.Value))))
                             tempfixture.MapPosition = New Point(CInt(numLocX.Value + (x * (tempfixture.DrawingSize.Width + num2Dx.Value))), CInt(numLocY.Value + (y * (tempfixture.DrawingSize.Height + num2Dy.Value))))
-                            tempfixture.StartAddress = dxstartaddress
+                            tempfixture.StartAddress = dmxstartaddress
                             tempfixture.ArtnetSubnet = artnetsubnet
                             tempfixture.ArtnetDMXUniverse = artnetuniverse
                             tempfixture.TargetIP = targetip
                             tempfixture.ArtnetAdapter = targetnic
                             If cbxAutoPatch.Checked = True And tempfixture.IsDMXFixture = True Then
-                                tempfixture.StartAddress = dxstartaddress
+                                tempfixture.StartAddress = dmxstartaddress
                                 tempfixture.ArtnetSubnet = artnetsubnet
                                 tempfixture.ArtnetDMXUniverse = artnetuniverse
                                 tempfixture.TargetIP = targetip
@@ -267,12 +267,12 @@ Public Class WindowNewFixtureArray
                                     End If
                                 End If
                                 If artnetuniverseoffset > 0 And cbxUNiverseOffsetResetDMXStart.Checked = True Then
-                                    dxstartaddress = 1
+                                    dmxstartaddress = 1
                                 End If
-                                dxstartaddress += tempfixture.DMXChannelCount
+                                dmxstartaddress += tempfixture.DMXChannelCount
 
-                                If dxstartaddress > 512 Or dxstartaddress + tempfixture.DMXChannelCount > 512 Then
-                                    dxstartaddress = 1
+                                If dmxstartaddress > 512 Or dmxstartaddress + tempfixture.DMXChannelCount > 512 Then
+                                    dmxstartaddress = 1
                                     artnetuniverse = (artnetuniverse + 1)
                                     If artnetuniverse > 15 Then
                                         artnetuniverse -= 16
@@ -282,7 +282,7 @@ Public Class WindowNewFixtureArray
                                         End If
                                     End If
                                 ElseIf artnetuniverseoffset > 0 Then
-                                    dxstartaddress = 1
+                                    dmxstartaddress = 1
                                     artnetuniverse = (artnetuniverse + 1)
                                     If artnetuniverse > 15 Then
                                         artnetuniverse -= 16
@@ -324,13 +324,13 @@ Public Class WindowNewFixtureArray
                             'New FixtureLocation
                             tempfixture.Position = New Point(CInt(numLocX.Value + (x * (tempfixture.DrawingSize.Width + num2Dx.Value))), CInt(numLocY.Value + (y * (tempfixture.DrawingSize.Height + num2Dy.Value))))
                             tempfixture.MapPosition = New Point(CInt(numLocX.Value + (x * (tempfixture.DrawingSize.Width + num2Dx.Value))), CInt(numLocY.Value + (y * (tempfixture.DrawingSize.Height + num2Dy.Value))))
-                            tempfixture.StartAddress = dxstartaddress
+                            tempfixture.StartAddress = dmxstartaddress
                             tempfixture.ArtnetSubnet = artnetsubnet
                             tempfixture.ArtnetDMXUniverse = artnetuniverse
                             tempfixture.TargetIP = targetip
                             tempfixture.ArtnetAdapter = targetnic
                             If cbxAutoPatch.Checked = True And tempfixture.IsDMXFixture = True Then
-                                tempfixture.StartAddress = dxstartaddress
+                                tempfixture.StartAddress = dmxstartaddress
                                 tempfixture.ArtnetSubnet = artnetsubnet
                                 tempfixture.ArtnetDMXUniverse = artnetuniverse
                                 tempfixture.TargetIP = targetip
@@ -344,12 +344,12 @@ Public Class WindowNewFixtureArray
                                     End If
                                 End If
                                 If artnetuniverseoffset > 0 And cbxUNiverseOffsetResetDMXStart.Checked = True Then
-                                    dxstartaddress = 1
+                                    dmxstartaddress = 1
                                 End If
-                                dxstartaddress += tempfixture.DMXChannelCount
+                                dmxstartaddress += tempfixture.DMXChannelCount
 
-                                If dxstartaddress > 512 Or dxstartaddress + tempfixture.DMXChannelCount > 512 Then
-                                    dxstartaddress = 1
+                                If dmxstartaddress > 512 Or dmxstartaddress + tempfixture.DMXChannelCount > 512 Then
+                                    dmxstartaddress = 1
                                     artnetuniverse = (artnetuniverse + 1)
                                     If artnetuniverse > 15 Then
                                         artnetuniverse -= 16
@@ -359,7 +359,7 @@ Public Class WindowNewFixtureArray
                                         End If
                                     End If
                                 ElseIf artnetuniverseoffset > 0 Then
-                                    dxstartaddress = 1
+                                    dmxstartaddress = 1
                                     artnetuniverse = (artnetuniverse + 1)
                                     If artnetuniverse > 15 Then
                                         artnetuniverse -= 16

@@ -9,7 +9,7 @@ Public Class WindowQuickPatch
         numSubnet.Value = Main.QP_DMXSubnet
         numUniverse.Value = Main.QP_DMXUniverse
         txtFixtureIP.Text = Main.QP_DMXIP
-        txtAdapter.Items.AddRange(Main.NetworkAdpaterList)
+        txtAdapter.Items.AddRange(Main.NetworkAdapterList)
         txtAdapter.Text = Main.QP_DMXNetAdapter
     End Sub
 
