@@ -1518,7 +1518,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
 
                 pix = New DMXPixel With {.ID = startidsub, .ColorMode = Colmode, .isUsed = True, .Position = New Point(countx, county), .ChannelCount = offsetsub}
 
@@ -1526,7 +1526,7 @@ Imports System.IO
                     pix.isSelected = True
                 End If
 
-                m_PixelList.Add(pix, str)
+                m_PixelList.Add(pix, pixelKey)
                 startidsub = startidsub + offsetsub
 
             Next
@@ -1552,7 +1552,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
 
                 pix = New DMXPixel With {.isUsed = False, .Position = New Point(countx, county)}
 
@@ -1560,7 +1560,7 @@ Imports System.IO
                     pix.isSelected = True
                 End If
 
-                m_PixelList.Add(pix, str)
+                m_PixelList.Add(pix, pixelKey)
 
 
             Next
@@ -1598,7 +1598,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
 
                 pix = New DMXPixel With {.isUsed = False, .Position = New Point(countx, county)}
 
@@ -1606,7 +1606,7 @@ Imports System.IO
                     pix.isSelected = True
                 End If
 
-                m_PixelList.Add(pix, str)
+                m_PixelList.Add(pix, pixelKey)
 
 
             Next
@@ -1630,19 +1630,19 @@ Imports System.IO
         Me.IsDMXFixture = dmxf.IsDMXFixture
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
-        Dim tempwidth As Integer = dmxf.Size.Width
-        Dim templength As Integer = dmxf.Size.Height
+        Dim oldWidth As Integer = dmxf.Size.Width
+        Dim oldHeight As Integer = dmxf.Size.Height
 
-        For county As Integer = templength To 1 Step -1
-            For countx As Integer = 1 To tempwidth
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim str2 As String = CStr(CInt(templength - county + 1)) & "," & CStr(CInt(countx))
+        For county As Integer = oldHeight To 1 Step -1
+            For countx As Integer = 1 To oldWidth
+                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim targetKey As String = CStr(CInt(oldHeight - county + 1)) & "," & CStr(CInt(countx))
 
                 Dim ps As New DMXPixel
-                m_PixelList.Item(str2).id = dmxf.GetPixelInfo(str).ID
-                m_PixelList.Item(str2).isUsed = dmxf.GetPixelInfo(str).isUsed
-                m_PixelList.Item(str2).ColorMode = dmxf.GetPixelInfo(str).ColorMode
-                m_PixelList.Item(str2).ChannelCount = dmxf.GetPixelInfo(str).ChannelCount
+                m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
+                m_PixelList.Item(targetKey).isUsed = dmxf.GetPixelInfo(sourceKey).isUsed
+                m_PixelList.Item(targetKey).ColorMode = dmxf.GetPixelInfo(sourceKey).ColorMode
+                m_PixelList.Item(targetKey).ChannelCount = dmxf.GetPixelInfo(sourceKey).ChannelCount
 
             Next
         Next
@@ -1663,19 +1663,19 @@ Imports System.IO
         Me.IsDMXFixture = dmxf.IsDMXFixture
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
-        Dim tempwidth As Integer = dmxf.Size.Width
-        Dim templength As Integer = dmxf.Size.Height
+        Dim oldWidth As Integer = dmxf.Size.Width
+        Dim oldHeight As Integer = dmxf.Size.Height
 
-        For county As Integer = 1 To templength
-            For countx As Integer = tempwidth To 1 Step -1
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim str2 As String = CStr(CInt(county)) & "," & CStr(CInt(tempwidth - countx + 1))
+        For county As Integer = 1 To oldHeight
+            For countx As Integer = oldWidth To 1 Step -1
+                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim targetKey As String = CStr(CInt(county)) & "," & CStr(CInt(oldWidth - countx + 1))
 
                 Dim ps As New DMXPixel
-                m_PixelList.Item(str2).id = dmxf.GetPixelInfo(str).ID
-                m_PixelList.Item(str2).isUsed = dmxf.GetPixelInfo(str).isUsed
-                m_PixelList.Item(str2).ColorMode = dmxf.GetPixelInfo(str).ColorMode
-                m_PixelList.Item(str2).ChannelCount = dmxf.GetPixelInfo(str).ChannelCount
+                m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
+                m_PixelList.Item(targetKey).isUsed = dmxf.GetPixelInfo(sourceKey).isUsed
+                m_PixelList.Item(targetKey).ColorMode = dmxf.GetPixelInfo(sourceKey).ColorMode
+                m_PixelList.Item(targetKey).ChannelCount = dmxf.GetPixelInfo(sourceKey).ChannelCount
 
             Next
         Next
@@ -1690,20 +1690,20 @@ Imports System.IO
         Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
-        Dim tempwidth As Integer = dmxf.Size.Width
-        Dim templength As Integer = dmxf.Size.Height
+        Dim oldWidth As Integer = dmxf.Size.Width
+        Dim oldHeight As Integer = dmxf.Size.Height
         Me.DrawingSize = New Size(CInt(dmxf.DrawingSize.Height), CInt(dmxf.DrawingSize.Width))
         Me.IsDMXFixture = dmxf.IsDMXFixture
-        For county As Integer = 1 To templength
-            For countx As Integer = tempwidth To 1 Step -1
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim str2 As String = CStr(CInt(tempwidth - countx + 1)) & "," & CStr(county)
+        For county As Integer = 1 To oldHeight
+            For countx As Integer = oldWidth To 1 Step -1
+                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim targetKey As String = CStr(CInt(oldWidth - countx + 1)) & "," & CStr(county)
 
                 Dim ps As New DMXPixel
-                m_PixelList.Item(str2).id = dmxf.GetPixelInfo(str).ID
-                m_PixelList.Item(str2).isUsed = dmxf.GetPixelInfo(str).isUsed
-                m_PixelList.Item(str2).ColorMode = dmxf.GetPixelInfo(str).ColorMode
-                m_PixelList.Item(str2).ChannelCount = dmxf.GetPixelInfo(str).ChannelCount
+                m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
+                m_PixelList.Item(targetKey).isUsed = dmxf.GetPixelInfo(sourceKey).isUsed
+                m_PixelList.Item(targetKey).ColorMode = dmxf.GetPixelInfo(sourceKey).ColorMode
+                m_PixelList.Item(targetKey).ChannelCount = dmxf.GetPixelInfo(sourceKey).ChannelCount
 
             Next
         Next
@@ -1718,20 +1718,20 @@ Imports System.IO
         Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
-        Dim tempwidth As Integer = dmxf.Size.Width
-        Dim templength As Integer = dmxf.Size.Height
+        Dim oldWidth As Integer = dmxf.Size.Width
+        Dim oldHeight As Integer = dmxf.Size.Height
         Me.DrawingSize = New Size(CInt(dmxf.DrawingSize.Height), CInt(dmxf.DrawingSize.Width))
         Me.IsDMXFixture = dmxf.IsDMXFixture
-        For county As Integer = templength To 1 Step -1
-            For countx As Integer = 1 To tempwidth
-                Dim str As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim str2 As String = CStr(CInt(countx)) & "," & CStr(CInt(templength - county + 1))
+        For county As Integer = oldHeight To 1 Step -1
+            For countx As Integer = 1 To oldWidth
+                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim targetKey As String = CStr(CInt(countx)) & "," & CStr(CInt(oldHeight - county + 1))
 
                 Dim ps As New DMXPixel
-                m_PixelList.Item(str2).id = dmxf.GetPixelInfo(str).ID
-                m_PixelList.Item(str2).isUsed = dmxf.GetPixelInfo(str).isUsed
-                m_PixelList.Item(str2).ColorMode = dmxf.GetPixelInfo(str).ColorMode
-                m_PixelList.Item(str2).ChannelCount = dmxf.GetPixelInfo(str).ChannelCount
+                m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
+                m_PixelList.Item(targetKey).isUsed = dmxf.GetPixelInfo(sourceKey).isUsed
+                m_PixelList.Item(targetKey).ColorMode = dmxf.GetPixelInfo(sourceKey).ColorMode
+                m_PixelList.Item(targetKey).ChannelCount = dmxf.GetPixelInfo(sourceKey).ChannelCount
 
             Next
         Next

@@ -15,9 +15,9 @@ Module ExportCsvPatch
         Exp.Write("Pixel;Colour;Subnet;ID;DMX;INV" & vbCrLf)
 
         Dim Counter As Integer = 1
-        Dim ConnectionCounter As New List(Of String)
+        Dim SyncAdapterCheckList As New List(Of String)
         For Each FP As KeyValuePair(Of Integer, DMXFixture) In Main.DMXPatchList
-            Exp.Write(FP.Value.GenerateFixtureString(ConnectionCounter) & vbCrLf)
+            Exp.Write(FP.Value.GenerateFixtureString(SyncAdapterCheckList) & vbCrLf)
             ' Percent done, for example 3 of 8 gives 37.5. Count is never zero inside the loop.
             Main.ExportValue = Math.Round((Counter / Main.DMXPatchList.Count) * 100, 2)
             Main.Invalidate()

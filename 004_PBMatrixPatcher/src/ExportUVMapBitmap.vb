@@ -48,7 +48,7 @@ Module ExportUVMapBitmap
                 Next
             Next
 
-            Dim Export As Boolean = False 'Check if fixture is outside of patch
+            Dim OutsidePatch As Boolean = False 'Check if fixture is outside of patch
             Dim iteration As Integer = 1 'Iteration for Loadingbar
 
             Dim ExportFixture As Boolean = False
@@ -100,12 +100,12 @@ Module ExportUVMapBitmap
                         If patchX < 0 Or patchY < 0 Or patchX > Main.PatchWidth - 1 Or patchY > Main.PatchHeight - 1 Then
                             ' One pixel outside the patch aborts the whole export, and no file is
                             ' saved.
-                            Export = True
+                            OutsidePatch = True
                         Else
                             pic.SetPixel(patchX, patchY, System.Drawing.Color.FromArgb(Offset_G, b, Offset_B, g))
                         End If
 
-                        If Export = True Then Exit For
+                        If OutsidePatch = True Then Exit For
                     Next
 
                     ' This loop fills only half the progress scale. Example: the 3rd of 10
@@ -115,14 +115,14 @@ Module ExportUVMapBitmap
                     Application.DoEvents()
                     iteration += 1
 
-                    If Export = True Then Exit For
+                    If OutsidePatch = True Then Exit For
                 End If
             Next
 
             ' Unlock before saving, since the pixel writes went through the locked image.
             pic.UnlockImage()
 
-            If Export = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
+            If OutsidePatch = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
                 bmp.Save(savefile.FileName)
                 HandMapToMediaServer(savefile.FileName)
             Else
@@ -187,19 +187,19 @@ Module ExportUVMapBitmap
                         ' with neither, such as a trailing empty one, is ignored.
                         If Lines(i).Contains(";") Then
                             parts = Lines(i).Split(";"c)
-                            Dim sPoint As New Point(CInt(parts(0)), CInt(parts(1)))
-                            Dim tPoint As New Point(CInt(parts(2)), CInt(parts(3)))
+                            Dim targetPoint As New Point(CInt(parts(0)), CInt(parts(1)))
+                            Dim sourcePoint As New Point(CInt(parts(2)), CInt(parts(3)))
                             ' The first pair of each row goes to the target list and the second
                             ' pair to the source list.
-                            targetPixels.Add(sPoint)
-                            sourcePixels.Add(tPoint)
+                            targetPixels.Add(targetPoint)
+                            sourcePixels.Add(sourcePoint)
                         End If
                         If Lines(i).Contains(",") Then
                             parts = Lines(i).Split(","c)
-                            Dim sPoint As New Point(CInt(parts(0)), CInt(parts(1)))
-                            Dim tPoint As New Point(CInt(parts(2)), CInt(parts(3)))
-                            targetPixels.Add(sPoint)
-                            sourcePixels.Add(tPoint)
+                            Dim targetPoint As New Point(CInt(parts(0)), CInt(parts(1)))
+                            Dim sourcePoint As New Point(CInt(parts(2)), CInt(parts(3)))
+                            targetPixels.Add(targetPoint)
+                            sourcePixels.Add(sourcePoint)
                         End If
                     Next
 
@@ -250,9 +250,9 @@ Module ExportUVMapBitmap
                     Next
                 Next
 
-                Dim Export As Boolean = False 'Check if fixture is outside of patch
+                Dim OutsidePatch As Boolean = False 'Check if fixture is outside of patch
 
-                Dim timer = Now
+                Dim lastProgressUpdate = Now
 
                 ' TargetPixel needs at least as many entries as SourcePixel. A shorter array
                 ' throws here, the Catch below swallows it, and nothing is saved.
@@ -283,17 +283,17 @@ Module ExportUVMapBitmap
 
                     'Draw to bmp
                     If patchX < 0 Or patchY < 0 Or patchX > Main.PatchWidth - 1 Or patchY > Main.PatchHeight - 1 Then
-                        Export = True
+                        OutsidePatch = True
                     Else
                         pic.SetPixel(patchX, patchY, System.Drawing.Color.FromArgb(Offset_G, b, Offset_B, g))
                     End If
 
-                    If Export = True Then Exit For
+                    If OutsidePatch = True Then Exit For
 
                     ' Progress is refreshed at most every 100 ms, so DoEvents does not dominate
                     ' large remaps.
-                    If Now > timer.AddMilliseconds(100) Then
-                        timer = Now
+                    If Now > lastProgressUpdate.AddMilliseconds(100) Then
+                        lastProgressUpdate = Now
                         ' Here progress spans the full 0..100. Example: entry 250 of 1000 gives
                         ' 25.
                         Main.ExportValue = Math.Round((i / SourcePixel.Length) * 100, 0)
@@ -304,7 +304,7 @@ Module ExportUVMapBitmap
 
                 pic.UnlockImage()
 
-                If Export = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
+                If OutsidePatch = False Then 'Save Bitmap if all fixture are inside of the patch (else display error message)
                     bmp.Save(savefile.FileName)
                     HandMapToMediaServer(savefile.FileName)
                 Else

@@ -166,12 +166,12 @@ Module LoadPatchFile
     ''' </summary>
     Private Sub LoadFixtureImages(ByVal fixture As DMXFixture)
         If Main.FixturePixelImageList.ContainsKey(fixture.Name) Then Exit Sub
-        Dim s As String = Application.StartupPath & "\data\matrixtypes\" & fixture.Name
-        If File.Exists(s & "_px.png") AndAlso File.Exists(s & "_pxSel.png") AndAlso File.Exists(s & "_map.png") AndAlso File.Exists(s & "_mapSel.png") Then
-            Main.FixturePixelImageList.Add(fixture.Name, ReadImage(s & "_px.png"))
-            Main.FixturePixelSelectedImageList.Add(fixture.Name, ReadImage(s & "_pxSel.png"))
-            Main.FixtureMapImageList.Add(ReadImage(s & "_map.png"), fixture.Name)
-            Main.FixtureMapSelectedImageList.Add(ReadImage(s & "_mapSel.png"), fixture.Name)
+        Dim basePath As String = Application.StartupPath & "\data\matrixtypes\" & fixture.Name
+        If File.Exists(basePath & "_px.png") AndAlso File.Exists(basePath & "_pxSel.png") AndAlso File.Exists(basePath & "_map.png") AndAlso File.Exists(basePath & "_mapSel.png") Then
+            Main.FixturePixelImageList.Add(fixture.Name, ReadImage(basePath & "_px.png"))
+            Main.FixturePixelSelectedImageList.Add(fixture.Name, ReadImage(basePath & "_pxSel.png"))
+            Main.FixtureMapImageList.Add(ReadImage(basePath & "_map.png"), fixture.Name)
+            Main.FixtureMapSelectedImageList.Add(ReadImage(basePath & "_mapSel.png"), fixture.Name)
         Else
             Dim copy As DMXFixture = CType(fixture.Clone(), DMXFixture)
             copy.Refresh(True, 7, True)

@@ -148,7 +148,7 @@ Module SavePatchFile
         'write FixtureData
         Dim fCounter As Integer = 0
         ' The same list is passed to every GenerateFixtureString call.
-        Dim GroupString As List(Of String) = New List(Of String)
+        Dim SyncAdapterCheckList As List(Of String) = New List(Of String)
         'Sichert, dass falls nur ein einziger KiNet2 in der Liste ist, immer auf Synchron exportiert wird
         'wenns mehr gibt, werden deren SyncParameter überschrieben
         Dim hasK2 As Boolean = False
@@ -174,7 +174,7 @@ Module SavePatchFile
         For Each Fixture As KeyValuePair(Of Integer, DMXFixture) In Main.DMXPatchList
             ' Only DMX fixtures produce a row, but every fixture counts toward progress.
             If Fixture.Value.IsDMXFixture = True Then
-                FileWriter.Write(Fixture.Value.GenerateFixtureString(GroupString) & vbCrLf)
+                FileWriter.Write(Fixture.Value.GenerateFixtureString(SyncAdapterCheckList) & vbCrLf)
             End If
 
             'Progressbar update

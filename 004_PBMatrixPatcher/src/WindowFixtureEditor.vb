@@ -32,7 +32,7 @@ Public Class WindowFixtureEditor
     Dim SelectedFixture As String = ""
 
 
-    Private Sub Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub WindowFixtureEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         m_tempgridspace = 20
         ' Start state: 10×10 DMX fixture, start ID 1, offset 3, RGB mode, Art-Net, colour depth
         ' "8".
@@ -290,15 +290,15 @@ Public Class WindowFixtureEditor
     End Sub
 
     Private Sub pbGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbGrid.MouseMove
-        Dim tempxpos As Integer = m_xpos
-        Dim tempypos As Integer = m_ypos
+        Dim previousXpos As Integer = m_xpos
+        Dim previousYpos As Integer = m_ypos
         Dim MouseP As Point = pbGrid.PointToClient(MousePosition)
         ' Maps the mouse pixel to a 1-based cell number. At 20 px per cell, X = 25 gives (25 + 10)
         ' / 20 = 1.75, which CInt turns into 2. A result of exactly .5 rounds half to even, so a
         ' pixel on a grid line can land in either neighbouring cell.
         m_xpos = CInt((MouseP.X + m_tempgridspace / 2) / m_tempgridspace)
         m_ypos = CInt((MouseP.Y + m_tempgridspace / 2) / m_tempgridspace)
-        Dim tempstring As String = m_xpos & "," & m_ypos
+        Dim pixelKey As String = m_xpos & "," & m_ypos
         Dim currentpos As New Point(m_xpos, m_ypos)
         XStripStatusLabel.Text = "X: " & m_xpos
         YStripStatusLabel.Text = "Y: " & m_ypos
@@ -306,25 +306,25 @@ Public Class WindowFixtureEditor
         ' Cells run from 1 to Size.Width and from 1 to Size.Height, inclusive. Column and row 0
         ' and anything past the edge are ignored, as are non-DMX fixtures.
         If m_xpos > 0 And m_xpos < m_newfixture.Size.Width + 1 And m_ypos > 0 And m_ypos < m_newfixture.Size.Height + 1 And m_newfixture.IsDMXFixture Then
-            CHIDStripStatusLabel.Text = "Ch ID: " & m_newfixture.GetIDfromPixelInfo(tempstring)
-            Dim tempinv As String = m_newfixture.GetINVfromPixelInfo(tempstring)
-            Select Case tempinv
+            CHIDStripStatusLabel.Text = "Ch ID: " & m_newfixture.GetIDfromPixelInfo(pixelKey)
+            Dim modeName As String = m_newfixture.GetINVfromPixelInfo(pixelKey)
+            Select Case modeName
                 Case "0"
-                    tempinv = "RGB"
+                    modeName = "RGB"
                 Case "1"
-                    tempinv = "CMY"
+                    modeName = "CMY"
                 Case "2"
-                    tempinv = "RGBW"
+                    modeName = "RGBW"
                 Case "-1"
-                    tempinv = "R"
+                    modeName = "R"
             End Select
-            CHINVStripStatusLabel.Text = "Mode: " & tempinv
+            CHINVStripStatusLabel.Text = "Mode: " & modeName
         End If
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Acts only when the pointer enters a new cell, so dragging inside one cell does not
             ' assign its ID again or advance the counter twice.
-            If Not m_xpos = tempxpos Or Not m_ypos = tempypos Then
+            If Not m_xpos = previousXpos Or Not m_ypos = previousYpos Then
                 If m_xpos > 0 And m_xpos < m_newfixture.Size.Width + 1 And m_ypos > 0 And m_ypos < m_newfixture.Size.Height + 1 And m_newfixture.IsDMXFixture Then
 
 
@@ -359,12 +359,12 @@ Public Class WindowFixtureEditor
                     End If
 
 
-                    m_newfixture.SetPixelInfo(tempstring, m_IDindex, inv, add)
+                    m_newfixture.SetPixelInfo(pixelKey, m_IDindex, inv, add)
                     ' m_tempgridspace is never changed from 20 in this class, so the literal 20
                     ' here matches the on-screen cell size.
                     m_newfixture.UpdatePixelImage(True, 20)
 
-                    If m_newfixture.isActive(tempstring) Then
+                    If m_newfixture.isActive(pixelKey) Then
                         If cbxAutoIncr.Checked Then
                             ' The counter advances by offset plus gap. For example, ID 1 with
                             ' offset 3 and gap 0 gives 4.
@@ -393,7 +393,7 @@ Public Class WindowFixtureEditor
 
     Private Sub pbGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbGrid.MouseDown
         If m_xpos > 0 And m_xpos < m_newfixture.Size.Width + 1 And m_ypos > 0 And m_ypos < m_newfixture.Size.Height + 1 And m_newfixture.IsDMXFixture Then
-            Dim tempstring As String = m_xpos & "," & m_ypos
+            Dim pixelKey As String = m_xpos & "," & m_ypos
             Dim currentpos As New Point(m_xpos, m_ypos)
 
             Dim inv As Integer = 0
@@ -421,12 +421,12 @@ Public Class WindowFixtureEditor
                 add = 1
             End If
 
-            m_newfixture.SetPixelInfo(tempstring, m_IDindex, inv, add)
+            m_newfixture.SetPixelInfo(pixelKey, m_IDindex, inv, add)
             m_newfixture.UpdatePixelImage(True, 20)
 
             txtdummy.Focus() 'remove Focus from all inputboxes
 
-            If m_newfixture.isActive(tempstring) Then
+            If m_newfixture.isActive(pixelKey) Then
                 If cbxAutoIncr.Checked Then
                     m_IDindex += m_IDoffset + m_IDGap
                 End If
@@ -448,7 +448,7 @@ Public Class WindowFixtureEditor
 
     Private Sub pbGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbGrid.MouseUp
         If m_xpos > 0 And m_xpos < m_newfixture.Size.Width + 1 And m_ypos > 0 And m_ypos < m_newfixture.Size.Height + 1 And m_newfixture.IsDMXFixture Then
-            Dim tempstring As String = m_xpos & "," & m_ypos
+            Dim pixelKey As String = m_xpos & "," & m_ypos
             Dim currentpos As New Point(m_xpos, m_ypos)
 
             m_selposX = m_xpos
@@ -559,13 +559,13 @@ Public Class WindowFixtureEditor
         For Each fixture As DMXFixture In Main.DMXFixturelist
             If Not fixture.Manufacturer = "" Then
                 If trvFixtures.Nodes.ContainsKey(fixture.Manufacturer) Then
-                    Dim TempNode As TreeNode = trvFixtures.Nodes(fixture.Manufacturer)
+                    Dim VendorNode As TreeNode = trvFixtures.Nodes(fixture.Manufacturer)
                     Dim tn As New TreeNode(fixture.Name)
                     ' The node Name is the fixture name, which trvFixtures_AfterSelect hands to
                     ' Edit and Delete.
                     tn.Name = fixture.Name
                     tn.Text = fixture.Name
-                    TempNode.Nodes.Add(tn)
+                    VendorNode.Nodes.Add(tn)
                 End If
             End If
         Next
@@ -776,7 +776,7 @@ Public Class WindowFixtureEditor
 
             Case Keys.Enter
 
-                Dim tempstring As String = m_selposX & "," & m_selposY
+                Dim pixelKey As String = m_selposX & "," & m_selposY
                 Dim currentpos As New Point(m_selposX, m_selposY)
                 Dim inv As Integer = 0
                 ' Unlike the mouse handlers, the step here comes from m_IDoffset for every mode
@@ -800,10 +800,10 @@ Public Class WindowFixtureEditor
                     add = m_IDoffset
                 End If
 
-                m_newfixture.SetPixelInfo(tempstring, m_IDindex, inv, add)
+                m_newfixture.SetPixelInfo(pixelKey, m_IDindex, inv, add)
                 pbGrid.Refresh()
 
-                If m_newfixture.isActive(tempstring) Then
+                If m_newfixture.isActive(pixelKey) Then
                     If cbxAutoIncr.Checked Then
                         m_IDindex += m_IDoffset + m_IDGap
                     End If
@@ -819,13 +819,13 @@ Public Class WindowFixtureEditor
                 End If
 
         End Select
-        Dim tempstr As String = m_selposX & "," & m_selposY
+        Dim selectionKey As String = m_selposX & "," & m_selposY
         XStripStatusLabel.Text = "X: " & m_selposX
         YStripStatusLabel.Text = "Y: " & m_selposY
 
         If m_newfixture.IsDMXFixture Then
-            CHIDStripStatusLabel.Text = "Ch ID: " & m_newfixture.GetIDfromPixelInfo(tempstr)
-            If m_newfixture.GetINVfromPixelInfo(tempstr) Then
+            CHIDStripStatusLabel.Text = "Ch ID: " & m_newfixture.GetIDfromPixelInfo(selectionKey)
+            If m_newfixture.GetINVfromPixelInfo(selectionKey) Then
                 Dim str As String = "CMY"
                 CHINVStripStatusLabel.Text = "Ch INV: " & str
             Else

@@ -9,13 +9,13 @@ Public Class WindowNewFixture
     Dim m_colordepth As String = "8"
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
-        Dim Mcolors As Integer = 0
+        Dim colorMode As Integer = 0
         ' The colour buttons have AutoCheck off, so the click handlers keep one checked. RB0 maps
         ' to -1, RB1 to 0, RB2 to 1 and RB3 to 2. If none is checked, the value stays 0.
-        If RB0.Checked Then Mcolors = -1
-        If RB1.Checked Then Mcolors = 0
-        If RB2.Checked Then Mcolors = 1
-        If RB3.Checked Then Mcolors = 2
+        If RB0.Checked Then colorMode = -1
+        If RB1.Checked Then colorMode = 0
+        If RB2.Checked Then colorMode = 1
+        If RB3.Checked Then colorMode = 2
         If txtVendor.Text = "" Then
             Sellaza.Tools.Ui.MsgBox.Show("Please enter a vendor name.", Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             Exit Sub
@@ -33,7 +33,7 @@ Public Class WindowNewFixture
         ' Sync is appended only for KiNet protocols, giving for example "KiNet V2|Sync". Art-Net
         ' ignores the Sync box.
         If cmbDmxProtocol.Text.Contains("KiNet") AndAlso cbxSync.Checked Then strDMXProtocol += "|Sync"
-        My.Forms.WindowFixtureEditor.NewFixture(cbxDMXFixture.Checked, txtVendor.Text, txtName.Text, CInt(numWidth.Value), CInt(numHeight.Value), CInt(numStartID.Value), CInt(numOffset.Value), Mcolors, strDMXProtocol, m_colordepth, cbxChromAsic.Checked)
+        My.Forms.WindowFixtureEditor.NewFixture(cbxDMXFixture.Checked, txtVendor.Text, txtName.Text, CInt(numWidth.Value), CInt(numHeight.Value), CInt(numStartID.Value), CInt(numOffset.Value), colorMode, strDMXProtocol, m_colordepth, cbxChromAsic.Checked)
         Me.Close()
     End Sub
 
