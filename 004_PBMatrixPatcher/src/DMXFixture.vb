@@ -1518,7 +1518,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(countx) & "," & CStr(county)
 
                 pix = New DMXPixel With {.ID = startidsub, .ColorMode = Colmode, .isUsed = True, .Position = New Point(countx, county), .ChannelCount = offsetsub}
 
@@ -1552,7 +1552,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(countx) & "," & CStr(county)
 
                 pix = New DMXPixel With {.isUsed = False, .Position = New Point(countx, county)}
 
@@ -1577,8 +1577,8 @@ Imports System.IO
         Dim y As Integer = size.Height
 
         Dim gridsize As Integer = 1
-        Dim bmpWidth As Integer = CInt(x * gridsize)
-        Dim bmpHeight As Integer = CInt(y * gridsize)
+        Dim bmpWidth As Integer = x * gridsize
+        Dim bmpHeight As Integer = y * gridsize
         Dim bmpPixelFormat = Drawing.Imaging.PixelFormat.Format32bppArgb
         Try
             m_Image = New Bitmap(bmpWidth, bmpHeight, bmpPixelFormat)
@@ -1598,7 +1598,7 @@ Imports System.IO
             For countx As Integer = 1 To x
                 Dim pix As DMXPixel
 
-                Dim pixelKey As String = CStr(CInt(countx)) & "," & CStr(county)
+                Dim pixelKey As String = CStr(countx) & "," & CStr(county)
 
                 pix = New DMXPixel With {.isUsed = False, .Position = New Point(countx, county)}
 
@@ -1635,8 +1635,8 @@ Imports System.IO
 
         For county As Integer = oldHeight To 1 Step -1
             For countx As Integer = 1 To oldWidth
-                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim targetKey As String = CStr(CInt(oldHeight - county + 1)) & "," & CStr(CInt(countx))
+                Dim sourceKey As String = CStr(countx) & "," & CStr(county)
+                Dim targetKey As String = CStr(oldHeight - county + 1) & "," & CStr(countx)
 
                 Dim ps As New DMXPixel
                 m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
@@ -1668,8 +1668,8 @@ Imports System.IO
 
         For county As Integer = 1 To oldHeight
             For countx As Integer = oldWidth To 1 Step -1
-                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim targetKey As String = CStr(CInt(county)) & "," & CStr(CInt(oldWidth - countx + 1))
+                Dim sourceKey As String = CStr(countx) & "," & CStr(county)
+                Dim targetKey As String = CStr(county) & "," & CStr(oldWidth - countx + 1)
 
                 Dim ps As New DMXPixel
                 m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
@@ -1696,8 +1696,8 @@ Imports System.IO
         Me.IsDMXFixture = dmxf.IsDMXFixture
         For county As Integer = 1 To oldHeight
             For countx As Integer = oldWidth To 1 Step -1
-                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim targetKey As String = CStr(CInt(oldWidth - countx + 1)) & "," & CStr(county)
+                Dim sourceKey As String = CStr(countx) & "," & CStr(county)
+                Dim targetKey As String = CStr(oldWidth - countx + 1) & "," & CStr(county)
 
                 Dim ps As New DMXPixel
                 m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID
@@ -1724,8 +1724,8 @@ Imports System.IO
         Me.IsDMXFixture = dmxf.IsDMXFixture
         For county As Integer = oldHeight To 1 Step -1
             For countx As Integer = 1 To oldWidth
-                Dim sourceKey As String = CStr(CInt(countx)) & "," & CStr(county)
-                Dim targetKey As String = CStr(CInt(countx)) & "," & CStr(CInt(oldHeight - county + 1))
+                Dim sourceKey As String = CStr(countx) & "," & CStr(county)
+                Dim targetKey As String = CStr(countx) & "," & CStr(oldHeight - county + 1)
 
                 Dim ps As New DMXPixel
                 m_PixelList.Item(targetKey).id = dmxf.GetPixelInfo(sourceKey).ID

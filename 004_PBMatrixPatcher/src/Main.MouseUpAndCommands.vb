@@ -13,7 +13,7 @@ Partial Public Class Main
     Private Sub PanelPatch_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp, Panel1.MouseUp
         ' Releasing the middle button returns to the mode saved in LastInputMode and restores that
         ' mode's cursor.
-        If (CType(e, MouseEventArgs).Button = Windows.Forms.MouseButtons.Middle) Then
+        If (e.Button = Windows.Forms.MouseButtons.Middle) Then
             InputMode = LastInputMode
 
             Select Case InputMode
@@ -36,8 +36,8 @@ Partial Public Class Main
             End Select
         End If
 
-        Dim X = CType(e, MouseEventArgs).X
-        Dim Y = CType(e, MouseEventArgs).Y
+        Dim X = e.X
+        Dim Y = e.Y
 
         ' By default the cursor position is taken relative to the form. When the event comes from
         ' Panel1, the event's own X and Y are used, because they are already relative to that
@@ -46,7 +46,7 @@ Partial Public Class Main
 
         ' This is a late-bound member lookup on Object, so it only compiles with Option Strict
         ' Off.
-        If CType(sender, Object).name = "Panel1" Then
+        If sender.name = "Panel1" Then
             cp = New Point(X, Y)
         End If
 
@@ -64,7 +64,7 @@ Partial Public Class Main
            Or InputMode = Inputmodes.addItem _
            Or InputMode = Inputmodes.rotateGroup _
            Or InputMode = Inputmodes.selectItem) _
-           AndAlso CType(e, MouseEventArgs).Button = Windows.Forms.MouseButtons.Left Then
+           AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
 
             selectionArea.Finish()
 

@@ -869,7 +869,7 @@ Public Class WindowFixtureEditor
     End Sub
 
     Private Sub ExportpbxToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportpbxToolStripMenuItem.Click
-        SaveFixtureToDisc.SaveFixtureToFile(DirectCast(m_newfixture, DMXFixture))
+        SaveFixtureToDisc.SaveFixtureToFile(m_newfixture)
     End Sub
 
 
