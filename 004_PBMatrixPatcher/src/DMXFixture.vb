@@ -839,13 +839,11 @@ Imports System.IO
     End Function
 
     Public Function GetIDfromPixelInfo(item As String) As Integer
-        Dim id As Integer = m_PixelList.Item(item).id
-        Return id
+        Return m_PixelList.Item(item).id
     End Function
 
     Public Function GetINVfromPixelInfo(item As String) As Integer
-        Dim colmode As Integer = m_PixelList.Item(item).colormode
-        Return colmode
+        Return m_PixelList.Item(item).colormode
     End Function
 
     Public Function isActive(item As String) As Boolean

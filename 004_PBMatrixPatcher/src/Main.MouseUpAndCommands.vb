@@ -73,8 +73,7 @@ Partial Public Class Main
         If cmbViewText = "Patch" Then
             'Selection of patch items
             For Each item As Collections.Generic.KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                Dim arr = item.Value.ImagePointsSelectionCheck(m_GridSpace)
-                If PointsInRectangle(arr, selectionArea.Rectangle) Then
+                If PointsInRectangle(item.Value.ImagePointsSelectionCheck(m_GridSpace), selectionArea.Rectangle) Then
                     item.Value.Selected = True
                     ' The Collection is keyed by the fixture index. Adding a key that is already
                     ' present throws, so this guard lets a repeated drag add each fixture only
@@ -93,8 +92,7 @@ Partial Public Class Main
             Dim rec = New Rectangle((selectionArea.Rectangle.X) - Panel1.Location.X, selectionArea.Rectangle.Y, selectionArea.Rectangle.Width, selectionArea.Rectangle.Height)
 
             For Each item As Collections.Generic.KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                Dim arr = item.Value.Map_ImagePointsSelectionCheck(m_GridSpace)
-                If PointsInRectangle(arr, rec) Then
+                If PointsInRectangle(item.Value.Map_ImagePointsSelectionCheck(m_GridSpace), rec) Then
                     item.Value.Selected = True
                     If Not selectionCollection.Contains(item.Value.index) Then
                         selectionCollection.Add(item.Value, item.Value.index)
@@ -107,8 +105,7 @@ Partial Public Class Main
         ' tested as well, and the guard keeps these hits from being added twice.
         If cmbViewText = "Map" And cmbView.Text = "Map" Then
             For Each item As Collections.Generic.KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                Dim arr = item.Value.Map_ImagePointsSelectionCheck(m_GridSpace)
-                If PointsInRectangle(arr, selectionArea.Rectangle) Then
+                If PointsInRectangle(item.Value.Map_ImagePointsSelectionCheck(m_GridSpace), selectionArea.Rectangle) Then
                     item.Value.Selected = True
                     If Not selectionCollection.Contains(item.Value.index) Then
                         selectionCollection.Add(item.Value, item.Value.index)

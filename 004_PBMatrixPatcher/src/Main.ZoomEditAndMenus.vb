@@ -179,13 +179,11 @@ Partial Public Class Main
                 ' NumericZoom_ValueChanged and pushed to 2. If the "< 1" check ran first, 0.9
                 ' would go to 1.0 and then on to 2 in a single notch.
                 If numZoom.Value = 1 Then
-                    Dim p = numZoom
-                    p.Value = p.Value + 0.1
+                    numZoom.Value = numZoom.Value + 0.1
                 End If
 
                 If numZoom.Value < 1 Then  'zoom in more if value exists
-                    Dim p = numZoom
-                    p.Value = p.Value + 0.1
+                    numZoom.Value = numZoom.Value + 0.1
                 End If
 
             Else
@@ -196,8 +194,7 @@ Partial Public Class Main
                 ' 0.9.
                 If numZoom.Value <= 1 Then
                     If numZoom.Value > numZoom.Minimum Then
-                        Dim p = numZoom
-                        p.Value = p.Value - 0.1
+                        numZoom.Value = numZoom.Value - 0.1
                     End If
                 End If
             End If
@@ -486,8 +483,7 @@ Partial Public Class Main
         m_GridSpace = numZoom.Value
         ' Centres the patch in the form width less 250 pixels, with the vertical centre moved up
         ' by 24. For example, Width 1250, PatchWidth 100 and zoom 2 give X = 500 - 100 = 400.
-        Dim ParentCenter As New Point((((Me.Width - 250) / 2)) - ((PatchWidth / 2) * m_GridSpace), (Me.Height / 2) - (24 + (PatchHeight / 2) * m_GridSpace))
-        Viewoffset = ParentCenter
+        Viewoffset = New Point((((Me.Width - 250) / 2)) - ((PatchWidth / 2) * m_GridSpace), (Me.Height / 2) - (24 + (PatchHeight / 2) * m_GridSpace))
         Invalidate()
         Panel1.Refresh()
     End Sub
@@ -514,8 +510,7 @@ Partial Public Class Main
     Private Sub Main_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' This is worked out before any patch is created or loaded, so it uses the PatchWidth and
         ' PatchHeight current at this point.
-        Dim ParentCenter As New Point((((Me.Width - 250) / 2)) - ((PatchWidth / 2) * m_GridSpace), (Me.Height / 2) - (24 + (PatchHeight / 2) * m_GridSpace))
-        Viewoffset = ParentCenter
+        Viewoffset = New Point((((Me.Width - 250) / 2)) - ((PatchWidth / 2) * m_GridSpace), (Me.Height / 2) - (24 + (PatchHeight / 2) * m_GridSpace))
 
         Select Case Startup.StartMode
             Case Startup.StartModes.Create

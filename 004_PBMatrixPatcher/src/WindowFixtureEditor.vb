@@ -826,11 +826,9 @@ Public Class WindowFixtureEditor
         If m_newfixture.IsDMXFixture Then
             CHIDStripStatusLabel.Text = "Ch ID: " & m_newfixture.GetIDfromPixelInfo(selectionKey)
             If m_newfixture.GetINVfromPixelInfo(selectionKey) Then
-                Dim str As String = "CMY"
-                CHINVStripStatusLabel.Text = "Ch INV: " & str
+                CHINVStripStatusLabel.Text = "Ch INV: CMY"
             Else
-                Dim str As String = "RGB"
-                CHINVStripStatusLabel.Text = "Ch INV: " & str
+                CHINVStripStatusLabel.Text = "Ch INV: RGB"
             End If
         End If
         pbGrid.Refresh()
