@@ -56,15 +56,15 @@ internal class CanvasHelper
     /// </summary>
     public static int CountPanelChildren(Panel panel)
     {
-        int num = panel.Children.Count;
+        int count = panel.Children.Count;
         foreach (object child in panel.Children)
         {
             if (child is Panel childPanel)
             {
-                num += CountPanelChildren(childPanel);
+                count += CountPanelChildren(childPanel);
             }
         }
 
-        return num;
+        return count;
     }
 }

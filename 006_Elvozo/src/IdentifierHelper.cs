@@ -29,18 +29,18 @@ internal class IdentifierHelper
             return true;
         }
 
-        bool flag = true;
+        bool isValid = true;
         for (int i = 0; i < name.Length; i++)
         {
             char c = name[i];
             if (!char.IsLetterOrDigit(c) && c != '_')
             {
-                flag = false;
+                isValid = false;
                 break;
             }
         }
 
-        if (!flag)
+        if (!isValid)
         {
             StringBuilder stringBuilder = new StringBuilder(name.Length);
             // A leading digit or symbol gets an extra '_' prefix; the loop below still maps the
@@ -68,13 +68,13 @@ internal class IdentifierHelper
         else if (!char.IsLetter(name[0]) && name[0] != '_')
         {
             identifier = "_" + name;
-            flag = false;
+            isValid = false;
         }
         else
         {
             identifier = null;
         }
 
-        return flag;
+        return isValid;
     }
 }

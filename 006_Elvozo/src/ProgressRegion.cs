@@ -45,32 +45,32 @@ internal class ProgressRegion
     /// </summary>
     public int ScaleToPercent(int percent)
     {
-        int num = MinPercent + Convert.ToInt32((double)percent * ValueSpan);
-        if (num < 0)
+        int scaledPercent = MinPercent + Convert.ToInt32((double)percent * ValueSpan);
+        if (scaledPercent < 0)
         {
-            num = 0;
+            scaledPercent = 0;
         }
-        else if (num > 100)
+        else if (scaledPercent > 100)
         {
-            num = 100;
+            scaledPercent = 100;
         }
 
-        return num;
+        return scaledPercent;
     }
 
     public double ScaleToValue(double value)
     {
-        double num = MinValue + value * ValueSpan;
-        if (num < 0.0)
+        double scaledValue = MinValue + value * ValueSpan;
+        if (scaledValue < 0.0)
         {
-            num = 0.0;
+            scaledValue = 0.0;
         }
-        else if (num > 100.0)
+        else if (scaledValue > 100.0)
         {
-            num = 100.0;
+            scaledValue = 100.0;
         }
 
-        return num;
+        return scaledValue;
     }
 
     /// <summary>

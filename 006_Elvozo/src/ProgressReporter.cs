@@ -29,8 +29,8 @@ internal class ProgressReporter
             do
             {
                 comparand = eventHandler;
-                System.ComponentModel.ProgressChangedEventHandler value2 = (System.ComponentModel.ProgressChangedEventHandler)Delegate.Combine(comparand, value);
-                eventHandler = System.Threading.Interlocked.CompareExchange(ref progressChanged, value2, comparand);
+                System.ComponentModel.ProgressChangedEventHandler newHandler = (System.ComponentModel.ProgressChangedEventHandler)Delegate.Combine(comparand, value);
+                eventHandler = System.Threading.Interlocked.CompareExchange(ref progressChanged, newHandler, comparand);
             } while (eventHandler != comparand);
         }
         remove
@@ -40,8 +40,8 @@ internal class ProgressReporter
             do
             {
                 comparand = eventHandler;
-                System.ComponentModel.ProgressChangedEventHandler value2 = (System.ComponentModel.ProgressChangedEventHandler)Delegate.Remove(comparand, value);
-                eventHandler = System.Threading.Interlocked.CompareExchange(ref progressChanged, value2, comparand);
+                System.ComponentModel.ProgressChangedEventHandler newHandler = (System.ComponentModel.ProgressChangedEventHandler)Delegate.Remove(comparand, value);
+                eventHandler = System.Threading.Interlocked.CompareExchange(ref progressChanged, newHandler, comparand);
             } while (eventHandler != comparand);
         }
     }
@@ -205,13 +205,13 @@ internal class ProgressReporter
             return;
         }
 
-        int num = region.ScaleToPercent(percent);
+        int scaledPercent = region.ScaleToPercent(percent);
         // Raise when progress moved by the threshold, on the very first 0, or on the first reach
         // of 100. lastPercent is shared by all regions.
-        if (System.Math.Abs(num - lastPercent) >= ReportThreshold || (num == 0 && lastPercent == -1) || (num == 100 && lastPercent < 100))
+        if (System.Math.Abs(scaledPercent - lastPercent) >= ReportThreshold || (scaledPercent == 0 && lastPercent == -1) || (scaledPercent == 100 && lastPercent < 100))
         {
-            lastPercent = num;
-            progressChanged?.Invoke(sender, new System.ComponentModel.ProgressChangedEventArgs(num, state));
+            lastPercent = scaledPercent;
+            progressChanged?.Invoke(sender, new System.ComponentModel.ProgressChangedEventArgs(scaledPercent, state));
         }
     }
 

@@ -772,10 +772,10 @@ internal class WpfXamlWriter : XamlWriterBase
                         double canvasLeft = matrix.OffsetX;
                         // The cast needs a UIElement. Reaching this branch requires a
                         // FrameworkElement with no canvas position.
-                        double v = Canvas.GetLeft((UIElement)rootObject);
-                        if (!double.IsNaN(v))
+                        double attachedLeft = Canvas.GetLeft((UIElement)rootObject);
+                        if (!double.IsNaN(attachedLeft))
                         {
-                            canvasLeft += v;
+                            canvasLeft += attachedLeft;
                         }
                         if (canvasLeft != 0)
                             left = string.Format(CultureInfo.InvariantCulture, " Canvas.Left=\"{0}\"", GetDoubleStringValue(canvasLeft));
@@ -786,10 +786,10 @@ internal class WpfXamlWriter : XamlWriterBase
 
                         matrix = transform.Value;
                         double offsetY = matrix.OffsetY;
-                        double v1 = Canvas.GetTop((UIElement)rootObject);
-                        if (!double.IsNaN(v1))
+                        double attachedTop = Canvas.GetTop((UIElement)rootObject);
+                        if (!double.IsNaN(attachedTop))
                         {
-                            offsetY += v1;
+                            offsetY += attachedTop;
                         }
                         if (offsetY != 0)
                             top = String.Format(CultureInfo.InvariantCulture, " Canvas.Top=\"{0}\"", GetDoubleStringValue(offsetY));
@@ -1693,15 +1693,15 @@ internal class WpfXamlWriter : XamlWriterBase
     /// Writes the children of GeometryGroup as one path markup string.
     /// </summary>
     /// <param name="sb"></param>
-    /// <param name="path"></param>
-    private void Write(StringBuilder sb, GeometryGroup path)
+    /// <param name="geometryGroup"></param>
+    private void Write(StringBuilder sb, GeometryGroup geometryGroup)
     {
         // The fill rule is written once, only at the start of the whole group, with "F1" for
         // Nonzero and "F0" otherwise. Nested groups add to the same builder.
         if (sb.Length == 0)
-            sb.Append((path.FillRule == FillRule.Nonzero) ? "F1" : "F0");
+            sb.Append((geometryGroup.FillRule == FillRule.Nonzero) ? "F1" : "F0");
 
-        foreach (Geometry geometry in path.Children)
+        foreach (Geometry geometry in geometryGroup.Children)
         {
             string geometryPath = "";
 

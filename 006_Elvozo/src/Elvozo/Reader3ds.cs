@@ -2268,7 +2268,7 @@ namespace Elvozo
 
             string fullTextureFileName;
 
-            bool textureFileFound;
+            bool isLocalTexturePath;
             if (!string.IsNullOrEmpty(_fileName))
             {
                 if (!string.IsNullOrEmpty(_texturesPath))
@@ -2286,7 +2286,7 @@ namespace Elvozo
                     textureFilePath = System.IO.Path.GetDirectoryName(_fileName);
                 }
 
-                textureFileFound = true;
+                isLocalTexturePath = true;
                 try
                 {
                     fullTextureFileName = System.IO.Path.Combine(textureFilePath, originalFileName);
@@ -2302,12 +2302,12 @@ namespace Elvozo
                 if (_texturesPath.Contains("/"))
                 {
                     directorySeparator = "/";
-                    textureFileFound = false;
+                    isLocalTexturePath = false;
                 }
                 else
                 {
                     directorySeparator = "\\";
-                    textureFileFound = true;
+                    isLocalTexturePath = true;
                 }
 
                 if (_texturesPath.EndsWith(directorySeparator))
@@ -2321,7 +2321,7 @@ namespace Elvozo
             {
                 // No path to look for texture image
                 fullTextureFileName = null;
-                textureFileFound = false;
+                isLocalTexturePath = false;
             }
 
 
@@ -2337,7 +2337,7 @@ namespace Elvozo
                     resolvedFullTextureFileName = fullTextureFileName;
 
                     // Use the only file that starts with the (shortened) texture name
-                    if (textureFileFound && !File.Exists(resolvedFullTextureFileName) &&
+                    if (isLocalTexturePath && !File.Exists(resolvedFullTextureFileName) &&
                         textureFileNameWithoutExtension.Length == 8 && Directory.Exists(textureFilePath))
                     {
                         string[] textureFiles = Directory.GetFiles(textureFilePath, textureFileNameWithoutExtension + "*" + textureExtension);
@@ -2345,7 +2345,7 @@ namespace Elvozo
                             resolvedFullTextureFileName = textureFiles[0];
                     }
                 }
-                else if (textureFileFound)
+                else if (isLocalTexturePath)
                 {
                     if (File.Exists(textureFilePath + "\\" + textureFileNameWithoutExtension + ".gif"))
                         resolvedFullTextureFileName = textureFilePath + "\\" + textureFileNameWithoutExtension + ".gif";
@@ -2362,7 +2362,7 @@ namespace Elvozo
 
 
             bool isTextureFileFound;
-            if (textureFileFound)
+            if (isLocalTexturePath)
             {
                 if (resolvedFullTextureFileName != null)
                     isTextureFileFound = File.Exists(resolvedFullTextureFileName);
@@ -2497,10 +2497,10 @@ namespace Elvozo
 
 
             // Create a new geometry with only the faces used by this face group
-            var tempPositions = new List<int>();
-            var pointerArray = new int[meshChunkGeometry.Positions.Count];
+            var usedPointIndices = new List<int>();
+            var faceGroupPointIndexMap = new int[meshChunkGeometry.Positions.Count];
             var faceGroupGeometry = default(File3ds.OptimizedMeshGeometry3D);
-            tempPositions.Add(-1);
+            usedPointIndices.Add(-1);
             faceGroupGeometry.TriangleIndices = new List<int>(faceGroupFacesCount * 3);
 
             if (meshChunkGeometry.Normals != null)
@@ -2525,15 +2525,15 @@ namespace Elvozo
                 {
                     int objectPointIndex = meshChunkGeometry.TriangleIndices[faceStart + j];
 
-                    int faceGroupPointIndex = pointerArray[objectPointIndex];
+                    int faceGroupPointIndex = faceGroupPointIndexMap[objectPointIndex];
                     if (faceGroupPointIndex == 0)
                     {
                         // position is not yet added to the face group
-                        tempPositions.Add(objectPointIndex);
+                        usedPointIndices.Add(objectPointIndex);
 
-                        faceGroupPointIndex = tempPositions.Count - 1;
+                        faceGroupPointIndex = usedPointIndices.Count - 1;
 
-                        pointerArray[objectPointIndex] = faceGroupPointIndex;
+                        faceGroupPointIndexMap[objectPointIndex] = faceGroupPointIndex;
                     }
 
                     faceGroupGeometry.TriangleIndices.Add(faceGroupPointIndex - 1);
@@ -2549,7 +2549,7 @@ namespace Elvozo
             bool hasTextureCoordinates;
             if (meshChunkGeometry.TextureCoordinates != null)
             {
-                faceGroupGeometry.TextureCoordinates = new List<Point>(tempPositions.Count - 1);
+                faceGroupGeometry.TextureCoordinates = new List<Point>(usedPointIndices.Count - 1);
                 hasTextureCoordinates = true;
             }
             else
@@ -2564,10 +2564,10 @@ namespace Elvozo
                 textureCoordinatesCount = 0;
 
 
-            faceGroupGeometry.Positions = new List<Point3D>(tempPositions.Count - 1);
-            for (int j = 0; j < tempPositions.Count - 1; j++)
+            faceGroupGeometry.Positions = new List<Point3D>(usedPointIndices.Count - 1);
+            for (int j = 0; j < usedPointIndices.Count - 1; j++)
             {
-                int faceGroupPointIndex = tempPositions[j + 1];
+                int faceGroupPointIndex = usedPointIndices[j + 1];
 
                 faceGroupGeometry.Positions.Add(meshChunkGeometry.Positions[faceGroupPointIndex]);
 
@@ -2915,15 +2915,15 @@ namespace Elvozo
 
             remove
             {
-                EventHandler _handler;
-                EventHandler handler;
+                EventHandler prevHandler;
+                EventHandler newHandler;
                 do
                 {
-                    _handler = this._readingCompletedCallbacks;
-                    handler = (EventHandler)Delegate.Remove(_handler, value);
+                    prevHandler = this._readingCompletedCallbacks;
+                    newHandler = (EventHandler)Delegate.Remove(prevHandler, value);
                 }
 
-                while (Interlocked.CompareExchange(ref this._readingCompletedCallbacks, handler, _handler) != _handler);
+                while (Interlocked.CompareExchange(ref this._readingCompletedCallbacks, newHandler, prevHandler) != prevHandler);
             }
         }
 

@@ -345,7 +345,7 @@ namespace Elvozo
 
             // The centre comes from the original model, not from the group that will carry the
             // transform, so a mesh with children turns about the mesh's own centre.
-            var modelSize = GetObjectCenter(model);
+            var modelCenter = GetObjectCenter(model);
 
             RotateTransform3D rotateTransform;
 
@@ -371,11 +371,11 @@ namespace Elvozo
 
                 // Bounds include the model's current Transform, so the centre moves after earlier
                 // transforms have been applied.
-                rotateTransform = new RotateTransform3D(new AxisAngleRotation3D(objectRotationAxis, additiveAngle), modelSize);
+                rotateTransform = new RotateTransform3D(new AxisAngleRotation3D(objectRotationAxis, additiveAngle), modelCenter);
             }
             else
             {
-                rotateTransform = new RotateTransform3D(new AxisAngleRotation3D(objectRotationAxis, objectRotationAngle), modelSize);
+                rotateTransform = new RotateTransform3D(new AxisAngleRotation3D(objectRotationAxis, objectRotationAngle), modelCenter);
             }
 
             ApplyTransformation(objectToRotate, rotateTransform);
@@ -409,15 +409,15 @@ namespace Elvozo
 
             // As in the other overloads, the centre is taken from the named model while the
             // transform goes to the resolved object.
-            var modelSize = GetObjectCenter(model);
+            var modelCenter = GetObjectCenter(model);
 
             var rotateTransform = new RotateTransform3D();
             // The caller's rotation object is attached directly, so changing it later also changes
             // this transform.
             rotateTransform.Rotation = objectRotation;
-            rotateTransform.CenterX = modelSize.X;
-            rotateTransform.CenterY = modelSize.Y;
-            rotateTransform.CenterZ = modelSize.Z;
+            rotateTransform.CenterX = modelCenter.X;
+            rotateTransform.CenterY = modelCenter.Y;
+            rotateTransform.CenterZ = modelCenter.Z;
 
             ApplyTransformation(objectToRotate, rotateTransform);
         }

@@ -48,12 +48,12 @@ namespace Elvozo.File3ds
 
             for (int i = 0; i < Header.KeyCount; i++)
             {
-                var keyTrack = new ColorKey();
-                keyTrack.Header = new KeyFrameHeader(reader);
+                var key = new ColorKey();
+                key.Header = new KeyFrameHeader(reader);
                 // Colour keys are always read as three floats, never as bytes.
-                keyTrack.KeyColor = ChunkReader.ReadFloatColor(reader);
+                key.KeyColor = ChunkReader.ReadFloatColor(reader);
 
-                Keys[i] = keyTrack;
+                Keys[i] = key;
             }
         }
 

@@ -45,12 +45,12 @@ namespace Elvozo.File3ds
 
             for (int i = 0; i < Header.KeyCount; i++)
             {
-                var keyTrack = new FovKey();
-                keyTrack.Header = new KeyFrameHeader(reader);
+                var key = new FovKey();
+                key.Header = new KeyFrameHeader(reader);
 
-                keyTrack.Fov = reader.ReadSingle();
+                key.Fov = reader.ReadSingle();
 
-                Keys[i] = keyTrack;
+                Keys[i] = key;
             }
         }
 

@@ -47,13 +47,13 @@ namespace Elvozo.File3ds
 
             for (int i = 0; i < Header.KeyCount; i++)
             {
-                var keyTrack = new PositionKey();
-                keyTrack.Header = new KeyFrameHeader(reader);
-                keyTrack.X = reader.ReadSingle();
-                keyTrack.Y = reader.ReadSingle();
-                keyTrack.Z = reader.ReadSingle();
+                var key = new PositionKey();
+                key.Header = new KeyFrameHeader(reader);
+                key.X = reader.ReadSingle();
+                key.Y = reader.ReadSingle();
+                key.Z = reader.ReadSingle();
 
-                Keys[i] = keyTrack;
+                Keys[i] = key;
             }
         }
 
@@ -202,14 +202,14 @@ namespace Elvozo.File3ds
 
             for (int i = 0; i < Header.KeyCount; i++)
             {
-                var keyTrack = new RotationKey();
-                keyTrack.Header = new KeyFrameHeader(reader);
-                keyTrack.RotationRad = reader.ReadSingle();
-                keyTrack.AxisX = reader.ReadSingle();
-                keyTrack.AxisY = reader.ReadSingle();
-                keyTrack.AxisZ = reader.ReadSingle();
+                var key = new RotationKey();
+                key.Header = new KeyFrameHeader(reader);
+                key.RotationRad = reader.ReadSingle();
+                key.AxisX = reader.ReadSingle();
+                key.AxisY = reader.ReadSingle();
+                key.AxisZ = reader.ReadSingle();
 
-                Keys[i] = keyTrack;
+                Keys[i] = key;
             }
         }
 
@@ -386,13 +386,13 @@ namespace Elvozo.File3ds
 
             for (int i = 0; i < Header.KeyCount; i++)
             {
-                var keyTrack = new ScaleKey();
-                keyTrack.Header = new KeyFrameHeader(reader);
-                keyTrack.ScaleX = reader.ReadSingle();
-                keyTrack.ScaleY = reader.ReadSingle();
-                keyTrack.ScaleZ = reader.ReadSingle();
+                var key = new ScaleKey();
+                key.Header = new KeyFrameHeader(reader);
+                key.ScaleX = reader.ReadSingle();
+                key.ScaleY = reader.ReadSingle();
+                key.ScaleZ = reader.ReadSingle();
 
-                Keys[i] = keyTrack;
+                Keys[i] = key;
             }
         }
 

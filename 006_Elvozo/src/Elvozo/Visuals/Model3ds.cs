@@ -166,17 +166,17 @@ namespace Elvozo.Visuals
 
         private static void SourceChanged(DependencyObject obj, DependencyPropertyChangedEventArgs e)
         {
-            Model3ds model3ds3ds = (Model3ds)obj;
+            Model3ds model3ds = (Model3ds)obj;
 
             // The stream is opened before the flag is set, so the following refresh reads from the
             // new stream. When Source is null the stream becomes null and RefreshGeometry clears
             // the model.
             Uri newUri = (Uri)e.NewValue;
-            model3ds3ds.LoadFileStream(newUri);
-            model3ds3ds._sourceModelIsNotReadYet = true;
-            model3ds3ds._is3dFileRead = false;
+            model3ds.LoadFileStream(newUri);
+            model3ds._sourceModelIsNotReadYet = true;
+            model3ds._is3dFileRead = false;
 
-            model3ds3ds.UpdateContentIfNotInizializing();
+            model3ds.UpdateContentIfNotInizializing();
         }
 
 
@@ -193,11 +193,11 @@ namespace Elvozo.Visuals
 
         private static void TexturesPathChanged(DependencyObject obj, DependencyPropertyChangedEventArgs e)
         {
-            Model3ds model3ds3ds = (Model3ds)obj;
+            Model3ds model3ds = (Model3ds)obj;
             // During initialization the reload is skipped; the texture path is applied when the
             // file is first read, because ReadCompleteFile copies TexturesPath into the reader.
-            if (!model3ds3ds.isInitializing)
-                model3ds3ds.Reload();
+            if (!model3ds.isInitializing)
+                model3ds.Reload();
         }
 
 
@@ -324,14 +324,14 @@ namespace Elvozo.Visuals
 
         private static void FrameNumberChanged(DependencyObject obj, DependencyPropertyChangedEventArgs e)
         {
-            Model3ds model3ds3ds = (Model3ds)obj;
+            Model3ds model3ds = (Model3ds)obj;
 
             // Before the file is read there is no reader to sample, so frame changes are kept as
             // values only and applied by RefreshGeometry later.
-            if (!model3ds3ds.isInitializing && model3ds3ds._is3dFileRead)
+            if (!model3ds.isInitializing && model3ds._is3dFileRead)
             {
-                model3ds3ds.RefreshFrameContent();
-                model3ds3ds.UpdateTargetAndSize();
+                model3ds.RefreshFrameContent();
+                model3ds.UpdateTargetAndSize();
             }
         }
 
@@ -339,9 +339,9 @@ namespace Elvozo.Visuals
         /// Rejects NaN, infinity and negative frames, so FrameNumber is always a finite value of at
         /// least zero; for example, setting -1 throws instead of reaching GetFrame.
         /// </summary>
-        private static bool IsFrameNumberValid(object a)
+        private static bool IsFrameNumberValid(object value)
         {
-            double frame = (double)a;
+            double frame = (double)value;
 
             if (Double.IsNaN(frame) || Double.IsInfinity(frame) || frame < 0)
                 return false;
@@ -494,11 +494,11 @@ namespace Elvozo.Visuals
                 {
                     UsedReader3ds = ReaderCache.Instance.GetReader(Source);
 
-                    bool attachCacheEvents = false;
+                    bool isNewReader = false;
                     if (UsedReader3ds == null)
                     {
                         UsedReader3ds = new Reader3ds();
-                        attachCacheEvents = true;
+                        isNewReader = true;
                     }
 
                     // Before subscribing, the handler is removed from the reader used previously,
@@ -511,7 +511,7 @@ namespace Elvozo.Visuals
 
                     // A reader taken from the cache is reused without being read again unless a
                     // reload is forced; only a newly created reader parses the stream here.
-                    if (attachCacheEvents || forceReload)
+                    if (isNewReader || forceReload)
                     {
                         // The stream may have been closed after an earlier read. It is reopened
                         // here, and if it still cannot be read the method returns before
@@ -561,7 +561,7 @@ namespace Elvozo.Visuals
 
                     // Only a newly created reader is cached, and it is stored after it has been
                     // read so that other copies never get an empty reader from the cache.
-                    if (attachCacheEvents)
+                    if (isNewReader)
                         ReaderCache.Instance.AddReader(Source, UsedReader3ds);
                 }
                 else
