@@ -14,7 +14,7 @@ class MeshNode : SceneItem, IRenderable
     public bool IsHidden;
     public bool InheritsMirror;
     public bool IsSmoothed;
-    public int[] SmoothingGroups;
+    public int[] FaceIndices;
     public bool HasCustomNormals;
     public bool IsInstance;
     public MeshNode SourceNode;
@@ -27,7 +27,7 @@ class MeshNode : SceneItem, IRenderable
     public OptimizedMeshGeometry3D Geometry;
     public bool IsVisibleInPass;
     public bool IsPrepared;
-    public List<uint> IndexList;
+    public List<uint> SmoothingGroups;
     public GeometryModel3D Model;
     public bool IsVisible;
     public int SourceIndex;
@@ -105,7 +105,7 @@ class MeshNode : SceneItem, IRenderable
     }
 
     /// <summary>
-    /// Creates an instance that shares geometry, material, index list and transform with this node.
+    /// Creates an instance that shares geometry, material, smoothing groups and transform with this node.
     /// Per-instance state such as tracks and children starts fresh, and SourceNode points back to
     /// this node.
     /// </summary>
@@ -120,7 +120,7 @@ class MeshNode : SceneItem, IRenderable
         clone.Material = Material;
         clone.Center = Center;
         clone.Transform = Transform;
-        clone.IndexList = IndexList;
+        clone.SmoothingGroups = SmoothingGroups;
         clone.IsVisibleInPass = IsVisibleInPass;
         clone.IsSelected = IsSelected;
         clone.SortKey = SortKey;

@@ -10,7 +10,7 @@ using System.Windows.Media;
 
 
 /// <summary>
-/// Rebuilds the vertices so shading follows the per-triangle smoothing masks in meshNode.IndexList.
+/// Rebuilds the vertices so shading follows the per-triangle smoothing masks in meshNode.SmoothingGroups.
 /// Corners share a vertex only when their position (and texture coordinate) match exactly and their
 /// masks share a bit. Each method writes into meshNode.Geometry and also hands that object back
 /// through the ref argument.
@@ -26,7 +26,7 @@ static class NormalCalculator
         List<Point> editTextureCoordinates = null;
         meshGeometry = meshNode.Geometry;
 
-        List<uint> smoothingValues    = meshNode.IndexList;
+        List<uint> smoothingValues    = meshNode.SmoothingGroups;
         List<int>  triangleIndices    = meshGeometry.TriangleIndices;
         List<Point3D> positionsList   = meshGeometry.Positions;
         List<Point> textureCoordinates = meshGeometry.TextureCoordinates;

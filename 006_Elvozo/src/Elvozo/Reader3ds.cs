@@ -1048,17 +1048,17 @@ namespace Elvozo
                 case 0x4150: // Face array - smoothing groups
                     {
                         int smothingGroupsCount = (chunkLength - 6) / 4;
-                        _meshChunk.IndexList = new List<uint>(smothingGroupsCount);
+                        _meshChunk.SmoothingGroups = new List<uint>(smothingGroupsCount);
                         _meshChunk.IsVisibleInPass = true; // true while all faces use the same smoothing group
 
                         uint firstSmoothingGroup = fileReader.ReadUInt32();
-                        _meshChunk.IndexList.Add(firstSmoothingGroup);
+                        _meshChunk.SmoothingGroups.Add(firstSmoothingGroup);
 
                         int i = 1;
                         for (; i < smothingGroupsCount; i++)
                         {
                             uint smoothingGroup = fileReader.ReadUInt32();
-                            _meshChunk.IndexList.Add(smoothingGroup);
+                            _meshChunk.SmoothingGroups.Add(smoothingGroup);
 
                             if (smoothingGroup != firstSmoothingGroup)
                             {
@@ -1074,7 +1074,7 @@ namespace Elvozo
                         if (i < smothingGroupsCount)
                         {
                             for (; i < smothingGroupsCount; i++)
-                                _meshChunk.IndexList.Add(fileReader.ReadUInt32());
+                                _meshChunk.SmoothingGroups.Add(fileReader.ReadUInt32());
                         }
 
                         if (_meshChunk.IsSmoothed)
@@ -1311,12 +1311,12 @@ namespace Elvozo
 
             foreach (MeshNode childNode in meshNode.Children)
             {
-                if (childNode.IndexList == null)
+                if (childNode.SmoothingGroups == null)
                 {
-                    childNode.IndexList = new List<uint>();
+                    childNode.SmoothingGroups = new List<uint>();
 
-                    for (int i = 0; i < childNode.SmoothingGroups.Length; i++)
-                        childNode.IndexList.Add(meshNode.IndexList[childNode.SmoothingGroups[i]]);
+                    for (int i = 0; i < childNode.FaceIndices.Length; i++)
+                        childNode.SmoothingGroups.Add(meshNode.SmoothingGroups[childNode.FaceIndices[i]]);
                 }
             }
         }
@@ -2507,14 +2507,14 @@ namespace Elvozo
                 faceGroupGeometry.Normals = new List<Vector3D>(faceGroupFacesCount);
 
             var faceGroupMeshNode = new MeshNode();
-            faceGroupMeshNode.IndexList = new List<uint>();
-            faceGroupMeshNode.SmoothingGroups = new int[faceGroupFacesCount];
+            faceGroupMeshNode.SmoothingGroups = new List<uint>();
+            faceGroupMeshNode.FaceIndices = new int[faceGroupFacesCount];
 
             for (int faceGroupIndex = 0; faceGroupIndex < faceCount; faceGroupIndex++)
             {
                 int faceIndex = fileReader.ReadUInt16();
 
-                faceGroupMeshNode.SmoothingGroups[faceGroupIndex] = faceIndex;
+                faceGroupMeshNode.FaceIndices[faceGroupIndex] = faceIndex;
 
                 int faceStart = faceIndex * 3;
 
@@ -2539,10 +2539,10 @@ namespace Elvozo
                     faceGroupGeometry.TriangleIndices.Add(faceGroupPointIndex - 1);
                 }
 
-                if (_meshChunk.IndexList != null && _meshChunk.IndexList.Count > faceIndex)
-                    faceGroupMeshNode.IndexList.Add(_meshChunk.IndexList[faceIndex]);
+                if (_meshChunk.SmoothingGroups != null && _meshChunk.SmoothingGroups.Count > faceIndex)
+                    faceGroupMeshNode.SmoothingGroups.Add(_meshChunk.SmoothingGroups[faceIndex]);
                 else
-                    faceGroupMeshNode.IndexList = null;
+                    faceGroupMeshNode.SmoothingGroups = null;
             }
 
 
