@@ -13,9 +13,9 @@ class MeshNode : SceneItem, IRenderable
     public bool IsLocked;
     public bool IsHidden;
     public bool InheritsMirror;
-    public bool IsSmoothed;
+    public bool HasFaceGroups;
     public int[] FaceIndices;
-    public bool HasCustomNormals;
+    public bool IsDummy;
     public bool IsInstance;
     public MeshNode SourceNode;
     public string ObjectName;
@@ -25,24 +25,24 @@ class MeshNode : SceneItem, IRenderable
     public Matrix3D Transform;
     public List<Point3D> VertexPositions;
     public OptimizedMeshGeometry3D Geometry;
-    public bool IsVisibleInPass;
+    public bool HasSingleSmoothingGroup;
     public bool IsPrepared;
     public List<uint> SmoothingGroups;
     public GeometryModel3D Model;
-    public bool IsVisible;
-    public int SourceIndex;
-    public int TargetIndex;
+    public bool HasMirroringTransform;
+    public int NodeId;
+    public int ParentId;
     public List<MeshNode> Children;
-    public int VertexCount;
-    public int FaceCount;
+    public int SegmentStartFrame;
+    public int SegmentEndFrame;
     public List<BaseKeyframesTrack> Tracks;
     public ObjectNode Animation;
-    public double Weight;
+    public double TransformFrame;
     public Matrix3D InitialTransform;
     /// <summary>
-    /// Volatile because SortKey may be read and written from more than one thread.
+    /// Volatile because PendingFrame may be read and written from more than one thread.
     /// </summary>
-    public volatile float SortKey;
+    public volatile float PendingFrame;
 
     private volatile bool isProcessed;
     private bool? isMirrored;
@@ -92,12 +92,12 @@ class MeshNode : SceneItem, IRenderable
         IsLocked = false;
         IsHidden = false;
         InheritsMirror = false;
-        IsSmoothed = false;
+        HasFaceGroups = false;
         IsSelected = false;
-        HasCustomNormals = false;
-        SourceIndex = -1;
-        TargetIndex = -1;
-        SortKey = -1;
+        IsDummy = false;
+        NodeId = -1;
+        ParentId = -1;
+        PendingFrame = -1;
         Kind = NodeKind.Mesh;
         Tracks = new List<BaseKeyframesTrack>();
         Children = new List<MeshNode>();
@@ -121,19 +121,19 @@ class MeshNode : SceneItem, IRenderable
         clone.Center = Center;
         clone.Transform = Transform;
         clone.SmoothingGroups = SmoothingGroups;
-        clone.IsVisibleInPass = IsVisibleInPass;
+        clone.HasSingleSmoothingGroup = HasSingleSmoothingGroup;
         clone.IsSelected = IsSelected;
-        clone.SortKey = SortKey;
+        clone.PendingFrame = PendingFrame;
 
-        clone.VertexCount = 0;
-        clone.FaceCount = 0;
+        clone.SegmentStartFrame = 0;
+        clone.SegmentEndFrame = 0;
         clone.IsLocked = false;
         clone.IsHidden = false;
         clone.InheritsMirror = false;
-        clone.IsSmoothed = false;
-        clone.HasCustomNormals = false;
-        clone.SourceIndex = -1;
-        clone.TargetIndex = -1;
+        clone.HasFaceGroups = false;
+        clone.IsDummy = false;
+        clone.NodeId = -1;
+        clone.ParentId = -1;
         clone.Tracks = new List<BaseKeyframesTrack>();
         clone.Children = new List<MeshNode>();
         clone.IsPrepared = false;

@@ -326,7 +326,7 @@ namespace Elvozo
 
             foreach (MeshNode meshNode in _meshNodes.Values)
             {
-                if (!meshNode.IsPrepared && !meshNode.IsInstance && !meshNode.HasCustomNormals && !meshNode.IsSmoothed &&
+                if (!meshNode.IsPrepared && !meshNode.IsInstance && !meshNode.IsDummy && !meshNode.HasFaceGroups &&
                     meshNode.Geometry.Positions != null && meshNode.Geometry.Positions.Count > 0)
                 {
                     ExtractAndAddMeshGeometry(meshNode);
@@ -366,7 +366,7 @@ namespace Elvozo
 
             foreach (MeshNode meshNode in _meshNodes.Values)
             {
-                if (meshNode.SortKey != -1f)
+                if (meshNode.PendingFrame != -1f)
                     UpdateTransform(meshNode);
             }
         }
@@ -386,7 +386,7 @@ namespace Elvozo
             {
                 if (meshNode.Parent == null)
                 {
-                    meshNode.SortKey = Convert.ToSingle(frameNo);
+                    meshNode.PendingFrame = Convert.ToSingle(frameNo);
                     ScheduleTransformUpdate(meshNode);
                 }
             }
@@ -490,7 +490,7 @@ namespace Elvozo
             Matrix3D meshMatrix = transformSource.Transform;
             Point3D center = transformSource.Center;
 
-            double frameNo = meshNode.SortKey;
+            double frameNo = meshNode.PendingFrame;
 
             Transform3D transform = meshNode.BuildTransform(frameNo, _useModelTransforms);
 
@@ -505,13 +505,13 @@ namespace Elvozo
             if (transform != null)
             {
                 if (transform.Value.Determinant < 0)
-                    meshNode.IsVisible = true;
+                    meshNode.HasMirroringTransform = true;
             }
 
             if (transform == null)
                 transform = new MatrixTransform3D();
 
-            if (!meshNode.HasCustomNormals && !meshNode.IsSmoothed)
+            if (!meshNode.IsDummy && !meshNode.HasFaceGroups)
             {
                 if (!meshNode.IsInstance || (meshNode.IsInstance && !_useModelTransforms))
                 {
@@ -563,8 +563,8 @@ namespace Elvozo
                 }
             }
 
-            meshNode.SortKey = -1f;
-            meshNode.Weight = frameNo;
+            meshNode.PendingFrame = -1f;
+            meshNode.TransformFrame = frameNo;
 
             if (transform != null)
                 meshNode.InitialTransform = transform.Value;
@@ -575,7 +575,7 @@ namespace Elvozo
             {
                 foreach (MeshNode child in meshNode.Children)
                 {
-                    child.SortKey = Convert.ToSingle(frameNo);
+                    child.PendingFrame = Convert.ToSingle(frameNo);
                     UpdateTransform(child);
                 }
             }
@@ -715,14 +715,14 @@ namespace Elvozo
         {
             foreach (MeshNode meshNode in _meshNodes.Values)
             {
-                if (meshNode.TargetIndex != -1)
-                    meshNode.Parent = GetNodeById(meshNode.TargetIndex);
+                if (meshNode.ParentId != -1)
+                    meshNode.Parent = GetNodeById(meshNode.ParentId);
             }
         }
 
         private void ExtractAndAddMeshGeometry(MeshNode meshNode)
         {
-            if (!meshNode.IsPrepared && !meshNode.IsInstance && !meshNode.HasCustomNormals && !meshNode.IsSmoothed &&
+            if (!meshNode.IsPrepared && !meshNode.IsInstance && !meshNode.IsDummy && !meshNode.HasFaceGroups &&
                 meshNode.Geometry.Positions != null && meshNode.Geometry.Positions.Count > 0)
             {
                 try
@@ -738,7 +738,7 @@ namespace Elvozo
                             break;
 
                         case ShadingType.SmoothingGroups:
-                            if (!meshNode.IsVisibleInPass)
+                            if (!meshNode.HasSingleSmoothingGroup)
                                 NormalCalculator.SplitBySmoothingGroups(meshNode, ref meshNode.Geometry);
                             break;
 
@@ -779,7 +779,7 @@ namespace Elvozo
 
         private GeometryModel3D CreateGeometryModel(MeshNode meshNode, List<Point3D> positions)
         {
-            if (positions == null || positions.Count == 0 || meshNode.IsSmoothed || meshNode.HasCustomNormals ||
+            if (positions == null || positions.Count == 0 || meshNode.HasFaceGroups || meshNode.IsDummy ||
                 meshNode.Geometry.TriangleIndices == null || meshNode.Geometry.TriangleIndices.Count == 0)
             {
                 return null;
@@ -828,9 +828,9 @@ namespace Elvozo
                     TransparentObjectsCount++;
             }
 
-            if (meshNode.IsVisible)
+            if (meshNode.HasMirroringTransform)
             {
-                meshNode.IsVisible = false;
+                meshNode.HasMirroringTransform = false;
 
                 if (geometryModel.BackMaterial == null)
                     geometryModel.BackMaterial = geometryModel.Material;
@@ -1049,7 +1049,7 @@ namespace Elvozo
                     {
                         int smothingGroupsCount = (chunkLength - 6) / 4;
                         _meshChunk.SmoothingGroups = new List<uint>(smothingGroupsCount);
-                        _meshChunk.IsVisibleInPass = true; // true while all faces use the same smoothing group
+                        _meshChunk.HasSingleSmoothingGroup = true; // true while all faces use the same smoothing group
 
                         uint firstSmoothingGroup = fileReader.ReadUInt32();
                         _meshChunk.SmoothingGroups.Add(firstSmoothingGroup);
@@ -1062,7 +1062,7 @@ namespace Elvozo
 
                             if (smoothingGroup != firstSmoothingGroup)
                             {
-                                _meshChunk.IsVisibleInPass = false;
+                                _meshChunk.HasSingleSmoothingGroup = false;
 
                                 i++;
                                 break;
@@ -1077,7 +1077,7 @@ namespace Elvozo
                                 _meshChunk.SmoothingGroups.Add(fileReader.ReadUInt32());
                         }
 
-                        if (_meshChunk.IsSmoothed)
+                        if (_meshChunk.HasFaceGroups)
                             CopySmoothingGroupsToChildren(_meshChunk);
                     }
                     break;
@@ -1306,7 +1306,7 @@ namespace Elvozo
 
         private void CopySmoothingGroupsToChildren(MeshNode meshNode)
         {
-            if (!meshNode.IsSmoothed)
+            if (!meshNode.HasFaceGroups)
                 return;
 
             foreach (MeshNode childNode in meshNode.Children)
@@ -1352,9 +1352,9 @@ namespace Elvozo
 
                     case 0xB008: // frames segment
                         {
-                            _meshChunk.VertexCount = binaryReader.ReadInt32();
-                            _meshChunk.FaceCount = binaryReader.ReadInt32();
-                            framesCount = _meshChunk.FaceCount - _meshChunk.VertexCount + 1;
+                            _meshChunk.SegmentStartFrame = binaryReader.ReadInt32();
+                            _meshChunk.SegmentEndFrame = binaryReader.ReadInt32();
+                            framesCount = _meshChunk.SegmentEndFrame - _meshChunk.SegmentStartFrame + 1;
                         }
                         break;
 
@@ -1383,7 +1383,7 @@ namespace Elvozo
 
                                 var dummyNode = new MeshNode();
                                 dummyNode.Name = objectNode.Settings.Tag;
-                                dummyNode.HasCustomNormals = true;
+                                dummyNode.IsDummy = true;
 
                                 _meshNodes.Add(nodeName, dummyNode);
                                 meshNode = dummyNode;
@@ -1411,8 +1411,8 @@ namespace Elvozo
                                 meshNode.Tracks = objectNode.Tracks;
                                 meshNode.Animation = objectNode;
                                 meshNode.Center = objectNode.Pivot;
-                                meshNode.SourceIndex = objectNode.Settings.Id;
-                                meshNode.TargetIndex = objectNode.Settings.Flags;
+                                meshNode.NodeId = objectNode.Settings.Id;
+                                meshNode.ParentId = objectNode.Settings.Flags;
 
                                 if (!_animationHierarchyItemsByInstanceName.ContainsKey(meshNode.Name))
                                     _animationHierarchyItemsByInstanceName.Add(meshNode.Name, objectNode);
@@ -1754,7 +1754,7 @@ namespace Elvozo
             {
                 foreach (MeshNode meshNode in _meshNodes.Values)
                 {
-                    if (meshNode.SourceIndex == id)
+                    if (meshNode.NodeId == id)
                     {
                         foundNode = meshNode;
                         break;
@@ -2576,7 +2576,7 @@ namespace Elvozo
             }
 
 
-            _meshChunk.IsSmoothed = true;
+            _meshChunk.HasFaceGroups = true;
 
             faceGroupMeshNode.Name = _meshChunk.Name + "_" + materialName;
             faceGroupMeshNode.Parent = _meshChunk;
