@@ -276,7 +276,7 @@ namespace Elvozo
         {
             // "__RootModelsGroup" is the key these overloads without a name use to reach the whole
             // scene; it must exist in NamedObjects or the indexer throws.
-            RotateObject("__RootModelsGroup", objectRotationAxis, objectRotationAngle, false);
+            RotateObject(Reader3ds.RootModelGroupName, objectRotationAxis, objectRotationAngle, false);
         }
 
         /// <summary>
@@ -310,7 +310,7 @@ namespace Elvozo
         /// </param>
         public void RotateObject(Vector3D objectRotationAxis, double objectRotationAngle, bool isAdditive)
         {
-            RotateObject("__RootModelsGroup", objectRotationAxis, objectRotationAngle, isAdditive);
+            RotateObject(Reader3ds.RootModelGroupName, objectRotationAxis, objectRotationAngle, isAdditive);
         }
 
         /// <summary>
@@ -387,7 +387,7 @@ namespace Elvozo
         /// <param name="objectRotation"> AxisAngleRotation3D specifies the rotation</param>        
         public void RotateObject(AxisAngleRotation3D objectRotation)
         {
-            RotateObject("__RootModelsGroup", objectRotation);
+            RotateObject(Reader3ds.RootModelGroupName, objectRotation);
         }
 
         /// <summary>
@@ -428,7 +428,7 @@ namespace Elvozo
         /// <param name="objectRotateTransform"> RotateTransform3D specifies the rotation</param>        
         public void RotateObject(RotateTransform3D objectRotateTransform)
         {
-            RotateObject("__RootModelsGroup", objectRotateTransform);
+            RotateObject(Reader3ds.RootModelGroupName, objectRotateTransform);
         }
 
         /// <summary>
@@ -464,7 +464,7 @@ namespace Elvozo
         /// <param name="scaleZ">Scale for the Z axis</param>
         public void ScaleObject(double scaleX, double scaleY, double scaleZ)
         {
-            ScaleObject("__RootModelsGroup", scaleX, scaleY, scaleZ, false);
+            ScaleObject(Reader3ds.RootModelGroupName, scaleX, scaleY, scaleZ, false);
         }
 
         /// <summary>
@@ -492,7 +492,7 @@ namespace Elvozo
         /// </param>
         public void ScaleObject(double scaleX, double scaleY, double scaleZ, bool isAdditive)
         {
-            ScaleObject("__RootModelsGroup", scaleX, scaleY, scaleZ, isAdditive);
+            ScaleObject(Reader3ds.RootModelGroupName, scaleX, scaleY, scaleZ, isAdditive);
         }
 
         /// <summary>
@@ -555,7 +555,7 @@ namespace Elvozo
         /// <param name="objectScale">ScaleTransform3D</param>
         public void ScaleObject(ScaleTransform3D objectScale)
         {
-            ScaleObject("__RootModelsGroup", objectScale);
+            ScaleObject(Reader3ds.RootModelGroupName, objectScale);
         }
 
         /// <summary>
@@ -585,7 +585,7 @@ namespace Elvozo
         /// <param name="offsetZ">Offset for the Z axis</param>
         public void TranslateObject(double offsetX, double offsetY, double offsetZ)
         {
-            TranslateObject("__RootModelsGroup", offsetX, offsetY, offsetZ, false);
+            TranslateObject(Reader3ds.RootModelGroupName, offsetX, offsetY, offsetZ, false);
         }
 
         /// <summary>
@@ -613,7 +613,7 @@ namespace Elvozo
         /// </param>
         public void TranslateObject(double offsetX, double offsetY, double offsetZ, bool isAdditive)
         {
-            TranslateObject("__RootModelsGroup", offsetX, offsetY, offsetZ, isAdditive);
+            TranslateObject(Reader3ds.RootModelGroupName, offsetX, offsetY, offsetZ, isAdditive);
         }
 
         /// <summary>
@@ -673,7 +673,7 @@ namespace Elvozo
         /// </param>
         public void TranslateObject(TranslateTransform3D objectTranslation)
         {
-            TranslateObject("__RootModelsGroup", objectTranslation);
+            TranslateObject(Reader3ds.RootModelGroupName, objectTranslation);
         }
 
         /// <summary>
@@ -868,7 +868,7 @@ namespace Elvozo
             else
             {
                 // Try to find Group for object
-                string objectGroupName = GetObjectName(model) + "__Group";
+                string objectGroupName = GetObjectName(model) + Reader3ds.GroupNameSuffix;
 
                 // Relies on the "__Group" naming convention for a mesh's companion group; the cast
                 // gives null, and .Children then throws, if that entry is not a Model3DGroup.
