@@ -11,8 +11,8 @@ internal class CanvasHelper
             return false;
         }
 
-        left = Canvas.GetLeft((System.Windows.UIElement)element);
-        top = Canvas.GetTop((System.Windows.UIElement)element);
+        left = Canvas.GetLeft(element);
+        top = Canvas.GetTop(element);
         // Canvas.Left/Top are NaN when never set, so an unset side counts as 0.
         left = double.IsNaN(left) ? 0.0 : left;
         top = double.IsNaN(top) ? 0.0 : top;
@@ -29,8 +29,8 @@ internal class CanvasHelper
             return false;
         }
 
-        double left = Canvas.GetLeft((System.Windows.UIElement)element);
-        double top = Canvas.GetTop((System.Windows.UIElement)element);
+        double left = Canvas.GetLeft(element);
+        double top = Canvas.GetTop(element);
         left = double.IsNaN(left) ? 0.0 : left;
         top = double.IsNaN(top) ? 0.0 : top;
 
@@ -45,8 +45,8 @@ internal class CanvasHelper
     {
         if (TryGetCanvasPosition(source, out double x, out double y))
         {
-            Canvas.SetLeft((System.Windows.UIElement)target, x);
-            Canvas.SetTop((System.Windows.UIElement)target, y);
+            Canvas.SetLeft(target, x);
+            Canvas.SetTop(target, y);
         }
     }
 
