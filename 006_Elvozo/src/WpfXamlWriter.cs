@@ -48,7 +48,7 @@ internal class WpfXamlWriter : XamlWriterBase
     /// <summary>
     /// True when WidthOverride or HeightOverride is set.
     /// </summary>
-    private bool _useRefPosition;
+    private bool _useSizeOverride;
 
     private string _widthStr;
     private string _heightStr;
@@ -68,7 +68,7 @@ internal class WpfXamlWriter : XamlWriterBase
     /// <summary>
     /// Indicates whether the shared brushes and pens are written as resource elements.
     /// </summary>
-    private bool _useFrozenResources;
+    private bool _writeResources;
 
     /// <summary>
     /// True until the first element has been written.
@@ -126,12 +126,12 @@ internal class WpfXamlWriter : XamlWriterBase
         {
             if (value != null)
             {
-                _useRefPosition = true;
+                _useSizeOverride = true;
             }
             else
             {
                 if (_heightStr == null)
-                    _useRefPosition = false;
+                    _useSizeOverride = false;
             }
 
             _widthStr = value;
@@ -151,12 +151,12 @@ internal class WpfXamlWriter : XamlWriterBase
         {
             if (value != null)
             {
-                _useRefPosition = true;
+                _useSizeOverride = true;
             }
             else
             {
                 if (_widthStr == null)
-                    _useRefPosition = false;
+                    _useSizeOverride = false;
             }
 
             _heightStr = value;
@@ -186,7 +186,7 @@ internal class WpfXamlWriter : XamlWriterBase
     {
         _pensOccurrences = pens;
         _colorsOccurrences = colors;
-        _useFrozenResources = writeResources;
+        _writeResources = writeResources;
     }
 
     /// <summary>
@@ -211,7 +211,7 @@ internal class WpfXamlWriter : XamlWriterBase
         // A subclass with this type name never gets the size-override counter reset, so for it
         // Width and Height are written unchanged unless the counter is still set from an earlier
         // run.
-        if (_useRefPosition && GetType().Name != "SilverlightXamlWriter")
+        if (_useSizeOverride && GetType().Name != "SilverlightXamlWriter")
         {
             // The counter counts down once per written element (see after the property loop), so
             // only the first sizeOverrideLevel elements in document order get WidthOverride and
@@ -338,7 +338,7 @@ internal class WpfXamlWriter : XamlWriterBase
 
         // A ResourceDictionary root already is the dictionary, so its entries are written directly
         // with no <X.Resources> wrapper.
-        if (_useFrozenResources && tagName != "ResourceDictionary")
+        if (_writeResources && tagName != "ResourceDictionary")
         {
             objectElements.AppendFormat("{0}<{1}.Resources>{2}", Indent, tagName, Environment.NewLine);
             IncreaseIndent();
@@ -390,7 +390,7 @@ internal class WpfXamlWriter : XamlWriterBase
             }
         }
 
-        if (_useFrozenResources && _colorBrushHashNames != null)
+        if (_writeResources && _colorBrushHashNames != null)
         {
             // Entries are sorted by key string, so the output order does not depend on dictionary
             // order. The sort is ordinal by text, so "10" sorts before "2".
@@ -431,7 +431,7 @@ internal class WpfXamlWriter : XamlWriterBase
 
             // Pen resources are written only after all brush resources, so a pen's brush can refer
             // to a brush key declared above it.
-            if (_useFrozenResources && _penHashNames != null)
+            if (_writeResources && _penHashNames != null)
             {
                 foreach (var entry in _penHashNames.OrderBy(c => c.Value))
                 {
@@ -489,7 +489,7 @@ internal class WpfXamlWriter : XamlWriterBase
 
         // This must mirror the opening check above, so that IncreaseIndent and DecreaseIndent and
         // the open and close tags stay paired.
-        if (_useFrozenResources && tagName != "ResourceDictionary")
+        if (_writeResources && tagName != "ResourceDictionary")
         {
             DecreaseIndent();
 
@@ -842,7 +842,7 @@ internal class WpfXamlWriter : XamlWriterBase
 
                         // While override levels remain, Width and Height take the override strings
                         // as written. A null override keeps the element's own value.
-                        if (_useRefPosition && _remainingSizeOverrideLevels > 0)
+                        if (_useSizeOverride && _remainingSizeOverrideLevels > 0)
                         {
                             if (propertyName == "Width" && _widthStr != null)
                                 value = _widthStr;
@@ -960,7 +960,7 @@ internal class WpfXamlWriter : XamlWriterBase
 
         // Each element uses up one override level after its own properties, so a nested element
         // sees one level fewer.
-        if (_useRefPosition && _remainingSizeOverrideLevels > 0)
+        if (_useSizeOverride && _remainingSizeOverrideLevels > 0)
             _remainingSizeOverrideLevels--;
 
         #region Write Properties
