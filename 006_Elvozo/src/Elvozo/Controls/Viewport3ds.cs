@@ -151,7 +151,7 @@ namespace Elvozo.Controls
         {
             var viewport3ds = (Viewport3ds)d;
 
-            // The animator's own frame updates in ApplicationIdle set FrameNumber. Without this
+            // The animator's own frame updates in OnCompositionTargetRendering set FrameNumber. Without this
             // guard those updates would call GoToFrame again for the frame just produced.
             if (viewport3ds._settingFromAnimatior)
                 return;
@@ -321,7 +321,7 @@ namespace Elvozo.Controls
             _originalCamera = Camera;
             // A single delegate instance is stored so the same object can be removed from
             // CompositionTarget.Rendering later. A new delegate would not unsubscribe the old one.
-            _renderingCompositionTargetEventAction = new EventHandler(ApplicationIdle);
+            _renderingCompositionTargetEventAction = new EventHandler(OnCompositionTargetRendering);
         }
 
         [DebuggerBrowsable(DebuggerBrowsableState.Never)]
@@ -515,11 +515,11 @@ namespace Elvozo.Controls
         }
 
         /// <summary>
-        /// ApplicationIdle method is called for each frame when IsAnimated = true
+        /// OnCompositionTargetRendering method is called for each frame when IsAnimated = true
         /// </summary>
         /// <param name="sender">The sender.</param>
         /// <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-        void ApplicationIdle(object sender, EventArgs e)
+        void OnCompositionTargetRendering(object sender, EventArgs e)
         {
             // Runs once per rendered frame. It advances the animator and mirrors its frame into
             // FrameNumber under the _settingFromAnimatior guard.
