@@ -155,7 +155,7 @@ Partial Public Class Main
 
             ' The counter is 1-based, so the label reads "Processed 1 of N" after the first batch.
             m_fileIndex = 1
-            For Each sSubDir As String In Batchlist1
+            For Each imageFile As String In Batchlist1
 
                 SyncLock (Me)
                     If CancelExport = True Then
@@ -166,7 +166,7 @@ Partial Public Class Main
                     End If
                 End SyncLock
 
-                ProcessBitmapBatchToVideo(sSubDir)
+                ProcessBitmapBatchToVideo(imageFile)
 
                 ' The export runs on the UI thread, so pumping messages here is what lets the
                 ' progress label repaint and a cancel request get handled between batches.

@@ -67,23 +67,23 @@ Partial Public Class Main
 
         ' Counts every file in name order, as Windows lists them, image or not, so other files in
         ' the folder shift the index range.
-        Dim blackFramesAtBeginning As Integer = 0
+        Dim listingIndex As Integer = 0
         For Each fInfo As FileInfo In dInfo.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase)
             ' For example, with StartImageIndex 2 and EndImageIndex 4, positions 0 and 1 are
             ' skipped, 2 to 4 are checked, and 5 onward are skipped.
-            If blackFramesAtBeginning < StartImageIndex Then
-                blackFramesAtBeginning += 1
+            If listingIndex < StartImageIndex Then
+                listingIndex += 1
                 Continue For
             End If
 
-            If blackFramesAtBeginning > EndImageIndex Then
-                blackFramesAtBeginning += 1
+            If listingIndex > EndImageIndex Then
+                listingIndex += 1
                 Continue For
             End If
 
             ' Counted before the extension check, so a non-image file inside the range still uses
             ' up one index.
-            blackFramesAtBeginning += 1
+            listingIndex += 1
             ' Lower-cased first so ".PNG" and ".png" match alike.
             Select Case fInfo.Extension.ToLower
                 Case ".bmp"

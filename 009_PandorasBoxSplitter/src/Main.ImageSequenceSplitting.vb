@@ -15,7 +15,7 @@ Partial Public Class Main
     Public Function ProcessBitmapBatchFromImageSeq(ByVal filename As String) As Boolean
         Dim t_TargetPath As String
         Dim t_OverWrite As Boolean
-        Dim t_VBat As Boolean
+        Dim t_InMultiBatchMode As Boolean
 
         Dim t_cmbFormatText As String
 
@@ -26,10 +26,10 @@ Partial Public Class Main
         SyncLock (m_sync)
             t_TargetPath = TargetOutputFolder
             t_OverWrite = OverwriteFilesOnBatch
-            t_VBat = InMultiBatchMode
+            t_InMultiBatchMode = InMultiBatchMode
         End SyncLock
 
-        If t_VBat Then
+        If t_InMultiBatchMode Then
             ' In multi-batch mode a .tmp marker named after the input sits in the target folder.
             ' If it already exists, the whole input is skipped whatever the overwrite setting
             ' says.
@@ -69,7 +69,7 @@ Partial Public Class Main
 
         Dim origbitmap As Bitmap = Nothing
 
-        Dim InputIconHeader As String = ""
+        Dim tgaInfo As String = ""
 
         Try
             Dim vExt As String = Path.GetExtension(filename).ToLower
@@ -78,7 +78,7 @@ Partial Public Class Main
                 Case ".tga"
 
                     Try
-                        origbitmap = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, InputIconHeader))
+                        origbitmap = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, tgaInfo))
                     Catch ex As Exception
                         Return False
                     End Try
@@ -181,33 +181,33 @@ Partial Public Class Main
 
         For Each screen As OutputScreen In ScreenCollection
 
-            Dim t_addstring As String = ""
+            Dim t_extension As String = ""
 
             ' The extension follows the format text. An unknown format leaves it empty, so the
             ' existence checks test the bare path.
             Select Case t_cmbFormatText
                 Case "BMP 24bit"
-                    t_addstring = ".bmp"
+                    t_extension = ".bmp"
                 Case "BMP 32bit"
-                    t_addstring = ".bmp"
+                    t_extension = ".bmp"
                 Case "PNG 32bit"
-                    t_addstring = ".png"
+                    t_extension = ".png"
                 Case "PNG 24bit"
-                    t_addstring = ".png"
+                    t_extension = ".png"
                 Case "JPEG(HQ)"
-                    t_addstring = ".jpg"
+                    t_extension = ".jpg"
                 Case "DDS (RGB)"
-                    t_addstring = ".dds"
+                    t_extension = ".dds"
                 Case "DDS (RGBA)"
-                    t_addstring = ".dds"
+                    t_extension = ".dds"
                 Case "DDS (RGB).snp"
-                    t_addstring = ".snp"
+                    t_extension = ".snp"
                 Case "DDS (RGBA).snp"
-                    t_addstring = ".snp"
+                    t_extension = ".snp"
                 Case "BMP 24bit.snp"
-                    t_addstring = ".snp"
+                    t_extension = ".snp"
                 Case "BMP 32bit.snp"
-                    t_addstring = ".snp"
+                    t_extension = ".snp"
             End Select
 
             ' The output path is target\screen name\Output_ plus the input base name. The screen
@@ -216,9 +216,9 @@ Partial Public Class Main
 
             'file exists check, if no overwrite is pending
             If t_OverWrite = True Then
-                If File.Exists(t_outputfile + t_addstring) Then
+                If File.Exists(t_outputfile + t_extension) Then
                     Try
-                        File.Delete(t_outputfile + t_addstring)
+                        File.Delete(t_outputfile + t_extension)
                     Catch ex As Exception
                         discbusy = False
                         Continue For
@@ -229,14 +229,14 @@ Partial Public Class Main
                 ' With overwrite off, an existing output skips this screen. Otherwise a 1x1 probe
                 ' is written at the final path to catch write or disk-full errors, and the real
                 ' save replaces it.
-                If File.Exists(t_outputfile + t_addstring) Then
+                If File.Exists(t_outputfile + t_extension) Then
                     discbusy = False
                     Continue For
                 Else
                     'check the possibility of file writing or disk full errors
                     Using vTmp As Bitmap = New Bitmap(1, 1)
                         Try
-                            vTmp.Save(t_outputfile + t_addstring)
+                            vTmp.Save(t_outputfile + t_extension)
                         Catch ex As System.Exception
                             discbusy = False
                             Continue For

@@ -173,14 +173,14 @@ Partial Public Class Main
     End Sub
 
     Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripMenuItem.Click
-        Dim icust As New NewProjectDialog
-        If icust.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ScreenSize = New Size(icust.ScreenWidth, icust.ScreenHeight)
-            SourceSize = New Size(icust.ScreenWidth, icust.ScreenHeight)
+        Dim dialog As New NewProjectDialog
+        If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
+            ScreenSize = New Size(dialog.ScreenWidth, dialog.ScreenHeight)
+            SourceSize = New Size(dialog.ScreenWidth, dialog.ScreenHeight)
             SourceImg = Nothing
             ' ZoomFactor and the combo text must agree. 0.5 is shown as "50%".
             ZoomFactor = 0.5
-            VResolution = icust.ScreenWidth & "x" & icust.ScreenHeight
+            VResolution = dialog.ScreenWidth & "x" & dialog.ScreenHeight
 
             setsourcesize()
             Me.ToolStripComboBox1.Text = "50%"
@@ -331,47 +331,47 @@ Partial Public Class Main
         Try
             ' False overwrites any existing file rather than appending. The file is written as
             ' UTF-16 (Encoding.Unicode).
-            Dim sSr1 As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sfile, False, System.Text.Encoding.Unicode)
+            Dim projectWriter As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(sfile, False, System.Text.Encoding.Unicode)
 
 
             ' The file is line-based and LoadProject reads it back in this exact order. Adding,
             ' removing or reordering any Write here breaks reading of older and newer files alike.
-            sSr1.Write(RevisionString & vbLf)
+            projectWriter.Write(RevisionString & vbLf)
 
 
             'save output regions
-            sSr1.Write(ScreenCollection.Count & vbLf)
+            projectWriter.Write(ScreenCollection.Count & vbLf)
             For Each s As OutputScreen In ScreenCollection
-                sSr1.Write(s.Name & vbLf)
-                sSr1.Write(s.Location.X & vbLf)
-                sSr1.Write(s.Location.Y & vbLf)
-                sSr1.Write(s.Size.Width & vbLf)
-                sSr1.Write(s.Size.Height & vbLf)
+                projectWriter.Write(s.Name & vbLf)
+                projectWriter.Write(s.Location.X & vbLf)
+                projectWriter.Write(s.Location.Y & vbLf)
+                projectWriter.Write(s.Size.Width & vbLf)
+                projectWriter.Write(s.Size.Height & vbLf)
                 ' A Boolean concatenated with a string is written as its text, "True" or "False".
-                sSr1.Write(s.EnableResize & vbLf)
-                sSr1.Write(s.ReSize.Width & vbLf)
-                sSr1.Write(s.ReSize.Height & vbLf)
+                projectWriter.Write(s.EnableResize & vbLf)
+                projectWriter.Write(s.ReSize.Width & vbLf)
+                projectWriter.Write(s.ReSize.Height & vbLf)
             Next
 
             'save settings from other dialogs
-            sSr1.Write(MpegExportDialog.cmbFrameRate.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbPreset.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbProfile.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbLevel.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbGOP.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbBFrames.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbMotionLevel.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbMotionRange.Text & vbLf)
-            sSr1.Write(MpegExportDialog.cbSceneChange.Text & vbLf)
-            sSr1.Write(MpegExportDialog.txtBitrate.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cmbFrameRate.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbPreset.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbProfile.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbLevel.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbGOP.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbBFrames.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbMotionLevel.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbMotionRange.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.cbSceneChange.Text & vbLf)
+            projectWriter.Write(MpegExportDialog.txtBitrate.Text & vbLf)
 
-            sSr1.Write(cmbFormat.Text & vbLf)
-            sSr1.Write(HighPerformanceMode & vbLf)
+            projectWriter.Write(cmbFormat.Text & vbLf)
+            projectWriter.Write(HighPerformanceMode & vbLf)
 
-            sSr1.Write(ImageFilePath & vbLf)
-            sSr1.Write(VideoFilePath & vbLf)
-            sSr1.Write(OutputMode.ToString & vbLf)
-            sSr1.Close()
+            projectWriter.Write(ImageFilePath & vbLf)
+            projectWriter.Write(VideoFilePath & vbLf)
+            projectWriter.Write(OutputMode.ToString & vbLf)
+            projectWriter.Close()
             ' This and the flag are set only when every write succeeds. Any exception is
             ' swallowed, so a failed save shows no message and leaves both unchanged.
             LastOpenedSavedFileName = sfile

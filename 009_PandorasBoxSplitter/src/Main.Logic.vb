@@ -32,12 +32,12 @@ Partial Public Class Main
     ''' Otherwise it cuts each screen's region out of the file and sends it to that screen's writer.
     ''' </summary>
     Public Function ProcessBitmapBatchToVideo(ByVal filename As String) As Boolean
-        Dim curcmd As String
+        Dim formatText As String
         Dim _OSisXP As Boolean
         ' The shared settings are copied under the lock, so the whole batch uses one format and OS
         ' flag even if they change meanwhile.
         SyncLock Me
-            curcmd = t_cmbFormatText
+            formatText = t_cmbFormatText
             _OSisXP = t_OSisXP
         End SyncLock
 
@@ -49,11 +49,11 @@ Partial Public Class Main
 
         Try
             Dim extension As String
-            Dim buffer As String = ""
+            Dim tgaInfo As String = ""
             extension = Path.GetExtension(filename).ToLower()
             Select Case extension
                 Case ".tga"
-                    Bmp = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, buffer)) 'TGA via Paint.Net + DirectX9+Winform
+                    Bmp = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, tgaInfo)) 'TGA via Paint.Net + DirectX9+Winform
                 Case ".psd"
                     Dim t_gmBMP As New Aurigma.GraphicsMill.Bitmap() 'PSD only with GraphicsMill (Aurigma) [Commercial]
                     t_gmBMP.Load(filename)
@@ -117,7 +117,7 @@ Partial Public Class Main
 
                 ' The format text chooses only the pixel depth: 24bpp RGB for BMP 24bit, PNG
                 ' 24bit, JPEG and DDS (RGB), and 32bpp ARGB for the rest.
-                Select Case curcmd
+                Select Case formatText
                     Case "BMP 24bit"
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "BMP 32bit"
@@ -238,11 +238,11 @@ Partial Public Class Main
     ''' through AVI2Buffer.
     ''' </summary>
     Public Function ProcessBitmapBatchFromVideoToVideo() As Boolean
-        Dim curcmd As String
+        Dim formatText As String
         Dim _OSisXP As Boolean
 
         SyncLock Me
-            curcmd = t_cmbFormatText
+            formatText = t_cmbFormatText
             _OSisXP = t_OSisXP
         End SyncLock
 
@@ -279,7 +279,7 @@ Partial Public Class Main
             For Each scrnobj As OutputScreen In ScreenCollection
                 Dim targetBitmap As System.Drawing.Bitmap = Nothing
 
-                Select Case curcmd
+                Select Case formatText
                     Case "BMP 24bit"
                         targetBitmap = New System.Drawing.Bitmap(scrnobj.Size.Width, scrnobj.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "BMP 32bit"

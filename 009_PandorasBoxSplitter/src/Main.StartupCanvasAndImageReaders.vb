@@ -328,12 +328,12 @@ Partial Public Class Main
                     e.Graphics.DrawRectangle(Pens.OrangeRed, x, y, scrWidth, scrHeight)
                 End If
 
-                Dim tmp_dim As String = o.Size.Width & "x" & o.Size.Height
+                Dim sizeText As String = o.Size.Width & "x" & o.Size.Height
 
-                textSize = e.Graphics.MeasureString(tmp_dim, f)
+                textSize = e.Graphics.MeasureString(sizeText, f)
 
                 e.Graphics.FillRectangle(Brushes.Black, x + 1, y + 1, textSize.Width, textSize.Height)
-                e.Graphics.DrawString(tmp_dim, f, Brushes.White, x + 1, y + 1)
+                e.Graphics.DrawString(sizeText, f, Brushes.White, x + 1, y + 1)
             Next
 
         End If
@@ -507,13 +507,13 @@ Partial Public Class Main
 
                             ' Example: with SourceLoc.X 100, Zoomfactor 0.5, cursor X 700 and grab
                             ' offset 200, the new Location.X is (700 - 100) / 0.5 - 200 = 1000.
-                            Dim xzover As Integer = (e.X - SourceLoc.X) / Zoomfactor - tempoffsetx
-                            Dim yzover As Integer = (e.Y - SourceLoc.Y) / Zoomfactor - tempoffsety
+                            Dim newLocationX As Integer = (e.X - SourceLoc.X) / Zoomfactor - tempoffsetx
+                            Dim newLocationY As Integer = (e.Y - SourceLoc.Y) / Zoomfactor - tempoffsety
 
                             Dim xold As Integer = SourceLoc.X + Zoomfactor * o.Location.X
                             Dim yold As Integer = SourceLoc.Y + Zoomfactor * o.Location.Y
 
-                            o.Location = New Point(xzover, yzover)
+                            o.Location = New Point(newLocationX, newLocationY)
                             ComboBox1.Text = o.Name
                             UpdateTextboxes()
 
@@ -640,8 +640,8 @@ Partial Public Class Main
     Private Sub UpdateCombobox()
         ComboBox1.Items.Clear()
 
-        For Each io As OutputScreen In ScreenCollection
-            ComboBox1.Items.Add(io.Name)
+        For Each screen As OutputScreen In ScreenCollection
+            ComboBox1.Items.Add(screen.Name)
         Next
 
         ' Selects the last screen, which is the newest after an add. With an empty collection this

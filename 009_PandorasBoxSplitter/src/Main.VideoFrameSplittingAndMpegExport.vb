@@ -79,34 +79,34 @@ Partial Public Class Main
         End SyncLock
 
 
-        For Each m_Screen As OutputScreen In ScreenCollection
+        For Each screen As OutputScreen In ScreenCollection
 
             Dim export_bmp As Bitmap
             export_bmp = Nothing
             ' Alpha formats get a 32bpp ARGB buffer; RGB, JPEG and 24bit formats get 24bpp.
             Select Case t_video_format
                 Case "BMP 24bit"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "BMP 32bit"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 Case "PNG 32bit"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 Case "PNG 24bit"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "JPEG(HQ)"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "DDS (RGB)"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "DDS (RGBA)"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 Case "DDS (RGB).snp"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "DDS (RGBA).snp"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 Case "BMP 24bit.snp"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                 Case "BMP 32bit.snp"
-                    export_bmp = New Bitmap(m_Screen.Size.Width, m_Screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                    export_bmp = New Bitmap(screen.Size.Width, screen.Size.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
             End Select
             Dim export_fastbmp As New BitmapProcessing.FastBitmap(export_bmp)
             export_fastbmp.LockImage()
@@ -118,10 +118,10 @@ Partial Public Class Main
             Dim targetheight As Integer = 0
 
             'calculate input screen-Boundaries from in- and output screen-properties
-            TargetX = m_Screen.Location.X
-            targetwidth = m_Screen.Size.Width
-            targetY = m_Screen.Location.Y
-            targetheight = m_Screen.Size.Height
+            TargetX = screen.Location.X
+            targetwidth = screen.Size.Width
+            targetY = screen.Location.Y
+            targetheight = screen.Size.Height
 
 
             'now render bitmaps
@@ -148,30 +148,30 @@ Partial Public Class Main
             discbusy = True
             Dim resized_bmp As Bitmap
             resized_bmp = Nothing
-            If m_Screen.EnableResize = True Then
+            If screen.EnableResize = True Then
                 Select Case t_video_format
                     Case "BMP 24bit"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "BMP 32bit"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                     Case "PNG 32bit"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                     Case "PNG 24bit"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "JPEG(HQ)"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "DDS (RGB)"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "DDS (RGBA)"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                     Case "DDS (RGB).snp"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "DDS (RGBA).snp"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                     Case "BMP 24bit.snp"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
                     Case "BMP 32bit.snp"
-                        resized_bmp = New Bitmap(m_Screen.ReSize.Width, m_Screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                        resized_bmp = New Bitmap(screen.ReSize.Width, screen.ReSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
                 End Select
                 Dim graph As Graphics = Graphics.FromImage(resized_bmp)
                 graph.DrawImage(export_bmp, 0, 0, resized_bmp.Width, resized_bmp.Height)
@@ -184,28 +184,28 @@ Partial Public Class Main
             Try
                 Select Case t_video_format
                     Case "BMP 24bit"
-                        resized_bmp.Save(targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".bmp", ImageFormat.Bmp)
+                        resized_bmp.Save(targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".bmp", ImageFormat.Bmp)
                     Case "BMP 32bit"
-                        SaveAsPB_BMP32_RGBA(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".bmp")
+                        SaveAsPB_BMP32_RGBA(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".bmp")
                     Case "PNG 32bit"
-                        resized_bmp.Save(targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".png", ImageFormat.Png)
+                        resized_bmp.Save(targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".png", ImageFormat.Png)
                     Case "PNG 24bit"
-                        resized_bmp.Save(targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".png", ImageFormat.Png)
+                        resized_bmp.Save(targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".png", ImageFormat.Png)
                     Case "JPEG(HQ)"
                         ' 100 is the highest JPEG quality setting.
-                        SaveAsJpeg(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".jpg", 100)
+                        SaveAsJpeg(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".jpg", 100)
                     Case "DDS (RGB)"
-                        SaveAsDDS_RGB(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".dds")
+                        SaveAsDDS_RGB(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".dds")
                     Case "DDS (RGBA)"
-                        SaveAsDDS_RGBA(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".dds")
+                        SaveAsDDS_RGBA(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".dds")
                     Case "DDS (RGB).snp"
-                        SaveAsDDS_RGB_SNP(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".snp")
+                        SaveAsDDS_RGB_SNP(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".snp")
                     Case "DDS (RGBA).snp"
-                        SaveAsDDS_RGBA_SNP(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".snp")
+                        SaveAsDDS_RGBA_SNP(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".snp")
                     Case "BMP 24bit.snp"
-                        SaveAsBMP_RGB_SNP(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".snp")
+                        SaveAsBMP_RGB_SNP(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".snp")
                     Case "BMP 32bit.snp"
-                        SaveAsBMP_RGBA_SNP(resized_bmp, targetfolder & "/" & m_Screen.Name & "/" & ImageCounterString & ".snp")
+                        SaveAsBMP_RGBA_SNP(resized_bmp, targetfolder & "/" & screen.Name & "/" & ImageCounterString & ".snp")
                 End Select
 
 
@@ -274,12 +274,12 @@ Partial Public Class Main
         ' Collection indices start at 1, so this is the first frame. Its size fixes the video size
         ' for the whole batch.
         NewVideoGrabberImg = New Bitmap(CStr(BatchToMpeg.Item(1)))
-        Dim awidth As Integer = NewVideoGrabberImg.Width
-        Dim aheight As Integer = NewVideoGrabberImg.Height
+        Dim frameWidth As Integer = NewVideoGrabberImg.Width
+        Dim frameHeight As Integer = NewVideoGrabberImg.Height
 
         ' Output above 1920x1080 in either direction gets the ".mxl" extension instead, e.g.
         ' "out\Left.mpg" at 2048 wide becomes "out\Left.mxl".
-        If awidth > 1920 Or aheight > 1080 Then
+        If frameWidth > 1920 Or frameHeight > 1080 Then
             outputfilename = Path.GetDirectoryName(outputfilename) & "\" & Path.GetFileNameWithoutExtension(outputfilename) & ".mxl"
         End If
 
@@ -294,7 +294,7 @@ Partial Public Class Main
         GenericFilter2.InputPin.Connect(CType(DsVideoCompressor1.OutputPin, OpenWire.IPin))
 
         ' The start command must carry the same size as every buffer sent afterwards.
-        GenericFilter1.SendStartCommand(CUInt(awidth), CUInt(aheight), CUInt(framerate))
+        GenericFilter1.SendStartCommand(CUInt(frameWidth), CUInt(frameHeight), CUInt(framerate))
 
         For Each LCurrentFrame As String In BatchToMpeg
 
@@ -348,7 +348,7 @@ Partial Public Class Main
 
             g.DrawImage(VideoGrabberImg, 0, 0, VideoGrabberImg.Width, VideoGrabberImg.Height)
             If Not NewVideoGrabberImg Is Nothing Then
-                If NewVideoGrabberImg.Width = awidth And NewVideoGrabberImg.Height = aheight Then
+                If NewVideoGrabberImg.Width = frameWidth And NewVideoGrabberImg.Height = frameHeight Then
 
                     ABuffer.FromBitmap(NewVideoGrabberImg)
                     GenericFilter1.SendData(ABuffer)
@@ -379,8 +379,8 @@ Partial Public Class Main
     ''' already be open when data flows.
     ''' </summary>
     Private Sub GenericFilter2_ProcessData(ByVal Sender As Object, ByVal Args As Mitov.SignalLab.ProcessBlockNotifyArgs) Handles GenericFilter2.ProcessData
-        Dim bis As Byte() = Args.InBuffer.ToArray
-        MpegWriter.Write(bis, 0, bis.Length)
+        Dim encodedBytes As Byte() = Args.InBuffer.ToArray
+        MpegWriter.Write(encodedBytes, 0, encodedBytes.Length)
     End Sub
 
     ''' <summary>

@@ -188,10 +188,10 @@ Partial Public Class Main
             Dim screencount As Integer = 0
 
             If Me.ScreenCollection.Count >= 1 Then
-                For Each i As OutputScreen In Me.ScreenCollection
-                    Dim fi As New IO.DirectoryInfo(TargetOutputFolder + "/" + i.Name + "/")
+                For Each screen As OutputScreen In Me.ScreenCollection
+                    Dim screenFolder As New IO.DirectoryInfo(TargetOutputFolder + "/" + screen.Name + "/")
 
-                    If fi.Exists = True Then
+                    If screenFolder.Exists = True Then
                         ' The prompt is shown at most once, for the first region. Yes deletes and
                         ' recreates only that region's folder. No keeps the existing files, which
                         ' are then updated.
@@ -201,8 +201,8 @@ Partial Public Class Main
                                 Select Case MsgBox.Show("Delete & Overwrite existing folder?" + vbNewLine + "Click YES to confirm or NO to update the existing files!", "Folder Exists", MessageBoxButtons.YesNoCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
                                     Case Windows.Forms.DialogResult.Yes
                                         overwrite = True
-                                        fi.Delete(True)
-                                        fi.Create()
+                                        screenFolder.Delete(True)
+                                        screenFolder.Create()
                                     Case Windows.Forms.DialogResult.No
 
                                     Case Windows.Forms.DialogResult.Cancel
@@ -217,7 +217,7 @@ Partial Public Class Main
                         End If
                     Else
                         Try
-                            fi.Create()
+                            screenFolder.Create()
                         Catch ex As Exception
 
                         End Try
@@ -289,14 +289,14 @@ Partial Public Class Main
             ' check through the property setter.
             Me.HighPerformanceMode = False
             If Me.ScreenCollection.Count >= 1 Then
-                For Each i As OutputScreen In Me.ScreenCollection
-                    Dim fi As New IO.DirectoryInfo(TargetOutputFolder + "/" + i.Name + "/")
+                For Each screen As OutputScreen In Me.ScreenCollection
+                    Dim screenFolder As New IO.DirectoryInfo(TargetOutputFolder + "/" + screen.Name + "/")
                     ' For video export, existing region folders are deleted without asking.
-                    If fi.Exists = True Then
-                        fi.Delete(True)
-                        fi.Create()
+                    If screenFolder.Exists = True Then
+                        screenFolder.Delete(True)
+                        screenFolder.Create()
                     Else
-                        fi.Create()
+                        screenFolder.Create()
                     End If
                 Next
             End If
@@ -326,8 +326,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS1.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist1.Add(Value.Value, Value.Value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist1.Add(entry.Value, entry.Value)
             End While
 
         End If
@@ -336,8 +336,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS2.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist2.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist2.Add(entry.value, entry.value)
             End While
 
         End If
@@ -346,8 +346,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS3.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist3.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist3.Add(entry.value, entry.value)
             End While
         End If
 
@@ -355,8 +355,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS4.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist4.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist4.Add(entry.value, entry.value)
             End While
         End If
 
@@ -364,8 +364,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS5.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist5.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist5.Add(entry.value, entry.value)
             End While
         End If
 
@@ -373,8 +373,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS6.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist6.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist6.Add(entry.value, entry.value)
             End While
         End If
 
@@ -382,8 +382,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS7.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist7.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist7.Add(entry.value, entry.value)
             End While
         End If
 
@@ -391,8 +391,8 @@ Partial Public Class Main
             Dim Enu As IDictionaryEnumerator = Me.BatchlistS8.GetEnumerator
 
             While Enu.MoveNext
-                Dim Value As Object = Enu.Current
-                Me.Batchlist8.Add(Value.value, Value.value)
+                Dim entry As Object = Enu.Current
+                Me.Batchlist8.Add(entry.value, entry.value)
             End While
         End If
     End Sub
