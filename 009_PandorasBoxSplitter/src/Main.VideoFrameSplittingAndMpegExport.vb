@@ -286,12 +286,12 @@ Partial Public Class Main
         ' GenericFilter1 feeds the compressor, and the compressor feeds GenericFilter2.
         ' GenericFilter2's ProcessData writes the encoded bytes to MpegWriter.
         DsVideoCompressor1.InputPin.Disconnect()
-        DsVideoCompressor1.InputPin.Connect(CType(GenericFilter1.OutputPin, OpenWire.IPin))
+        DsVideoCompressor1.InputPin.Connect(GenericFilter1.OutputPin)
         Try
             MpegWriter = New FileStream(outputfilename, FileMode.Create, FileAccess.Write)
         Catch Ex As Exception
         End Try
-        GenericFilter2.InputPin.Connect(CType(DsVideoCompressor1.OutputPin, OpenWire.IPin))
+        GenericFilter2.InputPin.Connect(DsVideoCompressor1.OutputPin)
 
         ' The start command must carry the same size as every buffer sent afterwards.
         GenericFilter1.SendStartCommand(CUInt(frameWidth), CUInt(frameHeight), CUInt(framerate))
