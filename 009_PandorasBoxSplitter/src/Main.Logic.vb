@@ -48,10 +48,8 @@ Partial Public Class Main
         Dim Bmp As System.Drawing.Bitmap = Nothing
 
         Try
-            Dim extension As String
             Dim tgaInfo As String = ""
-            extension = Path.GetExtension(filename).ToLower()
-            Select Case extension
+            Select Case Path.GetExtension(filename).ToLower()
                 Case ".tga"
                     Bmp = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, tgaInfo)) 'TGA via Paint.Net + DirectX9+Winform
                 Case ".psd"

@@ -394,17 +394,15 @@ Partial Public Class Main
         InputMode = InputModes.None
         Invalidate()
 
-        Dim imgSeqDirInfo As New System.IO.DirectoryInfo(FilePath)
         ' Files in name order, as Windows lists them; the first one sets the size.
-        ImgSeqFileInfos = imgSeqDirInfo.GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase).ToArray()
+        ImgSeqFileInfos = New System.IO.DirectoryInfo(FilePath).GetFiles().OrderBy(Function(f) f.Name, StringComparer.OrdinalIgnoreCase).ToArray()
 
         'load first file in order to obtain image size
         LoadImgInfos()
 
-        Dim resize As String = ToolStripComboBox1.Text.Replace("%", "")
         ' This must follow LoadImgInfos, which resets Zoomfactor to 1. For example "150%" gives
         ' 1.5. Text that is not a number makes CDbl throw.
-        Zoomfactor = CDbl(resize) / 100
+        Zoomfactor = CDbl(ToolStripComboBox1.Text.Replace("%", "")) / 100
 
 
         SetSourceSize()
@@ -427,8 +425,7 @@ Partial Public Class Main
         'load first file in order to obtain image size
         LoadImgInfos()
 
-        Dim resize As String = ToolStripComboBox1.Text.Replace("%", "")
-        Zoomfactor = CDbl(resize) / 100
+        Zoomfactor = CDbl(ToolStripComboBox1.Text.Replace("%", "")) / 100
 
 
         SetSourceSize()

@@ -236,8 +236,7 @@ Partial Public Class Main
         bmpEncoder = GetEncoder(ImageFormat.Jpeg)
         Dim myEncoder As System.Drawing.Imaging.Encoder = System.Drawing.Imaging.Encoder.Quality
         Dim myEncoderParameters As New EncoderParameters(1)
-        Dim myEncoderParameter As New EncoderParameter(myEncoder, Quality)
-        myEncoderParameters.Param(0) = myEncoderParameter
+        myEncoderParameters.Param(0) = New EncoderParameter(myEncoder, Quality)
         bitImage.Save(FileName, bmpEncoder, myEncoderParameters)
     End Sub
 
