@@ -211,7 +211,7 @@ Public Class Main
 
     Private Sub LoadFirstImage(ByVal filename As String, ByVal updateUI As Boolean)
 
-        Dim SUImageFormat As String = "24bit RGB"
+        Dim formatInfo As String = "24bit RGB"
 
         If updateUI Then
             PanelInput.SuspendLayout()
@@ -231,7 +231,7 @@ Public Class Main
                 Case ".tga"
 
 
-                    m_inputImg = TGA_Converter.ConvertTga2Bmp(filename, SUImageFormat)
+                    m_inputImg = TGA_Converter.ConvertTga2Bmp(filename, formatInfo)
 
                 Case ".psd"
 
@@ -274,7 +274,7 @@ Public Class Main
             End Select
 
             If m_inputImg.Width <= 8192 And m_inputImg.Height <= 8192 Then
-                lblFileInfo.Text = m_inputImg.Width & "x" & m_inputImg.Height & " " & SUImageFormat & " Aspect: " & Format((m_inputImg.Width / m_inputImg.Height), "0.000")
+                lblFileInfo.Text = m_inputImg.Width & "x" & m_inputImg.Height & " " & formatInfo & " Aspect: " & Format((m_inputImg.Width / m_inputImg.Height), "0.000")
             Else
                 If isXP Then
                     Sellaza.Tools.Ui.MsgBox.Show( _
@@ -463,15 +463,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, False)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, False)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, False)
 
                 End If
 
@@ -482,15 +482,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, True)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, True)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, True)
 
                 End If
 
@@ -501,15 +501,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, True)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, True)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, True)
 
                 End If
 
@@ -520,15 +520,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, False)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, False)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, False)
 
                 End If
 
@@ -540,15 +540,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, False)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, False)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, False)
 
                 End If
 
@@ -559,15 +559,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, True)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, True)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, True)
 
                 End If
 
@@ -578,15 +578,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, False)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, False)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, False)
 
                 End If
 
@@ -598,15 +598,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, True)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, True)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, True)
 
                 End If
 
@@ -618,15 +618,15 @@ Public Class Main
                     CalcLongitutdeLattitude(Convert.ToInt32(numWidth.Value), Convert.ToInt32(numHeight.Value), m_inputImg, m_outputImg, False)
                 Else
 
-                    Dim t_inputImageWidth As Integer
-                    Dim t_inputImageHeight As Integer
+                    Dim t_outputImageWidth As Integer
+                    Dim t_outputImageHeight As Integer
 
                     d = m_inputImg.Height / 2
-                    t_inputImageWidth = d * 4
-                    t_inputImageHeight = m_inputImg.Height / 2
+                    t_outputImageWidth = d * 4
+                    t_outputImageHeight = m_inputImg.Height / 2
 
                     'Get offsets and calculate transform graph
-                    CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, m_inputImg, m_outputImg, False)
+                    CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, m_inputImg, m_outputImg, False)
 
                 End If
 
@@ -676,13 +676,13 @@ Public Class Main
             Dim t_outputImg As Bitmap = Nothing
 
             Try
-                Dim SUImageFormat As String = ""
+                Dim formatInfo As String = ""
 
                 Dim fileExtension As String = System.IO.Path.GetExtension(filename).ToLower
                 Select Case fileExtension.ToLower
                     Case ".tga"
 
-                        t_inputImg = New Bitmap(TGA_Converter.ConvertTga2Bmp(filename, SUImageFormat))
+                        t_inputImg = New Bitmap(TGA_Converter.ConvertTga2Bmp(filename, formatInfo))
 
 
                     Case ".psd"
@@ -752,17 +752,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, False)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, False)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, False)
 
                     End If
 
@@ -774,17 +774,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, True)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, True)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, True)
 
                     End If
 
@@ -795,17 +795,17 @@ Public Class Main
                         'Pass hard sets values form the main UI thread onto the child non-UI thread
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, True)
                     Else
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, True)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, True)
 
                     End If
 
@@ -817,17 +817,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, False)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, False)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, False)
 
                     End If
 
@@ -840,17 +840,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, False)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, False)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, False)
 
                     End If
 
@@ -862,17 +862,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, True)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, True)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, True)
 
                     End If
 
@@ -884,17 +884,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, False)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, False)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, False)
 
                     End If
 
@@ -906,17 +906,17 @@ Public Class Main
                         CalcLongitutdeLattitude(SV_numWidthValue, SV_numHeightValue, t_inputImg, t_outputImg, True)
                     Else
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, True)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, True)
 
                     End If
 
@@ -929,17 +929,17 @@ Public Class Main
                     Else
 
 
-                        Dim t_inputImageWidth As Integer
-                        Dim t_inputImageHeight As Integer
+                        Dim t_outputImageWidth As Integer
+                        Dim t_outputImageHeight As Integer
 
                         Dim d As Double
 
                         d = t_inputImg.Height / 2
-                        t_inputImageWidth = d * 4
-                        t_inputImageHeight = t_inputImg.Height / 2
+                        t_outputImageWidth = d * 4
+                        t_outputImageHeight = t_inputImg.Height / 2
 
                         'Get offsets and calculate transform graph
-                        CalcLongitutdeLattitude(t_inputImageWidth, t_inputImageHeight, t_inputImg, t_outputImg, False)
+                        CalcLongitutdeLattitude(t_outputImageWidth, t_outputImageHeight, t_inputImg, t_outputImg, False)
 
                     End If
 
@@ -1798,7 +1798,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist1
 
             SyncLock Me
@@ -1808,12 +1808,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -1825,8 +1825,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -1837,7 +1837,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist2
 
             SyncLock Me
@@ -1847,12 +1847,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -1864,8 +1864,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
 
             Me.Invoke(del, args)
@@ -1878,7 +1878,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist3
 
             SyncLock Me
@@ -1888,12 +1888,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -1905,8 +1905,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
 
             Me.Invoke(del, args)
@@ -1919,7 +1919,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist4
             SyncLock Me
                 'Exit sub to stop batching
@@ -1928,12 +1928,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -1945,8 +1945,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -1957,7 +1957,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist5
             SyncLock Me
                 'Exit sub to stop batching
@@ -1966,12 +1966,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -1983,8 +1983,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -1995,7 +1995,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist6
             SyncLock Me
                 'Exit sub to stop batching
@@ -2004,12 +2004,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -2021,8 +2021,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -2033,7 +2033,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist7
             SyncLock Me
                 'Exit sub to stop batching
@@ -2042,12 +2042,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -2059,8 +2059,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -2071,7 +2071,7 @@ Public Class Main
         Dim msg(1) As Integer
         msg(0) = 1 'Count Increment
         Dim del As DoGuiUpdates = AddressOf UpdateGui
-        Dim t1 As New Stopwatch
+        Dim sw As New Stopwatch
         For Each curImage As String In Batchlist8
             SyncLock Me
                 'Exit sub to stop batching
@@ -2080,12 +2080,12 @@ Public Class Main
             End SyncLock
 
             'Start timing
-            t1.Start()
+            sw.Start()
 
             If ProcessBitmapBatch(curImage) Then
 
                 'Get ms processed
-                msg(1) = t1.ElapsedMilliseconds
+                msg(1) = sw.ElapsedMilliseconds
 
 
             Else
@@ -2097,8 +2097,8 @@ Public Class Main
             args(0) = msg
 
             'Stop time
-            t1.Stop()
-            t1.Reset()
+            sw.Stop()
+            sw.Reset()
 
             Me.Invoke(del, args)
         Next
@@ -2509,19 +2509,19 @@ Public Class Main
 
     Public Sub LoadSNPFile(ByRef ibmp As Bitmap, ByVal FileName As String)
 
-        Dim ridbuf As Byte() = File.ReadAllBytes(FileName)
+        Dim fileBytes As Byte() = File.ReadAllBytes(FileName)
         Dim Width As Integer
         Dim Height As Integer
-        Dim ChannelCount As Byte
+        Dim snpFormat As Byte
         Dim ilen As Integer
 
-        PBA.AutoSnpAnalyzeSnappedData(ridbuf(0), CInt(ridbuf.Length), ChannelCount, Width, Height, ilen)
+        PBA.AutoSnpAnalyzeSnappedData(fileBytes(0), CInt(fileBytes.Length), snpFormat, Width, Height, ilen)
 
         Dim bufsrc As Byte() = New Byte(ilen - 1) {}
 
-        If ChannelCount = 1 Or ChannelCount = 4 Then
+        If snpFormat = 1 Or snpFormat = 4 Then
 
-            PBA.AutoSnpUnsnap(ridbuf(0), CInt(ridbuf.Length), bufsrc(0), ilen)
+            PBA.AutoSnpUnsnap(fileBytes(0), CInt(fileBytes.Length), bufsrc(0), ilen)
 
             Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(bufsrc(0), CInt(bufsrc.Length), Width, Height, True)
             Dim bufout As Byte() = New Byte(ilout - 1) {}
@@ -2534,9 +2534,9 @@ Public Class Main
 
             Dim data As System.Drawing.Imaging.BitmapData = ibmp.LockBits(rec, Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format32bppArgb)
 
-            Dim iplbmp As Integer = Width * 4 * Height
+            Dim imageSize As Integer = Width * 4 * Height
 
-            Marshal.Copy(bufout, 0, data.Scan0, iplbmp)
+            Marshal.Copy(bufout, 0, data.Scan0, imageSize)
             ibmp.UnlockBits(data)
 
         End If
@@ -2545,14 +2545,14 @@ Public Class Main
 
     Public Sub LoadDDSFile(ByRef ibmp As Bitmap, ByVal FileName As String)
 
-        Dim ridbuf As Byte() = File.ReadAllBytes(FileName)
+        Dim fileBytes As Byte() = File.ReadAllBytes(FileName)
 
         Dim Width, Height As Integer
 
-        Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(ridbuf(0), CInt(ridbuf.Length), Width, Height, True)
+        Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(fileBytes(0), CInt(fileBytes.Length), Width, Height, True)
         Dim bufout As Byte() = New Byte(ilout - 1) {}
 
-        PBA.AutoDdsUncompress(ridbuf(0), CInt(ridbuf.Length), bufout(0), ilout, True)
+        PBA.AutoDdsUncompress(fileBytes(0), CInt(fileBytes.Length), bufout(0), ilout, True)
 
         ibmp = New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
@@ -2560,9 +2560,9 @@ Public Class Main
 
         Dim data As System.Drawing.Imaging.BitmapData = ibmp.LockBits(rec, Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format32bppArgb)
 
-        Dim iplbmp As Integer = Width * 4 * Height
+        Dim imageSize As Integer = Width * 4 * Height
 
-        Marshal.Copy(bufout, 0, data.Scan0, iplbmp)
+        Marshal.Copy(bufout, 0, data.Scan0, imageSize)
         ibmp.UnlockBits(data)
 
     End Sub
