@@ -2515,18 +2515,18 @@ Public Class Main
         Dim snpFormat As Byte
         Dim ilen As Integer
 
-        PBA.AutoSnpAnalyzeSnappedData(fileBytes(0), CInt(fileBytes.Length), snpFormat, Width, Height, ilen)
+        PBA.AutoSnpAnalyzeSnappedData(fileBytes(0), fileBytes.Length, snpFormat, Width, Height, ilen)
 
         Dim bufsrc As Byte() = New Byte(ilen - 1) {}
 
         If snpFormat = 1 Or snpFormat = 4 Then
 
-            PBA.AutoSnpUnsnap(fileBytes(0), CInt(fileBytes.Length), bufsrc(0), ilen)
+            PBA.AutoSnpUnsnap(fileBytes(0), fileBytes.Length, bufsrc(0), ilen)
 
-            Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(bufsrc(0), CInt(bufsrc.Length), Width, Height, True)
+            Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(bufsrc(0), bufsrc.Length, Width, Height, True)
             Dim bufout As Byte() = New Byte(ilout - 1) {}
 
-            PBA.AutoDdsUncompress(bufsrc(0), CInt(bufsrc.Length), bufout(0), ilout, True)
+            PBA.AutoDdsUncompress(bufsrc(0), bufsrc.Length, bufout(0), ilout, True)
 
             ibmp = New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
@@ -2549,10 +2549,10 @@ Public Class Main
 
         Dim Width, Height As Integer
 
-        Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(fileBytes(0), CInt(fileBytes.Length), Width, Height, True)
+        Dim ilout As Integer = PBA.AutoDdsGetUncompressedDataSize(fileBytes(0), fileBytes.Length, Width, Height, True)
         Dim bufout As Byte() = New Byte(ilout - 1) {}
 
-        PBA.AutoDdsUncompress(fileBytes(0), CInt(fileBytes.Length), bufout(0), ilout, True)
+        PBA.AutoDdsUncompress(fileBytes(0), fileBytes.Length, bufout(0), ilout, True)
 
         ibmp = New Bitmap(Width, Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
@@ -2652,7 +2652,7 @@ Public Class Main
 
         Dim isnplen As Integer
 
-        PBA.AutoSnpSnap(bufout(0), CInt(bufout.Length), 1, Width, Height, bufsnp(0), CInt(bufsnp.Length), isnplen)
+        PBA.AutoSnpSnap(bufout(0), bufout.Length, 1, Width, Height, bufsnp(0), bufsnp.Length, isnplen)
 
         Try
             Dim biwriter As BinaryWriter = New BinaryWriter(File.Open(FileName, FileMode.Create))
@@ -2690,7 +2690,7 @@ Public Class Main
 
         Dim isnplen As Integer
 
-        PBA.AutoSnpSnap(bufout(0), CInt(bufout.Length), 4, Width, Height, bufsnp(0), CInt(bufsnp.Length), isnplen)
+        PBA.AutoSnpSnap(bufout(0), bufout.Length, 4, Width, Height, bufsnp(0), bufsnp.Length, isnplen)
 
         Try
             Dim biwriter As BinaryWriter = New BinaryWriter(File.Open(FileName, FileMode.Create))
