@@ -1381,13 +1381,11 @@ Public Class Main
         Dim myEncoderInfo As ImageCodecInfo
         Dim myEncoder As System.Drawing.Imaging.Encoder
         Dim myEncoderParameters As EncoderParameters
-        Dim myEncoderParameter As EncoderParameter
         myEncoderInfo = GetEncoder(System.Drawing.Imaging.ImageFormat.Jpeg)
         myEncoder = System.Drawing.Imaging.Encoder.Quality
         ' Save the bitmap as a JPEG file with quality level 
         myEncoderParameters = New EncoderParameters(1)
-        myEncoderParameter = New EncoderParameter(myEncoder, Quality)
-        myEncoderParameters.Param(0) = myEncoderParameter
+        myEncoderParameters.Param(0) = New EncoderParameter(myEncoder, Quality)
         bitImage.Save(FileName, myEncoderInfo, myEncoderParameters)
 
     End Sub
