@@ -60,9 +60,9 @@ Module LoadSaveSettings
             ' Runs only after the input folder and thread count are already set.
             Main.RefreshInputFolder()
             ' Unlike the earlier "True" checks, CBool throws on text it cannot parse.
-            Dim owoverwrite = CBool(loadfile.ReadLine())
-            Main.cbxOverwriteFilesOnBatch.Checked = owoverwrite
-            Main.t_OverwriteFilesOnBatch = owoverwrite
+            Dim overwrite = CBool(loadfile.ReadLine())
+            Main.cbxOverwriteFilesOnBatch.Checked = overwrite
+            Main.t_OverwriteFilesOnBatch = overwrite
             Dim closeafterbatch = CBool(loadfile.ReadLine())
             Main.cbxCloseAfterBatch.Checked = closeafterbatch
             Dim comboboxformat = loadfile.ReadLine()

@@ -162,8 +162,8 @@ Partial Public Class Main
                         FillBatches(SubFolderList(SubFolderListIndex), True) 'fill batch with subfolder content without subfolders
 
 
-                        Dim splitarry As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
-                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) & "_" & splitarry(splitarry.Length - 1) & ".avi"
+                        Dim pathParts As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
+                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) & "_" & pathParts(pathParts.Length - 1) & ".avi"
                         While System.IO.File.Exists(cFile) = True
                             cFile = cFile.Substring(0, cFile.Length - 4) & "_.avi"
                         End While

@@ -57,9 +57,9 @@ Partial Public Class Main
             ' backslash after it. For example, with subpath "C:\in" (5 chars) and filename
             ' "C:\in\a\b.tga", copying starts at index 6 and root becomes "a\b.tga". With no
             ' subpath, root stays empty and the file goes straight into the target folder.
-            For bind As Integer = 0 To filename.Length - 1
-                If bind > subpath.Length Then
-                    root = root + filename(bind)
+            For charIndex As Integer = 0 To filename.Length - 1
+                If charIndex > subpath.Length Then
+                    root = root + filename(charIndex)
                 End If
             Next
             root = root.Replace(Path.DirectorySeparatorChar, "\"c)
@@ -200,18 +200,18 @@ Partial Public Class Main
         Dim OutputBmp As Bitmap = Nothing
         Dim OutputBmpSplit As Bitmap = Nothing
 
-        Dim imagesize As String = ""
+        Dim bitDepth As String = ""
 
         Try
             ' The decoder is chosen by the lower-cased file extension. Extensions with no decoder
             ' return False.
             Select Case Path.GetExtension(filename).ToLower
                 Case ".tga"
-                    StartBmp = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, imagesize))
+                    StartBmp = New Bitmap(TgaCodec.ConvertTga2Bmp(filename, bitDepth))
                 Case ".psd"
-                    Dim temp As New Aurigma.GraphicsMill.Bitmap
-                    temp.Load(filename)
-                    StartBmp = New Bitmap(temp.ToGdiplusBitmap)
+                    Dim psdBitmap As New Aurigma.GraphicsMill.Bitmap
+                    psdBitmap.Load(filename)
+                    StartBmp = New Bitmap(psdBitmap.ToGdiplusBitmap)
                 Case ".j2k"
                     StartBmp = J2kCodec.GetJ2K(filename)
                 Case ".jp2"
@@ -458,14 +458,14 @@ Partial Public Class Main
             Img = New BitmapProcessing.FastBitmap(OutputBmp)
             Img.LockImage()
 
-            Dim beamColorPoint As Color
+            Dim pixelColor As Color
 
             ' Replaces each pixel with an opaque grey whose level is the source alpha, turning the
             ' image into its alpha mask.
             For y As Integer = 0 To OutputBmp.Height - 1
                 For x As Integer = 0 To OutputBmp.Width - 1
-                    beamColorPoint = Img.GetPixel(x, y)
-                    Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, beamColorPoint.A, beamColorPoint.A, beamColorPoint.A))
+                    pixelColor = Img.GetPixel(x, y)
+                    Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, pixelColor.A, pixelColor.A, pixelColor.A))
                 Next
             Next
             Img.UnlockImage()
@@ -493,12 +493,12 @@ Partial Public Class Main
                 Img = New BitmapProcessing.FastBitmap(OutputBmp)
                 Img.LockImage()
 
-                Dim beamColorPoint As Color
+                Dim pixelColor As Color
 
                 For y As Integer = 0 To OutputBmp.Height - 1
                     For x As Integer = 0 To OutputBmp.Width - 1
-                        beamColorPoint = Img.GetPixel(x, y)
-                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, beamColorPoint.A, beamColorPoint.A, beamColorPoint.A))
+                        pixelColor = Img.GetPixel(x, y)
+                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, pixelColor.A, pixelColor.A, pixelColor.A))
                     Next
                 Next
                 Img.UnlockImage()
@@ -526,12 +526,12 @@ Partial Public Class Main
                 Img = New BitmapProcessing.FastBitmap(OutputBmp)
                 Img.LockImage()
 
-                Dim beamColorPoint As Color
+                Dim pixelColor As Color
 
                 For y As Integer = 0 To OutputBmp.Height - 1
                     For x As Integer = 0 To OutputBmp.Width - 1
-                        beamColorPoint = Img.GetPixel(x, y)
-                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, beamColorPoint.A, beamColorPoint.A, beamColorPoint.A))
+                        pixelColor = Img.GetPixel(x, y)
+                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, pixelColor.A, pixelColor.A, pixelColor.A))
                     Next
                 Next
                 Img.UnlockImage()
@@ -557,12 +557,12 @@ Partial Public Class Main
                 Img = New BitmapProcessing.FastBitmap(OutputBmp)
                 Img.LockImage()
 
-                Dim beamColorPoint As Color
+                Dim pixelColor As Color
 
                 For y As Integer = 0 To OutputBmp.Height - 1
                     For x As Integer = 0 To OutputBmp.Width - 1
-                        beamColorPoint = Img.GetPixel(x, y)
-                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, beamColorPoint.A, beamColorPoint.A, beamColorPoint.A))
+                        pixelColor = Img.GetPixel(x, y)
+                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, pixelColor.A, pixelColor.A, pixelColor.A))
                     Next
                 Next
                 Img.UnlockImage()
@@ -587,12 +587,12 @@ Partial Public Class Main
                 Img = New BitmapProcessing.FastBitmap(OutputBmp)
                 Img.LockImage()
 
-                Dim beamColorPoint As Color
+                Dim pixelColor As Color
 
                 For y As Integer = 0 To OutputBmp.Height - 1
                     For x As Integer = 0 To OutputBmp.Width - 1
-                        beamColorPoint = Img.GetPixel(x, y)
-                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, beamColorPoint.A, beamColorPoint.A, beamColorPoint.A))
+                        pixelColor = Img.GetPixel(x, y)
+                        Img.SetPixel(x, y, System.Drawing.Color.FromArgb(255, pixelColor.A, pixelColor.A, pixelColor.A))
                     Next
                 Next
                 Img.UnlockImage()

@@ -96,8 +96,8 @@ Partial Public Class Main
             isBatching = False
             PanelInput.Invalidate()
             PanelOutput.Invalidate()
-            For Each tltBx As Control In Me.Controls
-                tltBx.Enabled = True
+            For Each ctrl As Control In Me.Controls
+                ctrl.Enabled = True
             Next
         End If
 
@@ -159,11 +159,11 @@ Partial Public Class Main
 
 
 
-                        Dim t_BigBatchThread As New Thread(AddressOf BatchAny, x)
+                        Dim batchThread As New Thread(AddressOf BatchAny, x)
 
                         ' The index is passed to BatchAny, and each thread works only through
                         ' BatchItems(index).Batchlist.
-                        t_BigBatchThread.Start(x)
+                        batchThread.Start(x)
 
 
                     Next
@@ -189,8 +189,8 @@ Partial Public Class Main
 
             ' Locks every control for the batch, then re-enables only the ones needed while it
             ' runs.
-            For Each tltBx As Control In Me.Controls
-                tltBx.Enabled = False
+            For Each ctrl As Control In Me.Controls
+                ctrl.Enabled = False
             Next
 
             btnPauseResume.Enabled = True
@@ -240,8 +240,8 @@ Partial Public Class Main
         PanelInput.Invalidate()
         PanelOutput.Invalidate()
 
-        For Each tltBx As Control In Me.Controls
-            tltBx.Enabled = True
+        For Each ctrl As Control In Me.Controls
+            ctrl.Enabled = True
         Next
 
     End Sub
@@ -259,8 +259,8 @@ Partial Public Class Main
         Dim updateGuicall As New DoGuiUpdates(AddressOf UpdateGui)
 
 
-        Dim w8frame As New Stopwatch
-        Dim filename As String = ""
+        Dim frameStopwatch As New Stopwatch
+        Dim sourceFolder As String = ""
 
 
         Console.WriteLine(index)
@@ -279,7 +279,7 @@ checkpause:
                 Dim numHeight = t_numHeightValue
 
                 ' Reads lastsourceFolder under the lock because the UI thread can change it.
-                filename = lastsourceFolder
+                sourceFolder = lastsourceFolder
 
                 Select Case t_stopBatch
 
@@ -300,22 +300,22 @@ checkpause:
             End SyncLock
 
             ' Started after the lock is released, so the time covers only the conversion.
-            w8frame.Start()
+            frameStopwatch.Start()
 
-            If ProcessBitmapBatch(file, filename) Then 'Files converted
+            If ProcessBitmapBatch(file, sourceFolder) Then 'Files converted
 
 
                 ' Read before the stopwatch is stopped and reset, so the next file starts from
                 ' zero.
-                update_msg(1) = w8frame.ElapsedMilliseconds
+                update_msg(1) = frameStopwatch.ElapsedMilliseconds
 
 
                 update_msg(2) = file & " - File Processed"
 
                 values(0) = update_msg
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 Try
                     ' The same update_msg array is reused for every file. Invoke waits until
@@ -334,15 +334,15 @@ checkpause:
                 ' Skipped files report 0 ms but still count as processed.
                 update_msg(1) = 0
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 update_msg(2) = file & " - File Skipped"
 
                 values(0) = update_msg
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 Try
                     Me.Invoke(updateGuicall, values)
@@ -380,8 +380,8 @@ checkpause:
         Dim updateGuicall As New DoGuiUpdates(AddressOf UpdateGui)
 
 
-        Dim w8frame As New Stopwatch
-        Dim filename As String = ""
+        Dim frameStopwatch As New Stopwatch
+        Dim sourceFolder As String = ""
 
 
         For Each file As String In Batchlist1
@@ -394,7 +394,7 @@ checkpause:
                 Dim numWidth = t_numWidthValue
                 Dim numHeight = t_numHeightValue
 
-                filename = lastsourceFolder
+                sourceFolder = lastsourceFolder
 
                 Select Case t_stopBatch
 
@@ -414,20 +414,20 @@ checkpause:
 
             End SyncLock
 
-            w8frame.Start()
+            frameStopwatch.Start()
 
-            If ProcessBitmapBatch(file, filename) Then 'Files converted
+            If ProcessBitmapBatch(file, sourceFolder) Then 'Files converted
 
 
-                update_msg(1) = w8frame.ElapsedMilliseconds
+                update_msg(1) = frameStopwatch.ElapsedMilliseconds
 
 
                 update_msg(2) = file & " - File Processed"
 
                 values(0) = update_msg
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 Try
                     Me.Invoke(updateGuicall, values)
@@ -441,15 +441,15 @@ checkpause:
 
                 update_msg(1) = 0
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 update_msg(2) = file & " - File Error"
 
                 values(0) = update_msg
 
-                w8frame.Stop()
-                w8frame.Reset()
+                frameStopwatch.Stop()
+                frameStopwatch.Reset()
 
                 Try
                     Me.Invoke(updateGuicall, values)

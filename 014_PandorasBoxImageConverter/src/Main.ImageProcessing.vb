@@ -338,7 +338,7 @@ Private Sub ProcessFileToDDS(FileName As String, TargetFileName As String, resca
             outformat = "/DXT5"
     End Select
 
-    Dim applicationPathwithExe As String = Application.StartupPath
+    Dim applicationPath As String = Application.StartupPath
 
     GC.Collect()
     GC.WaitForPendingFinalizers()
@@ -356,7 +356,7 @@ Private Sub ProcessFileToDDS(FileName As String, TargetFileName As String, resca
         arguments = " " & outformat & " /mipMode none /fileformat dds" & " /out " & Chr(34) & TargetFileName & Chr(34) & " /dxtQuality " & iDXTQuality & " /quality " & iQuality
     End If
 
-    Dim myProcessStartInfo As ProcessStartInfo = New ProcessStartInfo(applicationPathwithExe & "\" & "crunch.exe", "-file " & Chr(34) & FileName & Chr(34) & arguments)
+    Dim myProcessStartInfo As ProcessStartInfo = New ProcessStartInfo(applicationPath & "\" & "crunch.exe", "-file " & Chr(34) & FileName & Chr(34) & arguments)
     ' Redirecting standard output needs UseShellExecute to be False.
     myProcessStartInfo.UseShellExecute = False
     myProcessStartInfo.RedirectStandardOutput = True

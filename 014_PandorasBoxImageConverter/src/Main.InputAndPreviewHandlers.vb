@@ -38,10 +38,10 @@ Partial Public Class Main
                     ' subfolder.
                     If SubFolderListIndex < SubFolderList.Length Then
                         FillBatches(SubFolderList(SubFolderListIndex), True)
-                        Dim d As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
+                        Dim pathParts As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
                         ' Cuts a four-character extension and appends the last folder name, e.g.
                         ' "C:\out\clip.mpg" with subfolder "C:\in\A" gives "C:\out\clip_A.mpg".
-                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) + "_" + d(d.Length - 1) + ".mpg"
+                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) + "_" + pathParts(pathParts.Length - 1) + ".mpg"
                         ' Existing files are never overwritten here: "_" is added before the
                         ' extension until the name is free, e.g. clip_A_.mpg, then clip_A__.mpg.
                         While System.IO.File.Exists(cFile)
@@ -215,10 +215,10 @@ Partial Public Class Main
             ' gives three launched processes plus this one; with 1 the loop runs zero times.
             Dim cInstanceCount As Integer = CInt(dlg.numCount.Value - 2)
             For C As Integer = 0 To cInstanceCount
-                Dim proci As New Process
-                proci.StartInfo.FileName = Path.Combine(System.Windows.Forms.Application.StartupPath, "PandorasBoxImageConverter.exe")
-                proci.StartInfo.Arguments = "STARTBATCHWITHLASTSETTINGS"
-                proci.Start()
+                Dim instance As New Process
+                instance.StartInfo.FileName = Path.Combine(System.Windows.Forms.Application.StartupPath, "PandorasBoxImageConverter.exe")
+                instance.StartInfo.Arguments = "STARTBATCHWITHLASTSETTINGS"
+                instance.Start()
             Next
             StartBatch()
         End If

@@ -109,7 +109,7 @@ Partial Public Class Main
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btniFolder.Click
+    Private Sub btniFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btniFolder.Click
         Dim fd As New FolderBrowserDialog 'save the dialog to a variable
         If Me.lastsourceFolder <> "" Then fd.SelectedPath = Me.lastsourceFolder
         fd.ShowNewFolderButton = False ' hides the create new folder button
@@ -185,7 +185,7 @@ Partial Public Class Main
             Me.BatchItems?(i)?.Batchlist?.Clear()
         Next
 
-        Dim fcount As Integer = 1
+        Dim batchNumber As Integer = 1
 
         If cbxHighPerformance.Checked Then
             Dim processorCount As Integer = Me.LogicalProcessorCount
@@ -263,27 +263,27 @@ Partial Public Class Main
                             counter += 1
                             ' BatchlistS1 only receives files placed in the first batch, which in
                             ' single mode is every file.
-                            If fcount = 1 Then
+                            If batchNumber = 1 Then
                                 ' Keys are full paths and each folder is scanned once, so a file
                                 ' is added only once per call.
                                 Me.BatchlistS1.Add(itemDirInfo.FullName, itemDirInfo.FullName)
                             End If
 
-                            ' Files are dealt round-robin over the batches: fcount is the 1-based
+                            ' Files are dealt round-robin over the batches: batchNumber is the 1-based
                             ' batch number, so with BatchCount 3 and five files the batches get
                             ' 1,2,3,1,2. Without high performance every file goes to the first
                             ' batch.
-                            Me.BatchItems(fcount - 1).BatchlistSorted.Add(itemDirInfo.FullName, itemDirInfo.FullName)
+                            Me.BatchItems(batchNumber - 1).BatchlistSorted.Add(itemDirInfo.FullName, itemDirInfo.FullName)
 
                             If cbxHighPerformance.Checked Then
 
-                                If fcount + 1 > Me.BatchCount Then
-                                    fcount = 1
+                                If batchNumber + 1 > Me.BatchCount Then
+                                    batchNumber = 1
                                 Else
-                                    fcount += 1
+                                    batchNumber += 1
                                 End If
                             Else
-                                fcount = 1
+                                batchNumber = 1
                             End If
                         End If
                     End If
@@ -336,7 +336,7 @@ Partial Public Class Main
         Next
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnoFolder.Click
+    Private Sub btnoFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnoFolder.Click
         Dim fd As New FolderBrowserDialog 'save the dialog to a variable
 
         ' The output dialog opens at the last output folder, or otherwise at the last source

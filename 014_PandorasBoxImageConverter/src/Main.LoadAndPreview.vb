@@ -43,10 +43,10 @@ Partial Public Class Main
                         m_inputImg = TgaCodec.ConvertTga2Bmp(filename, lbitdepth)
 
                     Case Is = ".psd"
-                        Dim isp As New Aurigma.GraphicsMill.Bitmap
-                        isp.Load(filename)
-                        m_inputImg = isp.ToGdiplusBitmap
-                        isp.Dispose()
+                        Dim psdBitmap As New Aurigma.GraphicsMill.Bitmap
+                        psdBitmap.Load(filename)
+                        m_inputImg = psdBitmap.ToGdiplusBitmap
+                        psdBitmap.Dispose()
 
                     Case Is = ".j2k"
                         m_inputImg = J2kCodec.GetJ2K(filename)

@@ -300,12 +300,12 @@ Partial Public Class Main
         End If
 
         If compType = 3 Or compType = 6 Then
-            Dim compressedSize As Integer = 0
+            Dim pngSize As Integer = 0
             Dim pngFileInByte As Byte() = New Byte(Snappy.SnappyCodec.GetUncompressedLength(snpFileInByte, 10, snpFileInByte.Length - 10)) {}
-            compressedSize = Snappy.SnappyCodec.Uncompress(snpFileInByte, 10, snpFileInByte.Length - 10, pngFileInByte, 0)
+            pngSize = Snappy.SnappyCodec.Uncompress(snpFileInByte, 10, snpFileInByte.Length - 10, pngFileInByte, 0)
 
-            Dim pngOutObject As [Object] = New Byte(compressedSize) {}
-            Array.Copy(pngFileInByte, pngOutObject, compressedSize)
+            Dim pngOutObject As [Object] = New Byte(pngSize) {}
+            Array.Copy(pngFileInByte, pngOutObject, pngSize)
 
             Dim pngImage As System.Drawing.Image, pngConverter As New ImageConverter()
             pngImage = pngConverter.ConvertFrom(pngOutObject)

@@ -278,7 +278,7 @@ Partial Public Class Main
         Me.Hide()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFile.Click
+    Private Sub btnFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFile.Click
 
         Dim OFD As New OpenFileDialog
 
