@@ -311,10 +311,10 @@ Public Class COMConnection
       If serialPort.IsOpen Then
         Try
 
-          Dim m_NumBytesToRead As Integer = serialPort.BytesToRead
-          Dim b(m_NumBytesToRead - 1) As Byte
+          Dim numBytesToRead As Integer = serialPort.BytesToRead
+          Dim b(numBytesToRead - 1) As Byte
 
-          serialPort.Read(b, 0, m_NumBytesToRead)
+          serialPort.Read(b, 0, numBytesToRead)
           RaiseNewMessageEvent(b)
         Catch ex As Exception
 

@@ -172,7 +172,7 @@ Module Helper
             Dim parseString As String
             Dim nextWordArray As String()
             Dim words As String()
-            Dim tmp As String
+            Dim word As String
             Dim nextWord As Integer
             Dim loop2 As Integer
             Dim Length As Integer
@@ -199,8 +199,8 @@ Module Helper
                     Array.Clear(words, 0, Length)
                     nextWord = 0
 
-                    For Each tmp In nextWordArray  'loop each word
-                        words(nextWord) = tmp.Trim  'trim and remove spaces
+                    For Each word In nextWordArray  'loop each word
+                        words(nextWord) = word.Trim  'trim and remove spaces
                         nextWord += 1
                     Next
 

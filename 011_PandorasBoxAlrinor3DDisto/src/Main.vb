@@ -459,7 +459,7 @@ Public Class Main
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
+    Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         Dim response As DialogResult = MsgBox.Show("Do you really want to delete all records?", "Delete All Records", _
                MessageBoxButtons.YesNo, _
          MessageBoxIcon.Question, _
@@ -968,13 +968,13 @@ Public Class Main
 
                 ' Expects the "x ; y ; z" form that btnAddLine writes. A line with fewer than
                 ' three parts or non-numeric text ends in the Catch, and nothing is sent.
-                Dim tmp() As String = SelectedLineText.Split(CChar(";"))
+                Dim parts() As String = SelectedLineText.Split(CChar(";"))
 
-                Dim tmpX As Double = CDbl(tmp(0))
-                Dim tmpY As Double = CDbl(tmp(1))
-                Dim tmpZ As Double = CDbl(tmp(2))
+                Dim x As Double = CDbl(parts(0))
+                Dim y As Double = CDbl(parts(1))
+                Dim z As Double = CDbl(parts(2))
 
-                m_DistoDevice.ExecuteCommand("gotoxyz", tmpX.ToString & "," & tmpY.ToString & "," & tmpZ.ToString)
+                m_DistoDevice.ExecuteCommand("gotoxyz", x.ToString & "," & y.ToString & "," & z.ToString)
             End If
         Catch ex As Exception
 
