@@ -10,7 +10,7 @@ Public Class EncriptX
         Dim smarker As String
         Dim ps As String
         Dim outstring As String
-        Dim paintrown, stringrown, offset, newoffset As Long
+        Dim passwordSeed, stringrown, offset, newoffset As Long
         Dim speed As Single
         On Error GoTo 100
         encrypt = False
@@ -18,10 +18,10 @@ Public Class EncriptX
         For i = 1 To Len(Password)
             smarker = ""
             smarker = Mid$(Password, i, 1)
-            paintrown = paintrown + Asc(smarker)
+            passwordSeed = passwordSeed + Asc(smarker)
         Next
-        speed = Rnd(-paintrown)
-        Randomize(paintrown)
+        speed = Rnd(-passwordSeed)
+        Randomize(passwordSeed)
         If forward Then
             ps = Password & stringdata
         Else
