@@ -439,8 +439,8 @@ Public Class KalmanFtX
                             ' The test uses >= so a pivot is always chosen, even when every
                             ' remaining element is zero; that case then stops at the zero-pivot
                             ' test below.
-                            If CDbl(Math.Abs(a(j, k))) >= CDbl(temp) Then
-                                temp = CDbl(Math.Abs(a(j, k)))
+                            If Math.Abs(a(j, k)) >= temp Then
+                                temp = Math.Abs(a(j, k))
                                 irow = j
                                 icol = k
                             End If
@@ -465,11 +465,11 @@ Public Class KalmanFtX
             End If
             indxr(i) = irow
             indxc(i) = icol
-            If (CDbl(a(icol, icol)) = 0.0) Then
+            If (a(icol, icol) = 0.0) Then
                 gj = -2
                 GoTo done1
             End If
-            pivinv = 1.0# / CDbl(a(icol, icol))
+            pivinv = 1.0# / a(icol, icol)
             ' The diagonal is set to 1 before the row is scaled, so the row ends up holding the
             ' matching row of the inverse with no separate identity matrix.
             a(icol, icol) = 1.0#
