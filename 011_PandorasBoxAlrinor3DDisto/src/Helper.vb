@@ -72,7 +72,7 @@ Module Helper
         Dim dY As Double = pt2.Y - pt1.Y
         Dim dZ As Double = pt2.Z - pt1.Z
 
-        Return CDbl(Math.Sqrt(dX * dX + dY * dY + dZ * dZ))
+        Return Math.Sqrt(dX * dX + dY * dY + dZ * dZ)
 
     End Function
 
@@ -82,7 +82,7 @@ Module Helper
         Dim dY As Double = y2 - y1
         Dim dZ As Double = z2 - z1
 
-        Return CDbl(Math.Sqrt(dX * dX + dY * dY + dZ * dZ))
+        Return Math.Sqrt(dX * dX + dY * dY + dZ * dZ)
 
     End Function
 
