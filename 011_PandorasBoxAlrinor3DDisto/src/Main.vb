@@ -1265,9 +1265,8 @@ Public Class Main
         If txt.Text.Contains(",") Then
             txt.Text = txt.Text.Replace(",", ".")
         End If
-        Dim produkt As String = txt.Text
         Dim reg As New System.Text.RegularExpressions.Regex("[^0-9.,-]")
-        Dim result As String = reg.Replace(produkt, String.Empty)
+        Dim result As String = reg.Replace(txt.Text, String.Empty)
         ' Assigning Text can raise TextChanged again; the next pass finds nothing to replace, so
         ' it ends there. The caret is put back at the end because the assignment resets it.
         txt.Text = result
