@@ -1,4 +1,4 @@
-// Stand-in for Snappy.SnappyCodec of the Snappy library that 014 (Main.5.vb) reads .snp files with; only the
+// Stand-in for Snappy.SnappyCodec of the Snappy library that 014 (Main.SaveAndLoadFormats.vb) reads .snp files with; only the
 // members it calls, handing the work on to the Snappier package.
 using System;
 
