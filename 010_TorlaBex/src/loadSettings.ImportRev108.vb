@@ -21,7 +21,7 @@ Partial Module loadSettings
     ''' settings file.
     ''' </summary>
     Private Sub importRev108(ByRef loadfile As System.IO.StreamReader, ByVal lfile As String)
-        Dim a As Boolean
+        Dim EnableArtnet As Boolean
         '#####################################################################################
         '###########################    Load settings      ###################################
         '#####################################################################################
@@ -302,7 +302,7 @@ Partial Module loadSettings
 
             ' The Art-Net enable flag is held in a local so that it can be applied after Close. If
             ' reading stops before this line, it stays False.
-            a = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
             CreateArtnetInput.ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
             CreateArtnetInput.ArtnetInput.InputUniverse = CInt(loadfile.ReadLine)
             CreateArtnetInput.ArtnetInput.InputStartAddress = CInt(loadfile.ReadLine)
@@ -322,11 +322,11 @@ Partial Module loadSettings
             My.Forms.TorlaBex.CamLookZ = StringToDouble(loadfile.ReadLine)
             My.Forms.TorlaBex.CamFov = StringToDouble(loadfile.ReadLine)
 
-            Dim troll As Double
-            troll = StringToDouble(loadfile.ReadLine)
+            Dim CamRoll As Double
+            CamRoll = StringToDouble(loadfile.ReadLine)
             ' NumericUpDown.Value throws if the value lies outside the control's Minimum and
             ' Maximum. That stops loading at this point.
-            General.toolbox.numCamRoll.Value = CDec(troll)
+            General.toolbox.numCamRoll.Value = CDec(CamRoll)
             General.toolbox.numCamAspect.Value = CDec(StringToDouble(loadfile.ReadLine))
             General.toolbox.numLensX.Value = CDec(StringToDouble(loadfile.ReadLine))
             General.toolbox.numLensY.Value = CDec(StringToDouble(loadfile.ReadLine))
@@ -565,8 +565,8 @@ Partial Module loadSettings
 
 
         ' This uses the flag read inside the Try, or False if that line was never reached.
-        General.toolbox.SwitchArtnet(a)
-        General.toolbox.cbxEnableArtnet.Checked = a
+        General.toolbox.SwitchArtnet(EnableArtnet)
+        General.toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
 
         General.toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
@@ -626,16 +626,16 @@ Partial Module loadSettings
 
 
         ' ############################# Load BWMask ###########################################
-        Dim newstring As String
-        newstring = lfile
+        Dim maskfile As String
+        maskfile = lfile
 
         ' Drops the last three characters and adds "png", so "show.abc" becomes "show.png". A path
         ' shorter than three characters throws here, outside the Try.
-        newstring = newstring.Substring(0, newstring.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
         Try
 
 
-            Dim tempBMMask As New Bitmap(newstring & "png")
+            Dim tempBMMask As New Bitmap(maskfile & "png")
             ' The mask is stretched onto a white canvas of the ICMask size, so any area the image
             ' leaves uncovered stays white. If the png is missing or unreadable, the current mask
             ' is left as it is.

@@ -14,7 +14,7 @@ Partial Module loadSettings
     ''' </summary>
     Private Sub importRev111(ByRef loadfile As StreamReader, ByVal lfile As String)
 
-        Dim ExternUniverse As Boolean
+        Dim EnableArtnet As Boolean
         ' Markers are removed before anything is parsed, so they are gone even if the first line
         ' fails.
         General.toolbox.DeleteAllMarkers()
@@ -160,67 +160,67 @@ Partial Module loadSettings
 
             For k = 1 To nMesh
 
-                Dim wop As MeshItem = New MeshItem
+                Dim aMeshItem As MeshItem = New MeshItem
 
 
-                wop.Name = loadfile.ReadLine()
+                aMeshItem.Name = loadfile.ReadLine()
                 ' The type is always set to FFDMesh, whatever the entry contains.
-                wop.Type = TorlaBex.Meshtypes.FFDMesh
-                wop.NX = CInt(loadfile.ReadLine)
-                wop.NY = CInt(loadfile.ReadLine)
+                aMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
+                aMeshItem.NX = CInt(loadfile.ReadLine)
+                aMeshItem.NY = CInt(loadfile.ReadLine)
 
-                wop.ResolutionX = CInt(loadfile.ReadLine)
-                wop.ResolutionY = CInt(loadfile.ReadLine)
+                aMeshItem.ResolutionX = CInt(loadfile.ReadLine)
+                aMeshItem.ResolutionY = CInt(loadfile.ReadLine)
 
 
-                wop.XOffset = StringToDouble(loadfile.ReadLine)
-                wop.YOffset = StringToDouble(loadfile.ReadLine)
-                wop.ZOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.XOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.YOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.ZOffset = StringToDouble(loadfile.ReadLine)
 
-                wop.Zfactor = StringToDouble(loadfile.ReadLine)
-                wop.Aspectfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Zfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Aspectfactor = StringToDouble(loadfile.ReadLine)
 
                 ' The mesh name alone decides which data follows, using a case-sensitive match.
                 ' With "Mesh", grid data follows. With "3d", geometry follows. A name with both
                 ' reads both blocks in that order. A name with neither reads only the header lines
                 ' and is never added to MeshCol.
-                If wop.Name.Contains("Mesh") Then
+                If aMeshItem.Name.Contains("Mesh") Then
 
                     'ReadINPData
-                    For i = 0 To wop.NX
-                        For j = 0 To wop.NY
-                            wop.InP(i, j).x = CDbl(loadfile.ReadLine)
-                            wop.InP(i, j).y = CDbl(loadfile.ReadLine)
-                            wop.InP(i, j).z = CDbl(loadfile.ReadLine)
+                    For i = 0 To aMeshItem.NX
+                        For j = 0 To aMeshItem.NY
+                            aMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).z = CDbl(loadfile.ReadLine)
                         Next j
 
                     Next i
 
 
                     'ReadOutputData
-                    For i = 0 To wop.ResolutionX
-                        For j = 0 To wop.ResolutionY
+                    For i = 0 To aMeshItem.ResolutionX
+                        For j = 0 To aMeshItem.ResolutionY
 
                             ' Each vertex takes eight lines in this fixed order: NotInUse, three
                             ' offsets, u, v, uoffset, voffset.
-                            wop.OutP(i, j).NotInUse = CBool(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).NotInUse = CBool(loadfile.ReadLine)
 
-                            wop.OutP(i, j).xoffset = StringToDouble(loadfile.ReadLine)
-                            wop.OutP(i, j).yoffset = StringToDouble(loadfile.ReadLine)
-                            wop.OutP(i, j).zoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).xoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).yoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).zoffset = StringToDouble(loadfile.ReadLine)
 
-                            wop.OutP(i, j).u = StringToDouble(loadfile.ReadLine)
-                            wop.OutP(i, j).v = StringToDouble(loadfile.ReadLine)
-                            wop.OutP(i, j).uoffset = StringToDouble(loadfile.ReadLine)
-                            wop.OutP(i, j).voffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).u = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).v = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).uoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).voffset = StringToDouble(loadfile.ReadLine)
 
                         Next j
                     Next i
 
                     ' MeshCol is keyed by name. A duplicate name throws ArgumentException, and the
                     ' outer Catch then skips the rest of the file.
-                    TorlaBex.MeshCol.Add(wop, wop.Name)
-                    TorlaBex.InitWithCurrentWarpItem(wop.Name)
+                    TorlaBex.MeshCol.Add(aMeshItem, aMeshItem.Name)
+                    TorlaBex.InitWithCurrentWarpItem(aMeshItem.Name)
 
 
                 End If
@@ -228,7 +228,7 @@ Partial Module loadSettings
                 Dim mesh3dnew As New Media3D.MeshGeometry3D
                 Dim modelVisual3D As New Media3D.ModelVisual3D
 
-                If wop.Name.Contains("3d") Then
+                If aMeshItem.Name.Contains("3d") Then
 
                     'Positions
                     mesh3dnew.Positions.Clear()
@@ -278,7 +278,7 @@ Partial Module loadSettings
                     modelVisual3D.Content = New Media3D.GeometryModel3D(mesh3dnew, TorlaBex.mat)
 
                     Dim tempcol As System.Windows.Media.Int32Collection = Nothing
-                    TorlaBex.AddMeshListItem3DS(wop.Name, modelVisual3D, mesh3dnew, tempcol)
+                    TorlaBex.AddMeshListItem3DS(aMeshItem.Name, modelVisual3D, mesh3dnew, tempcol)
 
                 End If
 
@@ -300,13 +300,13 @@ Partial Module loadSettings
 
             TorlaBex.MarkerIndex = CInt(loadfile.ReadLine)
 
-            Dim coll As Integer
-            coll = CInt(loadfile.ReadLine)
+            Dim nMarker As Integer
+            nMarker = CInt(loadfile.ReadLine)
 
 
             ' Each marker takes ten lines: key, three centre coordinates, radius, r, g, b, and two
             ' screen coordinates. A duplicate key throws on Add and ends the read.
-            For k = 1 To coll
+            For k = 1 To nMarker
 
                 Dim key As String
                 Dim c1, c2, c3 As Double
@@ -317,9 +317,9 @@ Partial Module loadSettings
                 c2 = StringToDouble(loadfile.ReadLine)
                 c3 = StringToDouble(loadfile.ReadLine)
 
-                Dim wop As MarkerItem = New MarkerItem(key, New Media3D.Point3D(c1, c2, c3), 0, 0)
-                wop.Center = New Media3D.Point3D(c1, c2, c3)
-                wop.Radius = StringToDouble(loadfile.ReadLine)
+                Dim aMarkerItem As MarkerItem = New MarkerItem(key, New Media3D.Point3D(c1, c2, c3), 0, 0)
+                aMarkerItem.Center = New Media3D.Point3D(c1, c2, c3)
+                aMarkerItem.Radius = StringToDouble(loadfile.ReadLine)
 
                 Dim r, g, b As Integer
                 Dim ss1, ss2 As Double
@@ -328,12 +328,12 @@ Partial Module loadSettings
                 g = CInt(loadfile.ReadLine)
                 b = CInt(loadfile.ReadLine)
                 ' Color.FromArgb throws if any component is outside 0..255.
-                wop.Colour = Color.FromArgb(r, g, b)
+                aMarkerItem.Colour = Color.FromArgb(r, g, b)
 
                 ss1 = StringToDouble(loadfile.ReadLine)
                 ss2 = StringToDouble(loadfile.ReadLine)
-                wop.ScreenPoint = New System.Windows.Point(ss1, ss2)
-                TorlaBex.MarkerCol.Add(wop, key)
+                aMarkerItem.ScreenPoint = New System.Windows.Point(ss1, ss2)
+                TorlaBex.MarkerCol.Add(aMarkerItem, key)
 
             Next
 
@@ -348,9 +348,9 @@ Partial Module loadSettings
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
 
 
-            ' ExternUniverse is only applied after the Try. If reading stops before this line, it
+            ' EnableArtnet is only applied after the Try. If reading stops before this line, it
             ' stays False.
-            ExternUniverse = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
 
             CreateArtnetInput.ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
             CreateArtnetInput.ArtnetInput.InputUniverse = CInt(loadfile.ReadLine)
@@ -663,8 +663,8 @@ Partial Module loadSettings
         toolbox.numArtUniverse.Value = CDec(CreateArtnetInput.ArtnetInput.InputUniverse)
         toolbox.numArtStart.Value = CDec(CreateArtnetInput.ArtnetInput.InputStartAddress)
 
-        toolbox.SwitchArtnet(ExternUniverse)
-        toolbox.cbxEnableArtnet.Checked = ExternUniverse
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
         toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
 
         toolbox.numSite.Value = SolvoTo.SolvoToSiteID
@@ -754,13 +754,13 @@ Partial Module loadSettings
 
             ' The mask is stretched to the ICMask size on a white canvas, so the result always
             ' matches the canvas dimensions.
-            Dim immask As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            Dim scaledMask As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
 
-            Dim imgan As Graphics = Graphics.FromImage(immask)
-            imgan.Clear(System.Drawing.Color.White)
-            imgan.DrawImage(mask, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            Dim g As Graphics = Graphics.FromImage(scaledMask)
+            g.Clear(System.Drawing.Color.White)
+            g.DrawImage(mask, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
 
-            MaskCanvas.ApplyMaskToBG(immask)
+            MaskCanvas.ApplyMaskToBG(scaledMask)
         Catch ex As Exception
 
         End Try

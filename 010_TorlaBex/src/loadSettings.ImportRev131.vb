@@ -213,13 +213,13 @@ Partial Module loadSettings
             TorlaBex.MarkerIndex = loadfile.ReadLine
             Dim numberOfMarker As Integer = loadfile.ReadLine
             For e As Integer = 1 To numberOfMarker
-                Dim mi = loadfile.ReadLine
+                Dim markerName = loadfile.ReadLine
                 Dim x3D = StringToDouble(loadfile.ReadLine)
                 Dim y3D = StringToDouble(loadfile.ReadLine)
                 Dim Z3D = StringToDouble(loadfile.ReadLine)
                 ' The marker name is the MarkerCol key; a duplicate throws on Add and ends the
                 ' load.
-                Dim m As New MarkerItem(mi, New Point3D(x3D, y3D, Z3D), 0, 0)
+                Dim m As New MarkerItem(markerName, New Point3D(x3D, y3D, Z3D), 0, 0)
                 m.Center = New Point3D(x3D, y3D, Z3D)
                 m.Radius = StringToDouble(loadfile.ReadLine)
                 Dim markerR, markerG, markerB As Integer
@@ -233,7 +233,7 @@ Partial Module loadSettings
                 Dim yp = StringToDouble(loadfile.ReadLine)
                 m.ScreenPoint = New Windows.Point(xp, yp)
 
-                TorlaBex.MarkerCol.Add(m, mi)
+                TorlaBex.MarkerCol.Add(m, markerName)
             Next 'number of selected Markers
 
             ' This value is overwritten by the later read of the same checkbox, but the line must
@@ -299,29 +299,29 @@ Partial Module loadSettings
             TorlaBex.CamIndex = loadfile.ReadLine
             Dim numberOfCams As Integer = loadfile.ReadLine
             For d = 1 To numberOfCams
-                Dim mi = New CamItem()
-                mi.Name = loadfile.ReadLine
-                mi.XPos = loadfile.ReadLine
-                mi.YPos = loadfile.ReadLine
-                mi.ZPos = loadfile.ReadLine
-                mi.LookAtXPos = loadfile.ReadLine
-                mi.LookAtYPos = loadfile.ReadLine
-                mi.LookAtZPos = loadfile.ReadLine
-                mi.LensShiftX = loadfile.ReadLine
-                mi.LensShiftY = loadfile.ReadLine
-                mi.Near = loadfile.ReadLine
-                mi.Far = loadfile.ReadLine
-                mi.FOV = loadfile.ReadLine
-                mi.Lens = loadfile.ReadLine
-                mi.Roll = loadfile.ReadLine
-                mi.Aspect = loadfile.ReadLine
-                mi.PBCamSite = loadfile.ReadLine
-                mi.PBCamDevice = loadfile.ReadLine
-                mi.PBLightSite = loadfile.ReadLine
-                mi.PBLightDevice = loadfile.ReadLine
+                Dim aCamItem = New CamItem()
+                aCamItem.Name = loadfile.ReadLine
+                aCamItem.XPos = loadfile.ReadLine
+                aCamItem.YPos = loadfile.ReadLine
+                aCamItem.ZPos = loadfile.ReadLine
+                aCamItem.LookAtXPos = loadfile.ReadLine
+                aCamItem.LookAtYPos = loadfile.ReadLine
+                aCamItem.LookAtZPos = loadfile.ReadLine
+                aCamItem.LensShiftX = loadfile.ReadLine
+                aCamItem.LensShiftY = loadfile.ReadLine
+                aCamItem.Near = loadfile.ReadLine
+                aCamItem.Far = loadfile.ReadLine
+                aCamItem.FOV = loadfile.ReadLine
+                aCamItem.Lens = loadfile.ReadLine
+                aCamItem.Roll = loadfile.ReadLine
+                aCamItem.Aspect = loadfile.ReadLine
+                aCamItem.PBCamSite = loadfile.ReadLine
+                aCamItem.PBCamDevice = loadfile.ReadLine
+                aCamItem.PBLightSite = loadfile.ReadLine
+                aCamItem.PBLightDevice = loadfile.ReadLine
 
                 ' CamCol is keyed by name, so a duplicate camera name throws on Add.
-                TorlaBex.CamCol.Add(mi, mi.Name)
+                TorlaBex.CamCol.Add(aCamItem, aCamItem.Name)
             Next 'number of selected Cams
             TorlaBex.CurrentCamName = loadfile.ReadLine
             TorlaBex.UpdateCurrentCamItem(TorlaBex.CurrentCamName)

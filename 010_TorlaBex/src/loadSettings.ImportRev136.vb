@@ -7,14 +7,14 @@ Partial Module loadSettings
     ''' order. An inserted or skipped read shifts every later field.
     ''' </summary>
     Private Sub importRev136(ByRef loadfile As StreamReader, lfile As String)
-        Dim standAlone As Boolean
+        Dim EnableArtnet As Boolean
         toolbox.DeleteAllMarkers()
         ' The first line is a numeric marker parsed with the current culture. If it parses as 123,
         ' the dot was not read as a decimal separator, so ReplaceCommaWithDot is set. If it parses
         ' as 1.23, the flag is cleared. Any other value leaves the flag as it was.
-        Dim bw As Double = loadfile.ReadLine()
-        If bw = 123 Then ReplaceCommaWithDot = True
-        If bw = 1.23 Then ReplaceCommaWithDot = False
+        Dim DotCommaCheck As Double = loadfile.ReadLine()
+        If DotCommaCheck = 123 Then ReplaceCommaWithDot = True
+        If DotCommaCheck = 1.23 Then ReplaceCommaWithDot = False
 
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
@@ -242,9 +242,9 @@ Partial Module loadSettings
             toolbox.UpdateMarkerList()
             TorlaBex.PBIP = loadfile.ReadLine
             TorlaBex.PBDomain = loadfile.ReadLine
-            ' standAlone is applied only after the Try block. If reading stops before this line,
+            ' EnableArtnet is applied only after the Try block. If reading stops before this line,
             ' it stays False and Art-Net input is switched off.
-            standAlone = loadfile.ReadLine
+            EnableArtnet = loadfile.ReadLine
             ArtnetInput.InputSubnet = loadfile.ReadLine
             ArtnetInput.InputUniverse = loadfile.ReadLine
             ArtnetInput.InputStartAddress = loadfile.ReadLine
@@ -455,8 +455,8 @@ Partial Module loadSettings
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
 
-        toolbox.SwitchArtnet(standAlone)
-        toolbox.cbxEnableArtnet.Checked = standAlone
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         toolbox.cbxPBLink.Checked = SolvoToEnabled
         toolbox.numSite.Value = SolvoToSiteID

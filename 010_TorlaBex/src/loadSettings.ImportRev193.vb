@@ -11,7 +11,7 @@ Partial Module loadSettings
     ''' </summary>
     Private Sub importRev193(ByRef loadfile As StreamReader, ByVal lfile As String, ignoreDisplayMode As Boolean, Optional withShowInRenderer As Boolean = True)
         Dim ia, ib, ic, id As Integer
-        Dim tmpA As Boolean
+        Dim EnableArtnet As Boolean
 
         'delete all points
         toolbox.DeleteAllMarkers()
@@ -20,9 +20,9 @@ Partial Module loadSettings
         ' it gives 123 when the culture reads the file's separator as a thousands mark, and 1.23
         ' when the two agree. Any other value leaves ReplaceCommaWithDot unchanged. The flag is
         ' set here, before any StringToDouble call below.
-        Dim ctrl As Double = CDbl(loadfile.ReadLine)
-        If ctrl = 123 Then ReplaceCommaWithDot = True
-        If ctrl = 1.23 Then ReplaceCommaWithDot = False
+        Dim DotCommaCheck As Double = CDbl(loadfile.ReadLine)
+        If DotCommaCheck = 123 Then ReplaceCommaWithDot = True
+        If DotCommaCheck = 1.23 Then ReplaceCommaWithDot = False
 
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
@@ -128,11 +128,11 @@ Partial Module loadSettings
             Dim MeshColZahl As Integer = CInt(loadfile.ReadLine())
             For m = 1 To MeshColZahl
                 Dim item As New MeshItem        'Create a new MeshItem
-                Dim test As String = loadfile.ReadLine
+                Dim meshtypeString As String = loadfile.ReadLine
                 item.Name = loadfile.ReadLine
 
                 ' A type string not listed here leaves item.Type at its default.
-                Select Case test
+                Select Case meshtypeString
                     Case "FFDMesh"
                         item.Type = TorlaBex.Meshtypes.FFDMesh
                     Case "_3ds"
@@ -257,24 +257,24 @@ Partial Module loadSettings
                 x = StringToDouble(loadfile.ReadLine())
                 y = StringToDouble(loadfile.ReadLine())
                 z = StringToDouble(loadfile.ReadLine())
-                Dim t As New MarkerItem(name, New Media3D.Point3D(x, y, z), 0, 0)
+                Dim aMarkerItem As New MarkerItem(name, New Media3D.Point3D(x, y, z), 0, 0)
 
-                t.Center = New Media3D.Point3D(x, y, z)
-                t.Radius = StringToDouble(loadfile.ReadLine())
+                aMarkerItem.Center = New Media3D.Point3D(x, y, z)
+                aMarkerItem.Radius = StringToDouble(loadfile.ReadLine())
                 Dim cr, cg, cb As Integer
                 cr = CInt(loadfile.ReadLine())
                 cg = CInt(loadfile.ReadLine())
                 cb = CInt(loadfile.ReadLine())
                 ' Color.FromArgb throws for a component outside 0..255, which ends the whole
                 ' block.
-                t.Colour = Drawing.Color.FromArgb(cr, cg, cb)
+                aMarkerItem.Colour = Drawing.Color.FromArgb(cr, cg, cb)
 
                 Dim posx, posy As Double
                 posx = StringToDouble(loadfile.ReadLine())
                 posy = StringToDouble(loadfile.ReadLine())
-                t.ScreenPoint = New Windows.Point(posx, posy)
+                aMarkerItem.ScreenPoint = New Windows.Point(posx, posy)
 
-                TorlaBex.MarkerCol.Add(t, name)
+                TorlaBex.MarkerCol.Add(aMarkerItem, name)
             Next
             toolbox.cbxShow3DMarker.Checked = CBool(loadfile.ReadLine)
             'Markereditor
@@ -286,7 +286,7 @@ Partial Module loadSettings
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
             ' The Artnet enabled state is held back and applied to the toolbox only after the
             ' reader is closed.
-            tmpA = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
             ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
             ArtnetInput.InputUniverse = CInt(loadfile.ReadLine)
             ArtnetInput.InputStartAddress = CInt(loadfile.ReadLine)
@@ -548,8 +548,8 @@ Partial Module loadSettings
         toolbox.numArtSubnet.Value = ArtnetInput.InputSubnet
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
-        toolbox.SwitchArtnet(tmpA)
-        toolbox.cbxEnableArtnet.Checked = tmpA
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
         toolbox.numSite.Value = SolvoTo.SolvoToSiteID
@@ -610,12 +610,12 @@ Partial Module loadSettings
         TorlaBex.Focus()
         TorlaBex.exitwithsave = False
 
-        Dim tmpStr As String = lfile
+        Dim maskfile As String = lfile
         ' The mask image has the settings file's base name with "png" in place of the last three
         ' characters. For example, "setup.txt" becomes "setup.png".
-        tmpStr = tmpStr.Substring(0, tmpStr.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
         Try
-            Dim tmpBmp As New Drawing.Bitmap(tmpStr & "png")
+            Dim tmpBmp As New Drawing.Bitmap(maskfile & "png")
             ' The PNG is scaled onto a white bitmap of the mask canvas size, so transparent areas
             ' become white. A missing or unreadable PNG is ignored, and the current mask stays.
             Dim MaskBmp As New Drawing.Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))

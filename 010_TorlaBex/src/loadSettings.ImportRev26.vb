@@ -66,41 +66,41 @@ Partial Module loadSettings
 
             ' The mesh count is read once, before the first item.
             For c = 1 To CInt(loadfile.ReadLine())
-                Dim tmp As New MeshItem
-                tmp.Name = (loadfile.ReadLine())
-                tmp.Type = TorlaBex.Meshtypes.FFDMesh
-                tmp.NX = CInt(loadfile.ReadLine()) ' Number mesh points in X
-                tmp.NY = CInt(loadfile.ReadLine()) ' Number mesh points in Y
-                tmp.ResolutionX = CInt(loadfile.ReadLine()) ' Warp resolution in X direction
-                tmp.ResolutionY = CInt(loadfile.ReadLine()) ' Warp resolution in Y direction
+                Dim aMeshItem As New MeshItem
+                aMeshItem.Name = (loadfile.ReadLine())
+                aMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
+                aMeshItem.NX = CInt(loadfile.ReadLine()) ' Number mesh points in X
+                aMeshItem.NY = CInt(loadfile.ReadLine()) ' Number mesh points in Y
+                aMeshItem.ResolutionX = CInt(loadfile.ReadLine()) ' Warp resolution in X direction
+                aMeshItem.ResolutionY = CInt(loadfile.ReadLine()) ' Warp resolution in Y direction
 
-                tmp.XOffset = CDbl(loadfile.ReadLine()) ' Mesh item X movement in mm
-                tmp.YOffset = CDbl(loadfile.ReadLine()) ' Mesh item Y movement in mm
-                tmp.ZOffset = CDbl(loadfile.ReadLine()) ' Mesh item Z movement in mm
-                tmp.Zfactor = CDbl(loadfile.ReadLine()) ' Mesh item zoom factor
-                tmp.Aspectfactor = CDbl(loadfile.ReadLine()) ' Mesh item aspect factor
+                aMeshItem.XOffset = CDbl(loadfile.ReadLine()) ' Mesh item X movement in mm
+                aMeshItem.YOffset = CDbl(loadfile.ReadLine()) ' Mesh item Y movement in mm
+                aMeshItem.ZOffset = CDbl(loadfile.ReadLine()) ' Mesh item Z movement in mm
+                aMeshItem.Zfactor = CDbl(loadfile.ReadLine()) ' Mesh item zoom factor
+                aMeshItem.Aspectfactor = CDbl(loadfile.ReadLine()) ' Mesh item aspect factor
 
-                For i = 0 To tmp.NX ' read mesh points
-                    For j = 0 To tmp.NY
-                        tmp.InP(i, j).x = CDbl(loadfile.ReadLine())
-                        tmp.InP(i, j).y = CDbl(loadfile.ReadLine())
+                For i = 0 To aMeshItem.NX ' read mesh points
+                    For j = 0 To aMeshItem.NY
+                        aMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine())
+                        aMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine())
                     Next
                 Next
-                For i = 0 To tmp.ResolutionX
-                    For j = 0 To tmp.ResolutionY
+                For i = 0 To aMeshItem.ResolutionX
+                    For j = 0 To aMeshItem.ResolutionY
                         ' u runs 0→1 left to right. v is flipped so j=0 gives v=1. With
                         ' ResolutionX=10, i=5 gives u=0.5.
-                        tmp.OutP(i, j).u = CDbl(i * 1) / tmp.ResolutionX
-                        tmp.OutP(i, j).v = 1 - CDbl(j * 1) / tmp.ResolutionY
-                        tmp.OutP(i, j).uoffset = 0
-                        tmp.OutP(i, j).voffset = 0
-                        tmp.OutP(i, j).NotInUse = CBool(loadfile.ReadLine())
-                        tmp.OutP(i, j).xoffset = CDbl(loadfile.ReadLine())
-                        tmp.OutP(i, j).yoffset = CDbl(loadfile.ReadLine())
+                        aMeshItem.OutP(i, j).u = CDbl(i * 1) / aMeshItem.ResolutionX
+                        aMeshItem.OutP(i, j).v = 1 - CDbl(j * 1) / aMeshItem.ResolutionY
+                        aMeshItem.OutP(i, j).uoffset = 0
+                        aMeshItem.OutP(i, j).voffset = 0
+                        aMeshItem.OutP(i, j).NotInUse = CBool(loadfile.ReadLine())
+                        aMeshItem.OutP(i, j).xoffset = CDbl(loadfile.ReadLine())
+                        aMeshItem.OutP(i, j).yoffset = CDbl(loadfile.ReadLine())
                     Next
                 Next
-                TorlaBex.MeshCol.Add(tmp, tmp.Name)
-                TorlaBex.InitWithCurrentWarpItem(tmp.Name)
+                TorlaBex.MeshCol.Add(aMeshItem, aMeshItem.Name)
+                TorlaBex.InitWithCurrentWarpItem(aMeshItem.Name)
             Next
             TorlaBex.CurrentMeshName = loadfile.ReadLine()
             TorlaBex.UpdateCurrentWarpItem(TorlaBex.CurrentMeshName)
@@ -160,15 +160,15 @@ Partial Module loadSettings
         TorlaBex.Focus()
         TorlaBex.exitwithsave = False
 
-        Dim sLNa As String
-        sLNa = lfile
+        Dim maskfile As String
+        maskfile = lfile
         ' Drops the last three characters and appends "png". For example "setup.cfg" becomes
         ' "setup.png", which assumes a three-letter extension.
-        sLNa = sLNa.Substring(0, sLNa.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
         ' A missing or unreadable image skips the mask without error.
         Try
-            Dim bmpinfile As New Bitmap(sLNa & "png")
+            Dim bmpinfile As New Bitmap(maskfile & "png")
             Dim bmp As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             Dim g As Graphics
             g = Graphics.FromImage(bmp)

@@ -6,7 +6,7 @@ Partial Module loadSettings
     ''' change to the order here must match the writer.
     ''' </summary>
     Private Sub importRev44(ByRef loadfile As StreamReader, lfile As String)
-        Dim MorphEnabled As Boolean
+        Dim EnableArtnet As Boolean
         System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CurrentCulture
         System.Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentUICulture
         TorlaBex.NX = CInt(loadfile.ReadLine)
@@ -115,7 +115,7 @@ Partial Module loadSettings
             'End of 1.03
             TorlaBex.PBIP = CStr(loadfile.ReadLine)
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
-            MorphEnabled = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
             ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
             ArtnetInput.InputUniverse = CInt(loadfile.ReadLine)
             ArtnetInput.InputStartAddress = CInt(loadfile.ReadLine)
@@ -149,8 +149,8 @@ Partial Module loadSettings
         toolbox.numArtSubnet.Value = ArtnetInput.InputSubnet
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
-        toolbox.SwitchArtnet(MorphEnabled)
-        toolbox.cbxEnableArtnet.Checked = MorphEnabled
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         toolbox.cbxPBLink.Checked = SolvoToEnabled
         toolbox.numSite.Value = SolvoToSiteID
@@ -194,13 +194,13 @@ Partial Module loadSettings
 
         ' A missing or unreadable mask image is ignored.
         Try
-            Dim NewMaskFile As New System.Drawing.Bitmap(BaseName & "png")
+            Dim maskImage As New System.Drawing.Bitmap(BaseName & "png")
             Dim oBitmapMask As New System.Drawing.Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             Dim oGraphicsMask As System.Drawing.Graphics
             oGraphicsMask = System.Drawing.Graphics.FromImage(oBitmapMask)
             ' A white base, then the image stretched to the mask canvas size.
             oGraphicsMask.Clear(Color.White)
-            oGraphicsMask.DrawImage(NewMaskFile, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            oGraphicsMask.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             MaskCanvas.ApplyMaskToBG(oBitmapMask)
         Catch ex As Exception
         End Try

@@ -257,14 +257,14 @@ Partial Module loadSettings
         ' so "show.pbw" becomes "show.png".
         filename = filename.Substring(0, filename.Length - 3)
         Try
-            Dim ImageMaskFile As Bitmap = New Bitmap(filename + "png")
+            Dim maskImage As Bitmap = New Bitmap(filename + "png")
             'copy bitmap to one same size as TorlaBex Canvas
             Dim NewMask As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             Dim gr As Graphics
             gr = Graphics.FromImage(NewMask)
             ' Transparent parts of the mask end up white, because it is drawn over a white fill.
             gr.Clear(Color.White)
-            gr.DrawImage(ImageMaskFile, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            gr.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             'calling ApplyMask with New BG Mask
             MaskCanvas.ApplyMaskToBG(NewMask)
         Catch ex As Exception

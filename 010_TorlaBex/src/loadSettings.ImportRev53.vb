@@ -13,13 +13,13 @@ Partial Module loadSettings
     Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.CurrentUICulture
 
 
-    Dim di As Double
+    Dim DotCommaCheck As Double
     ' The marker is converted through the implicit String-to-Double conversion, which uses the
     ' current culture. Only 123 or 1.23 sets the flag; any other value keeps the setting from an
     ' earlier load.
-    di = loadfile.ReadLine
-    If di = 123 Then ReplaceCommaWithDot = True
-    If di = 1.23 Then ReplaceCommaWithDot = False
+    DotCommaCheck = loadfile.ReadLine
+    If DotCommaCheck = 123 Then ReplaceCommaWithDot = True
+    If DotCommaCheck = 1.23 Then ReplaceCommaWithDot = False
 
     TorlaBex.NX = loadfile.ReadLine()
     TorlaBex.NY = loadfile.ReadLine()

@@ -17,7 +17,7 @@ Partial Module loadSettings
     ''' </summary>
     Private Sub importRev55(ByRef loadfile As System.IO.StreamReader, lfile As String)
         Dim file As String
-        Dim allsucess As Boolean
+        Dim EnableArtnet As Boolean
         System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CurrentCulture
         System.Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentUICulture
 
@@ -190,7 +190,7 @@ Partial Module loadSettings
             TorlaBex.PBIP = loadfile.ReadLine()
             TorlaBex.PBDomain = loadfile.ReadLine()
             ' Artnet
-            allsucess = loadfile.ReadLine()
+            EnableArtnet = loadfile.ReadLine()
             ' Artnet Settings
             ArtnetInput.InputSubnet = loadfile.ReadLine()
             ArtnetInput.InputUniverse = loadfile.ReadLine()
@@ -233,9 +233,9 @@ Partial Module loadSettings
         toolbox.numArtSubnet.Value = ArtnetInput.InputSubnet
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
-        ' allsucess holds the Art-Net enabled flag read from the file.
-        toolbox.SwitchArtnet(allsucess)
-        toolbox.cbxEnableArtnet.Checked = allsucess
+        ' EnableArtnet holds the Art-Net enabled flag read from the file.
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
         toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
         toolbox.numSite.Value = SolvoTo.SolvoToSiteID
         toolbox.numDevice.Value = SolvoTo.SolvoToDeviceID

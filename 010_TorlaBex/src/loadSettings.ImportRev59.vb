@@ -13,12 +13,12 @@ Partial Module loadSettings
     Private Sub importRev59(ByRef loadfile As StreamReader, ByVal lfile As String)
         Dim i As Integer
         Dim j As Integer
-        Dim tempstring As String
+        Dim maskfile As String
         Dim k As Integer
         Dim l As Integer
         Dim rcount As Integer
 
-        Dim IsMovieOn As Boolean
+        Dim EnableArtnet As Boolean
 
         ' Parsing from here on uses the current culture; the invariant culture is set again at the
         ' end of this method.
@@ -219,7 +219,7 @@ Partial Module loadSettings
 
             TorlaBex.PBIP = loadfile.ReadLine
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
-            IsMovieOn = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
 
             CreateArtnetInput.ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
             CreateArtnetInput.ArtnetInput.InputUniverse = CInt(loadfile.ReadLine)
@@ -270,8 +270,8 @@ Partial Module loadSettings
         General.toolbox.numArtUniverse.Value = CreateArtnetInput.ArtnetInput.InputUniverse
         General.toolbox.numArtStart.Value = CreateArtnetInput.ArtnetInput.InputStartAddress
         ' The Artnet state is switched before the checkbox is set.
-        General.toolbox.SwitchArtnet(IsMovieOn)
-        General.toolbox.cbxEnableArtnet.Checked = IsMovieOn
+        General.toolbox.SwitchArtnet(EnableArtnet)
+        General.toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         General.toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
         General.toolbox.numSite.Value = SolvoTo.SolvoToSiteID
@@ -319,14 +319,14 @@ Partial Module loadSettings
         TorlaBex.Focus()
         TorlaBex.exitwithsave = False
 
-        tempstring = lfile
+        maskfile = lfile
         ' Drops the last three characters and keeps the dot. For example, "setup.pbw" becomes
         ' "setup." and then "setup.png". This assumes a three-character extension.
-        tempstring = tempstring.Substring(0, tempstring.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
         Try
 
-            Dim bm As Bitmap = New Bitmap(tempstring + "png")
+            Dim bm As Bitmap = New Bitmap(maskfile + "png")
 
             ' The mask is scaled onto a white canvas of the mask's size. A missing or unreadable
             ' PNG skips the mask silently.

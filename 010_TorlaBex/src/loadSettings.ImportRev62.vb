@@ -26,12 +26,12 @@ Partial Module loadSettings
         Thread.CurrentThread.CurrentUICulture = CultureInfo.CurrentUICulture
         ' The first line selects the format. Only 123 and 1.23 change ReplaceCommaWithDot; any
         ' other value leaves it as it was from an earlier load.
-        Dim Rev62ver As Double = loadfile.ReadLine()
+        Dim DotCommaCheck As Double = loadfile.ReadLine()
         'Select Version
-        If Rev62ver = 123 Then
+        If DotCommaCheck = 123 Then
             ReplaceCommaWithDot = True
         End If
-        If Rev62ver = 1.23 Then
+        If DotCommaCheck = 1.23 Then
             ReplaceCommaWithDot = False
         End If
         'Regular Warper
@@ -336,13 +336,13 @@ Partial Module loadSettings
         TorlaBex.Focus()
         TorlaBex.exitwithsave = False
 
-        Dim Name As String = lfile
+        Dim maskfile As String = lfile
         ' This removes the last three characters but keeps the dot, so "show.txt" becomes
         ' "show.png" below.
-        Name = Name.Substring(0, Name.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
         Try
 
-            Dim _maskBitmap As New Bitmap(Name + "png")
+            Dim _maskBitmap As New Bitmap(maskfile + "png")
             ' The mask is scaled to the ICMask size over a white background. If the image is
             ' missing, nothing is applied.
             Dim targetbitmap As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))

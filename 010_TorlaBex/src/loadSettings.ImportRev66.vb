@@ -6,7 +6,7 @@ Imports Emgu
 Partial Module loadSettings
 
     Private Sub importRev66(ByRef loadfile As StreamReader, ByVal lfile As String)
-        Dim a As Boolean
+        Dim EnableArtnet As Boolean
 
         ' Plain assignments from ReadLine convert strings under the thread culture. Setting it
         ' here makes those conversions follow the user's locale until it is reset at the end.
@@ -14,16 +14,16 @@ Partial Module loadSettings
         Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentUICulture
 
 
-        Dim s As Double
+        Dim DotCommaCheck As Double
 
 
         ' The marker line shows which decimal separator the file uses. Under a culture that treats
         ' the comma as a group separator, a marker written as 1,23 reads back as 123. Any other
         ' value leaves ReplaceCommaWithDot unchanged.
-        s = loadfile.ReadLine
+        DotCommaCheck = loadfile.ReadLine
 
-        If s = 123 Then ReplaceCommaWithDot = True
-        If s = 1.23 Then ReplaceCommaWithDot = False
+        If DotCommaCheck = 123 Then ReplaceCommaWithDot = True
+        If DotCommaCheck = 1.23 Then ReplaceCommaWithDot = False
 
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
@@ -216,7 +216,7 @@ Partial Module loadSettings
             TorlaBex.PBDomain = loadfile.ReadLine
             ' This flag is applied only after the file is closed. If loading fails before this
             ' line, it stays False and Art-Net is switched off.
-            a = loadfile.ReadLine
+            EnableArtnet = loadfile.ReadLine
             ArtnetInput.InputSubnet = loadfile.ReadLine
             ArtnetInput.InputUniverse = loadfile.ReadLine
             ArtnetInput.InputStartAddress = loadfile.ReadLine
@@ -296,8 +296,8 @@ Partial Module loadSettings
         toolbox.numArtSubnet.Value = ArtnetInput.InputSubnet
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
-        toolbox.SwitchArtnet(a)
-        toolbox.cbxEnableArtnet.Checked = a
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
         toolbox.cbxPBLink.Checked = SolvoToEnabled
         toolbox.numSite.Value = SolvoToSiteID
         toolbox.numDevice.Value = SolvoToDeviceID

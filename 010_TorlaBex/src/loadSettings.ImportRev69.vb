@@ -10,7 +10,7 @@ Partial Module loadSettings
   Private Sub importRev69(ByRef loadfile As StreamReader, lfile As String)
 
 
-    Dim success As Boolean
+    Dim EnableArtnet As Boolean
 
     System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CurrentCulture
     System.Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.CurrentUICulture
@@ -268,7 +268,7 @@ Partial Module loadSettings
       TorlaBex.PBDomain = CInt(loadfile.ReadLine)
       ' This is the Art-Net enabled flag; if reading stops before it, it stays False and Art-Net
       ' is switched off below.
-      success = CBool(loadfile.ReadLine)
+      EnableArtnet = CBool(loadfile.ReadLine)
 
       'artnetinput settings
       CreateArtnetInput.ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
@@ -345,8 +345,8 @@ Partial Module loadSettings
     toolbox.numArtSubnet.Value = CDec(CreateArtnetInput.ArtnetInput.InputSubnet)
     toolbox.numArtUniverse.Value = CDec(CreateArtnetInput.ArtnetInput.InputUniverse)
     toolbox.numArtStart.Value = CDec(CreateArtnetInput.ArtnetInput.InputStartAddress)
-    toolbox.SwitchArtnet(success)
-    toolbox.cbxEnableArtnet.Checked = success
+    toolbox.SwitchArtnet(EnableArtnet)
+    toolbox.cbxEnableArtnet.Checked = EnableArtnet
     toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
     toolbox.numSite.Value = CDec(SolvoTo.SolvoToSiteID)
     toolbox.numDevice.Value = CDec(SolvoTo.SolvoToDeviceID)
@@ -396,16 +396,16 @@ Partial Module loadSettings
     TorlaBex.exitwithsave = False
 
     'try loading mask of same project name
-    Dim nname As String = lfile
+    Dim maskfile As String = lfile
     ' Drops the last three characters and appends "png", so "project.abc" becomes "project.png". A
     ' path shorter than three characters throws here, outside the Try.
-    nname = nname.Substring(0, nname.Length - 3)
+    maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
     Try
       
       ' The mask is scaled to the ICMask size over a white fill; a missing mask file is skipped
       ' silently.
-      Dim tempmaskbmp As New Bitmap(nname & "png")
+      Dim tempmaskbmp As New Bitmap(maskfile & "png")
       Dim graphmask As System.Drawing.Graphics
       Dim b As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
       graphmask = Graphics.FromImage(b)

@@ -19,8 +19,8 @@ Partial Module loadSettings
     ''' </summary>
     Private Sub importRev77(ByRef loadfile As StreamReader, ByVal lfile As String)
         Dim rs As Double
-        Dim rsstr As String
-        Dim frw As Boolean
+        Dim maskfile As String
+        Dim EnableArtnet As Boolean
         Thread.CurrentThread.CurrentCulture = CultureInfo.CurrentCulture
         Thread.CurrentThread.CurrentUICulture = CultureInfo.CurrentUICulture
         ' The first line is a decimal-separator probe written as 1.23. It is parsed with the
@@ -114,56 +114,56 @@ Partial Module loadSettings
             Dim lastix As Integer = loadfile.ReadLine
             ' A count of zero or less reads no items.
             For L As Integer = 1 To lastix
-                Dim mshit As MeshItem = New MeshItem
-                mshit.Name = loadfile.ReadLine
+                Dim aMeshItem As MeshItem = New MeshItem
+                aMeshItem.Name = loadfile.ReadLine
                 ' Every loaded item is tagged FFDMesh, whatever its name says.
-                mshit.Type = TorlaBex.Meshtypes.FFDMesh
-                mshit.NX = loadfile.ReadLine
-                mshit.NY = loadfile.ReadLine
-                mshit.ResolutionX = loadfile.ReadLine
-                mshit.ResolutionY = loadfile.ReadLine
-                mshit.XOffset = StringToDouble(loadfile.ReadLine)
-                mshit.YOffset = StringToDouble(loadfile.ReadLine)
-                mshit.ZOffset = StringToDouble(loadfile.ReadLine)
-                mshit.Zfactor = StringToDouble(loadfile.ReadLine)
-                mshit.Aspectfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
+                aMeshItem.NX = loadfile.ReadLine
+                aMeshItem.NY = loadfile.ReadLine
+                aMeshItem.ResolutionX = loadfile.ReadLine
+                aMeshItem.ResolutionY = loadfile.ReadLine
+                aMeshItem.XOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.YOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.ZOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Zfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Aspectfactor = StringToDouble(loadfile.ReadLine)
 
                 ' The item kind comes only from a case-sensitive substring of its name. "Mesh"
                 ' reads a grid block and "3d" reads a geometry block. A name with both reads both
                 ' blocks in that order, and a name with neither reads no further lines. The writer
                 ' must follow the same rule, or every later line shifts.
-                If mshit.Name.Contains("Mesh") Then
-                    For ix As Integer = 0 To mshit.NX
-                        For iy As Integer = 0 To mshit.NY
-                            mshit.InP(ix, iy).x = loadfile.ReadLine
-                            mshit.InP(ix, iy).y = loadfile.ReadLine
-                            mshit.InP(ix, iy).z = loadfile.ReadLine
+                If aMeshItem.Name.Contains("Mesh") Then
+                    For ix As Integer = 0 To aMeshItem.NX
+                        For iy As Integer = 0 To aMeshItem.NY
+                            aMeshItem.InP(ix, iy).x = loadfile.ReadLine
+                            aMeshItem.InP(ix, iy).y = loadfile.ReadLine
+                            aMeshItem.InP(ix, iy).z = loadfile.ReadLine
                         Next
                     Next
-                    For ix As Integer = 0 To mshit.ResolutionX
-                        For iy As Integer = 0 To mshit.ResolutionY
+                    For ix As Integer = 0 To aMeshItem.ResolutionX
+                        For iy As Integer = 0 To aMeshItem.ResolutionY
                             ' Each output point takes eight lines in this order, so a 2 by 2
                             ' resolution means 9 points and 72 lines.
-                            mshit.OutP(ix, iy).NotInUse = loadfile.ReadLine
-                            mshit.OutP(ix, iy).xoffset = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).yoffset = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).zoffset = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).u = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).v = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).uoffset = StringToDouble(loadfile.ReadLine)
-                            mshit.OutP(ix, iy).voffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).NotInUse = loadfile.ReadLine
+                            aMeshItem.OutP(ix, iy).xoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).yoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).zoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).u = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).v = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).uoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(ix, iy).voffset = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
-                    TorlaBex.MeshCol.Add(mshit, mshit.Name)
-                    TorlaBex.InitWithCurrentWarpItem(mshit.Name)
+                    TorlaBex.MeshCol.Add(aMeshItem, aMeshItem.Name)
+                    TorlaBex.InitWithCurrentWarpItem(aMeshItem.Name)
                 End If
-                Dim ptnio As Media3D.MeshGeometry3D = New Media3D.MeshGeometry3D
-                Dim ptmodel As Media3D.ModelVisual3D = New Media3D.ModelVisual3D
-                If mshit.Name.Contains("3d") Then
-                    ptnio.Positions.Clear()
-                    ptnio.TriangleIndices.Clear()
-                    ptnio.Normals.Clear()
-                    ptnio.TextureCoordinates.Clear()
+                Dim meshGeometry As Media3D.MeshGeometry3D = New Media3D.MeshGeometry3D
+                Dim modelVisual As Media3D.ModelVisual3D = New Media3D.ModelVisual3D
+                If aMeshItem.Name.Contains("3d") Then
+                    meshGeometry.Positions.Clear()
+                    meshGeometry.TriangleIndices.Clear()
+                    meshGeometry.Normals.Clear()
+                    meshGeometry.TextureCoordinates.Clear()
                     Dim v3d1 As Double
                     Dim v3d2 As Double
                     Dim v3d3 As Double
@@ -181,7 +181,7 @@ Partial Module loadSettings
                         v3d1 = StringToDouble(loadfile.ReadLine)
                         v3d2 = StringToDouble(loadfile.ReadLine)
                         v3d3 = StringToDouble(loadfile.ReadLine)
-                        ptnio.Positions.Add(New System.Windows.Media.Media3D.Point3D(v3d1, v3d2, v3d3))
+                        meshGeometry.Positions.Add(New System.Windows.Media.Media3D.Point3D(v3d1, v3d2, v3d3))
                     Next
 
 
@@ -189,7 +189,7 @@ Partial Module loadSettings
                     laenge -= 1
                     For v3dix = 0 To laenge
                         v3dix1 = loadfile.ReadLine
-                        ptnio.TriangleIndices.Add(v3dix1)
+                        meshGeometry.TriangleIndices.Add(v3dix1)
                     Next
 
 
@@ -199,7 +199,7 @@ Partial Module loadSettings
                         v3d1 = StringToDouble(loadfile.ReadLine)
                         v3d2 = StringToDouble(loadfile.ReadLine)
                         v3d3 = StringToDouble(loadfile.ReadLine)
-                        ptnio.Normals.Add(New System.Windows.Media.Media3D.Point3D(v3d1, v3d2, v3d3))
+                        meshGeometry.Normals.Add(New System.Windows.Media.Media3D.Point3D(v3d1, v3d2, v3d3))
                     Next
 
 
@@ -208,11 +208,11 @@ Partial Module loadSettings
                     For v3dix = 0 To laenge
                         v3d1 = StringToDouble(loadfile.ReadLine)
                         v3d2 = StringToDouble(loadfile.ReadLine)
-                        ptnio.TextureCoordinates.Add(New System.Windows.Point(v3d1, v3d2))
+                        meshGeometry.TextureCoordinates.Add(New System.Windows.Point(v3d1, v3d2))
                     Next
 
-                    ptmodel.Content = New Media3D.GeometryModel3D(ptnio, TorlaBex.mat)
-                    TorlaBex.AddMeshListItem3DS(mshit.Name, ptmodel, ptnio, Nothing)
+                    modelVisual.Content = New Media3D.GeometryModel3D(meshGeometry, TorlaBex.mat)
+                    TorlaBex.AddMeshListItem3DS(aMeshItem.Name, modelVisual, meshGeometry, Nothing)
                 End If
 
             Next
@@ -245,16 +245,16 @@ Partial Module loadSettings
                 z = StringToDouble(loadfile.ReadLine)
 
                 position = New Point3D(x, y, z)
-                Dim mkit As MarkerItem = New MarkerItem(name, position, 0.0, 0.0)
-                mkit.Radius = StringToDouble(loadfile.ReadLine)
+                Dim aMarkerItem As MarkerItem = New MarkerItem(name, position, 0.0, 0.0)
+                aMarkerItem.Radius = StringToDouble(loadfile.ReadLine)
 
                 r = loadfile.ReadLine
                 g = loadfile.ReadLine
                 b = loadfile.ReadLine
                 ' FromArgb throws if any component is outside 0 to 255, which stops reading the
                 ' rest of the file.
-                mkit.Colour = System.Drawing.Color.FromArgb(r, g, b)
-                TorlaBex.MarkerCol.Add(mkit, name)
+                aMarkerItem.Colour = System.Drawing.Color.FromArgb(r, g, b)
+                TorlaBex.MarkerCol.Add(aMarkerItem, name)
             Next
             toolbox.cbxShow3DMarker.Checked = loadfile.ReadLine
             toolbox.UpdateMarkerList()
@@ -262,8 +262,8 @@ Partial Module loadSettings
             TorlaBex.PBDomain = loadfile.ReadLine
 
             ' Art-Net is switched only after the file is closed. If reading stops before this
-            ' line, frw stays False and Art-Net input ends up disabled.
-            frw = loadfile.ReadLine
+            ' line, EnableArtnet stays False and Art-Net input ends up disabled.
+            EnableArtnet = loadfile.ReadLine
             ArtnetInput.InputSubnet = loadfile.ReadLine
             ArtnetInput.InputUniverse = loadfile.ReadLine
             ArtnetInput.InputStartAddress = loadfile.ReadLine
@@ -316,26 +316,26 @@ Partial Module loadSettings
             TorlaBex.CamIndex = loadfile.ReadLine
             lastix = loadfile.ReadLine
             For L As Integer = 1 To lastix
-                Dim cmk As CamItem = New CamItem
-                cmk.Name = loadfile.ReadLine
-                cmk.XPos = loadfile.ReadLine
-                cmk.YPos = loadfile.ReadLine
-                cmk.ZPos = loadfile.ReadLine
-                cmk.LookAtXPos = loadfile.ReadLine
-                cmk.LookAtYPos = loadfile.ReadLine
-                cmk.LookAtZPos = loadfile.ReadLine
-                cmk.LensShiftX = loadfile.ReadLine
-                cmk.LensShiftY = loadfile.ReadLine
-                cmk.Near = loadfile.ReadLine
-                cmk.Far = loadfile.ReadLine
-                cmk.FOV = loadfile.ReadLine
-                cmk.Lens = loadfile.ReadLine
-                cmk.Roll = loadfile.ReadLine
-                cmk.Aspect = loadfile.ReadLine
+                Dim aCamItem As CamItem = New CamItem
+                aCamItem.Name = loadfile.ReadLine
+                aCamItem.XPos = loadfile.ReadLine
+                aCamItem.YPos = loadfile.ReadLine
+                aCamItem.ZPos = loadfile.ReadLine
+                aCamItem.LookAtXPos = loadfile.ReadLine
+                aCamItem.LookAtYPos = loadfile.ReadLine
+                aCamItem.LookAtZPos = loadfile.ReadLine
+                aCamItem.LensShiftX = loadfile.ReadLine
+                aCamItem.LensShiftY = loadfile.ReadLine
+                aCamItem.Near = loadfile.ReadLine
+                aCamItem.Far = loadfile.ReadLine
+                aCamItem.FOV = loadfile.ReadLine
+                aCamItem.Lens = loadfile.ReadLine
+                aCamItem.Roll = loadfile.ReadLine
+                aCamItem.Aspect = loadfile.ReadLine
 
-                cmk.PBCamSite = loadfile.ReadLine
-                cmk.PBCamDevice = loadfile.ReadLine
-                TorlaBex.CamCol.Add(cmk, cmk.Name)
+                aCamItem.PBCamSite = loadfile.ReadLine
+                aCamItem.PBCamDevice = loadfile.ReadLine
+                TorlaBex.CamCol.Add(aCamItem, aCamItem.Name)
             Next
             TorlaBex.CurrentCamName = loadfile.ReadLine
             TorlaBex.UpdateCurrentCamItem(TorlaBex.CurrentCamName)
@@ -373,8 +373,8 @@ Partial Module loadSettings
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
 
-        toolbox.SwitchArtnet(frw)
-        toolbox.cbxEnableArtnet.Checked = frw
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         toolbox.cbxPBLink.Checked = SolvoTo.SolvoToEnabled
         toolbox.numSite.Value = SolvoTo.SolvoToSiteID
@@ -423,15 +423,15 @@ Partial Module loadSettings
         TorlaBex.Focus()
 
         TorlaBex.exitwithsave = False
-        rsstr = lfile
+        maskfile = lfile
         ' Drops the last three characters and keeps the dot, so the mask is expected beside the
         ' file with a three-letter extension swapped. For example, "stage.xyz" looks for
         ' "stage.png".
-        rsstr = rsstr.Substring(0, rsstr.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
         ' A missing or unreadable mask file is ignored.
         Try
-            Dim mmask As Bitmap = New Bitmap(rsstr + "png")
+            Dim mmask As Bitmap = New Bitmap(maskfile + "png")
             Dim mask2 As Bitmap = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
             Dim g As Graphics = Graphics.FromImage(mask2)
             ' Filling with white first makes transparent parts of the PNG come out white, and the

@@ -23,12 +23,12 @@ Partial Module loadSettings
         ' The first line is a marker stored as 123 or 1.23. CDbl reads it under the current
         ' culture, so the result shows how that culture treats the file's separator and sets
         ' ReplaceCommaWithDot. Any other value leaves the flag as it was.
-        Dim XE As Double = CDbl(loadfile.ReadLine())
+        Dim DotCommaCheck As Double = CDbl(loadfile.ReadLine())
 
-        If XE = 123 Then
+        If DotCommaCheck = 123 Then
             ReplaceCommaWithDot = True
         End If
-        If XE = 1.23 Then
+        If DotCommaCheck = 1.23 Then
             ReplaceCommaWithDot = False
         End If
 
@@ -331,27 +331,27 @@ Partial Module loadSettings
 
             For m As Integer = 1 To CamItemsCount
 
-                Dim NewWarpItem As New CamItem
-                NewWarpItem.Name = CType(loadfile.ReadLine(), String)
+                Dim NewCamItem As New CamItem
+                NewCamItem.Name = CType(loadfile.ReadLine(), String)
                 ' The camera values are also parsed with the current thread culture.
-                NewWarpItem.XPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.YPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.ZPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.LookAtXPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.LookAtYPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.LookAtZPos = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.LensShiftX = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.LensShiftY = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.Near = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.Far = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.FOV = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.Lens = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.Roll = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.Aspect = CType(loadfile.ReadLine(), Double)
-                NewWarpItem.PBCamSite = CType(loadfile.ReadLine(), Integer)
-                NewWarpItem.PBCamDevice = CType(loadfile.ReadLine(), Integer)
+                NewCamItem.XPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.YPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.ZPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.LookAtXPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.LookAtYPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.LookAtZPos = CType(loadfile.ReadLine(), Double)
+                NewCamItem.LensShiftX = CType(loadfile.ReadLine(), Double)
+                NewCamItem.LensShiftY = CType(loadfile.ReadLine(), Double)
+                NewCamItem.Near = CType(loadfile.ReadLine(), Double)
+                NewCamItem.Far = CType(loadfile.ReadLine(), Double)
+                NewCamItem.FOV = CType(loadfile.ReadLine(), Double)
+                NewCamItem.Lens = CType(loadfile.ReadLine(), Double)
+                NewCamItem.Roll = CType(loadfile.ReadLine(), Double)
+                NewCamItem.Aspect = CType(loadfile.ReadLine(), Double)
+                NewCamItem.PBCamSite = CType(loadfile.ReadLine(), Integer)
+                NewCamItem.PBCamDevice = CType(loadfile.ReadLine(), Integer)
 
-                TorlaBex.CamCol.Add(NewWarpItem, NewWarpItem.Name)
+                TorlaBex.CamCol.Add(NewCamItem, NewCamItem.Name)
             Next m
 
             ' The current camera name follows the whole camera list.
@@ -449,15 +449,15 @@ Partial Module loadSettings
 
 
         ' Open proper background for masking
-        Dim tmpstring As String = lfile
+        Dim maskfile As String = lfile
         ' Drops the last three characters and appends "png", so "setup.abc" becomes "setup.png".
         ' The path must be at least three characters long, or this throws outside any handler.
-        tmpstring = tmpstring.Substring(0, tmpstring.Length - 3)
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
         Try
             ' A missing mask image is ignored. Otherwise the image is scaled onto a white canvas
             ' the size of ICMask.
-            Dim bmpSource As New Bitmap(tmpstring + "png")
+            Dim bmpSource As New Bitmap(maskfile + "png")
             Dim bmpTarget As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
 
             Dim graphicsTarget As Graphics = Graphics.FromImage(bmpTarget)

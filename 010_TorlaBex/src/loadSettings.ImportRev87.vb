@@ -275,10 +275,10 @@ Partial Module loadSettings
             TorlaBex.CamLookZ = StringToDouble(loadfile.ReadLine())
             TorlaBex.CamFov = StringToDouble(loadfile.ReadLine())
 
-            Dim delaa As Double = StringToDouble(loadfile.ReadLine())
+            Dim CamRoll As Double = StringToDouble(loadfile.ReadLine())
             ' Setting a NumericUpDown value outside its Minimum/Maximum throws, which also ends
             ' the rest of the read.
-            General.toolbox.numCamRoll.Value = CDec(delaa)
+            General.toolbox.numCamRoll.Value = CDec(CamRoll)
 
             General.toolbox.numCamAspect.Value = CDec(StringToDouble(loadfile.ReadLine()))
 
@@ -419,14 +419,14 @@ Partial Module loadSettings
         maskfile = maskfile.Substring(0, maskfile.Length - 3)
 
         Try
-            Dim maschka = New Bitmap(maskfile & "png")
+            Dim maskImage = New Bitmap(maskfile & "png")
             ' The mask is scaled to the mask canvas size over a white fill. If the file is missing
             ' or invalid, no mask is applied and no error is raised.
-            Dim msaschka = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            Dim msk As Graphics = Graphics.FromImage(msaschka)
+            Dim scaledMask = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            Dim msk As Graphics = Graphics.FromImage(scaledMask)
             msk.Clear(Color.White)
-            msk.DrawImage(maschka, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            MaskCanvas.ApplyMaskToBG(msaschka)
+            msk.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            MaskCanvas.ApplyMaskToBG(scaledMask)
         Catch ex As Exception
 
         End Try

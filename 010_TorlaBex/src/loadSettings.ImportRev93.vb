@@ -110,55 +110,55 @@ Partial Module loadSettings
             TorlaBex.RemoveAllMeshItemsFromWPFRenderer()
             TorlaBex.MeshCol.Clear()
             TorlaBex.MeshIndex = CInt(loadfile.ReadLine)
-            Dim nlaodMeshItem As Integer = CInt(loadfile.ReadLine)
+            Dim nMesh As Integer = CInt(loadfile.ReadLine)
             ' A count of 0 reads no meshes and leaves MeshCol empty.
-            For meshnr = 1 To nlaodMeshItem
-                Dim aniMeshItem As New MeshItem
-                aniMeshItem.Name = loadfile.ReadLine
+            For meshnr = 1 To nMesh
+                Dim aMeshItem As New MeshItem
+                aMeshItem.Name = loadfile.ReadLine
                 ' Every loaded item is typed FFDMesh, whatever its name says.
-                aniMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
-                aniMeshItem.NX = CInt(loadfile.ReadLine)
-                aniMeshItem.NY = CInt(loadfile.ReadLine)
-                aniMeshItem.ResolutionX = CInt(loadfile.ReadLine)
-                aniMeshItem.ResolutionY = CInt(loadfile.ReadLine)
+                aMeshItem.Type = TorlaBex.Meshtypes.FFDMesh
+                aMeshItem.NX = CInt(loadfile.ReadLine)
+                aMeshItem.NY = CInt(loadfile.ReadLine)
+                aMeshItem.ResolutionX = CInt(loadfile.ReadLine)
+                aMeshItem.ResolutionY = CInt(loadfile.ReadLine)
 
-                aniMeshItem.XOffset = StringToDouble(loadfile.ReadLine)
-                aniMeshItem.YOffset = StringToDouble(loadfile.ReadLine)
-                aniMeshItem.ZOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.XOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.YOffset = StringToDouble(loadfile.ReadLine)
+                aMeshItem.ZOffset = StringToDouble(loadfile.ReadLine)
 
-                aniMeshItem.Zfactor = StringToDouble(loadfile.ReadLine)
-                aniMeshItem.Aspectfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Zfactor = StringToDouble(loadfile.ReadLine)
+                aMeshItem.Aspectfactor = StringToDouble(loadfile.ReadLine)
 
                 ' The case-sensitive name test decides which data block follows. Only names
                 ' containing "Mesh" carry the 8-lines-per-point grid and are added to MeshCol. A
                 ' name containing "3d" carries geometry instead. A name with both reads both
                 ' blocks, and a name with neither has no data after its header.
-                If aniMeshItem.Name.Contains("Mesh") Then  ' traditional mesh 
-                    For i = 0 To aniMeshItem.NX
-                        For j = 0 To aniMeshItem.NY
+                If aMeshItem.Name.Contains("Mesh") Then  ' traditional mesh 
+                    For i = 0 To aMeshItem.NX
+                        For j = 0 To aMeshItem.NY
                             ' These three values use CDbl under the current culture, not
                             ' StringToDouble, so ReplaceCommaWithDot does not apply to them.
-                            aniMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine)
-                            aniMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine)
-                            aniMeshItem.InP(i, j).z = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).z = CDbl(loadfile.ReadLine)
                         Next
                     Next
-                    For i = 0 To aniMeshItem.ResolutionX
-                        For j = 0 To aniMeshItem.ResolutionY
-                            aniMeshItem.OutP(i, j).NotInUse = CBool(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).xoffset = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).yoffset = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).zoffset = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).u = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).v = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).uoffset = StringToDouble(loadfile.ReadLine)
-                            aniMeshItem.OutP(i, j).voffset = StringToDouble(loadfile.ReadLine)
+                    For i = 0 To aMeshItem.ResolutionX
+                        For j = 0 To aMeshItem.ResolutionY
+                            aMeshItem.OutP(i, j).NotInUse = CBool(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).xoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).yoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).zoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).u = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).v = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).uoffset = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.OutP(i, j).voffset = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     ' The item is keyed by its name. If the collection rejects a duplicate name,
                     ' the exception ends the whole Try.
-                    TorlaBex.MeshCol.Add(aniMeshItem, aniMeshItem.Name)
-                    TorlaBex.InitWithCurrentWarpItem(aniMeshItem.Name)
+                    TorlaBex.MeshCol.Add(aMeshItem, aMeshItem.Name)
+                    TorlaBex.InitWithCurrentWarpItem(aMeshItem.Name)
                 End If
 
                 Dim Dmesh As New MeshGeometry3D
@@ -166,7 +166,7 @@ Partial Module loadSettings
                 Dim Dmodel As New ModelVisual3D
 
 
-                If aniMeshItem.Name.Contains("3d") Then
+                If aMeshItem.Name.Contains("3d") Then
                     ' load 3d mesh
 
                     Dmesh.Positions.Clear()
@@ -204,7 +204,7 @@ Partial Module loadSettings
                     Next
                     ' Every loaded 3D mesh shares the single material TorlaBex.mat.
                     Dmodel.Content = New GeometryModel3D(Dmesh, TorlaBex.mat)
-                    TorlaBex.AddMeshListItem3DS(aniMeshItem.Name, Dmodel, Dmesh, Nothing)
+                    TorlaBex.AddMeshListItem3DS(aMeshItem.Name, Dmodel, Dmesh, Nothing)
                 End If
 
             Next
@@ -309,25 +309,25 @@ Partial Module loadSettings
             ' Each camera preset takes 17 lines, and its numeric values are parsed with CDbl under
             ' the current culture.
             For i = 1 To CamHistCount
-                Dim aniCamItem As New CamItem
-                aniCamItem.Name = loadfile.ReadLine
-                aniCamItem.XPos = CDbl(loadfile.ReadLine)
-                aniCamItem.YPos = CDbl(loadfile.ReadLine)
-                aniCamItem.ZPos = CDbl(loadfile.ReadLine)
-                aniCamItem.LookAtXPos = CDbl(loadfile.ReadLine)
-                aniCamItem.LookAtYPos = CDbl(loadfile.ReadLine)
-                aniCamItem.LookAtZPos = CDbl(loadfile.ReadLine)
-                aniCamItem.LensShiftX = CDbl(loadfile.ReadLine)
-                aniCamItem.LensShiftY = CDbl(loadfile.ReadLine)
-                aniCamItem.Near = CDbl(loadfile.ReadLine)
-                aniCamItem.Far = CDbl(loadfile.ReadLine)
-                aniCamItem.FOV = CDbl(loadfile.ReadLine)
-                aniCamItem.Lens = CDbl(loadfile.ReadLine)
-                aniCamItem.Roll = CDbl(loadfile.ReadLine)
-                aniCamItem.Aspect = CDbl(loadfile.ReadLine)
-                aniCamItem.PBCamSite = CInt(loadfile.ReadLine)
-                aniCamItem.PBCamDevice = CInt(loadfile.ReadLine)
-                TorlaBex.CamCol.Add(aniCamItem, aniCamItem.Name)
+                Dim aCamItem As New CamItem
+                aCamItem.Name = loadfile.ReadLine
+                aCamItem.XPos = CDbl(loadfile.ReadLine)
+                aCamItem.YPos = CDbl(loadfile.ReadLine)
+                aCamItem.ZPos = CDbl(loadfile.ReadLine)
+                aCamItem.LookAtXPos = CDbl(loadfile.ReadLine)
+                aCamItem.LookAtYPos = CDbl(loadfile.ReadLine)
+                aCamItem.LookAtZPos = CDbl(loadfile.ReadLine)
+                aCamItem.LensShiftX = CDbl(loadfile.ReadLine)
+                aCamItem.LensShiftY = CDbl(loadfile.ReadLine)
+                aCamItem.Near = CDbl(loadfile.ReadLine)
+                aCamItem.Far = CDbl(loadfile.ReadLine)
+                aCamItem.FOV = CDbl(loadfile.ReadLine)
+                aCamItem.Lens = CDbl(loadfile.ReadLine)
+                aCamItem.Roll = CDbl(loadfile.ReadLine)
+                aCamItem.Aspect = CDbl(loadfile.ReadLine)
+                aCamItem.PBCamSite = CInt(loadfile.ReadLine)
+                aCamItem.PBCamDevice = CInt(loadfile.ReadLine)
+                TorlaBex.CamCol.Add(aCamItem, aCamItem.Name)
             Next
             TorlaBex.CurrentCamName = loadfile.ReadLine
             TorlaBex.UpdateCurrentCamItem(TorlaBex.CurrentCamName)

@@ -7,14 +7,14 @@ Imports Elvozo.Common.Cameras
 Partial Module loadSettings
 
     Private Sub importRev94(ByRef loadfile As StreamReader, lfile As String)
-        Dim PBCamenable As Boolean
+        Dim EnableArtnet As Boolean
         'Load the New PB Axis File
-        Dim revision As Double = loadfile.ReadLine
+        Dim DotCommaCheck As Double = loadfile.ReadLine
         ' In a culture that uses ',' for decimals, a header written as 1.23 is read as 123, so
         ' this value also tells which decimal separator the file's numbers need. Any other
-        ' revision leaves ReplaceCommaWithDot unchanged.
-        If revision = 123 Then ReplaceCommaWithDot = True
-        If revision = 1.23 Then ReplaceCommaWithDot = False
+        ' DotCommaCheck leaves ReplaceCommaWithDot unchanged.
+        If DotCommaCheck = 123 Then ReplaceCommaWithDot = True
+        If DotCommaCheck = 1.23 Then ReplaceCommaWithDot = False
 
         'Mesh Start
         TorlaBex.NX = loadfile.ReadLine
@@ -229,7 +229,7 @@ Partial Module loadSettings
             ' A marker record is ten lines: name, X, Y, Z, radius, red, green, blue, screen x and
             ' screen y.
             For k = 1 To CInt(loadfile.ReadLine)
-                Dim IDXprefix As String
+                Dim markerName As String
                 Dim XX As Double
                 Dim YY As Double
                 Dim ZZ As Double
@@ -238,13 +238,13 @@ Partial Module loadSettings
                 Dim scrx As Double
                 Dim scry As Double
 
-                IDXprefix = loadfile.ReadLine
+                markerName = loadfile.ReadLine
                 XX = StringToDouble(loadfile.ReadLine())
                 YY = StringToDouble(loadfile.ReadLine())
                 ZZ = StringToDouble(loadfile.ReadLine())
-                Dim MI As New MarkerItem(IDXprefix, New System.Windows.Media.Media3D.Point3D(XX, YY, ZZ), 0, 0)
-                MI.Center = New System.Windows.Media.Media3D.Point3D(XX, YY, ZZ)
-                MI.Radius = StringToDouble(loadfile.ReadLine())
+                Dim aMarkerItem As New MarkerItem(markerName, New System.Windows.Media.Media3D.Point3D(XX, YY, ZZ), 0, 0)
+                aMarkerItem.Center = New System.Windows.Media.Media3D.Point3D(XX, YY, ZZ)
+                aMarkerItem.Radius = StringToDouble(loadfile.ReadLine())
                 Dim r As Integer
                 Dim g As Integer
                 Dim b As Integer
@@ -254,13 +254,13 @@ Partial Module loadSettings
 
                 ' This overload gives full opacity. Color.FromArgb throws for a component outside
                 ' 0 to 255, which ends the settings block.
-                MI.Colour = Color.FromArgb(r, g, b)
+                aMarkerItem.Colour = Color.FromArgb(r, g, b)
                 scrx = StringToDouble(loadfile.ReadLine())
                 scry = StringToDouble(loadfile.ReadLine())
-                MI.ScreenPoint = New System.Windows.Point(scrx, scry)
+                aMarkerItem.ScreenPoint = New System.Windows.Point(scrx, scry)
 
 
-                TorlaBex.MarkerCol.Add(MI, IDXprefix)
+                TorlaBex.MarkerCol.Add(aMarkerItem, markerName)
             Next
 
             toolbox.cbxShow3DMarker.Checked = loadfile.ReadLine
@@ -270,7 +270,7 @@ Partial Module loadSettings
             TorlaBex.PBIP = loadfile.ReadLine
             TorlaBex.PBDomain = loadfile.ReadLine
             ' This flag is applied to the Artnet switch only after the file is closed.
-            PBCamenable = loadfile.ReadLine
+            EnableArtnet = loadfile.ReadLine
 
 
             'Artnet
@@ -507,8 +507,8 @@ Partial Module loadSettings
         toolbox.numArtSubnet.Value = ArtnetInput.InputSubnet
         toolbox.numArtUniverse.Value = ArtnetInput.InputUniverse
         toolbox.numArtStart.Value = ArtnetInput.InputStartAddress
-        toolbox.SwitchArtnet(PBCamenable)
-        toolbox.cbxEnableArtnet.Checked = PBCamenable
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
 
         toolbox.cbxPBLink.Checked = SolvoToEnabled
         toolbox.numSite.Value = SolvoToSiteID
@@ -550,20 +550,20 @@ Partial Module loadSettings
 
         'New Rev 95 Try load mask with same filename .png 
 
-        Dim mytest As String = lfile
-        mytest = mytest.Substring(0, mytest.Length - 3)
+        Dim maskfile As String = lfile
+        maskfile = maskfile.Substring(0, maskfile.Length - 3)
         Try
-            Dim MY_Testbitmap As New System.Drawing.Bitmap(mytest & "png")
+            Dim maskImage As New System.Drawing.Bitmap(maskfile & "png")
 
 
             ' The mask image is stretched to the ICMask size over a white fill, so transparent
             ' areas come out white. A missing or unreadable image is caught and leaves the mask as
             ' it was.
-            Dim neubitm As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            Dim g As Graphics = Graphics.FromImage(neubitm)
+            Dim scaledMask As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            Dim g As Graphics = Graphics.FromImage(scaledMask)
             g.Clear(Color.White)
-            g.DrawImage(MY_Testbitmap, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            MaskCanvas.ApplyMaskToBG(neubitm)
+            g.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            MaskCanvas.ApplyMaskToBG(scaledMask)
 
         Catch ex As Exception
 

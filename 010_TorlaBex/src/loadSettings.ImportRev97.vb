@@ -15,9 +15,9 @@ Partial Module loadSettings
     ''' caller, and the stream is then left open.
     ''' </summary>
     Private Sub importRev97(ByRef loadfile As StreamReader, ByVal lfile As String)
-        Dim tmpBool As Boolean
+        Dim EnableArtnet As Boolean
         Dim tmpDbl As Double
-        Dim Frequency As Double
+        Dim CamRoll As Double
         Dim tmpR As Integer
         Dim tmpG As Integer
         Dim tmpB As Integer
@@ -220,18 +220,18 @@ Partial Module loadSettings
             ' Each marker takes 10 lines: name, X, Y, Z, radius, r, g, b, screen X, screen Y. The
             ' name is the collection key, so a duplicate throws.
             For n As Integer = 1 To CInt(loadfile.ReadLine)
-                Dim NewText As String
+                Dim markerName As String
                 Dim X As Double
                 Dim Y As Double
                 Dim Z As Double
                 Dim r As Integer
                 Dim g As Integer
                 Dim b As Integer
-                NewText = loadfile.ReadLine
+                markerName = loadfile.ReadLine
                 X = StringToDouble(loadfile.ReadLine)
                 Y = StringToDouble(loadfile.ReadLine)
                 Z = StringToDouble(loadfile.ReadLine)
-                Dim aMarkerItem As New MarkerItem(NewText, New Point3D(X, Y, Z), 0, 0)
+                Dim aMarkerItem As New MarkerItem(markerName, New Point3D(X, Y, Z), 0, 0)
                 aMarkerItem.Center = New Point3D(X, Y, Z)
                 aMarkerItem.Radius = StringToDouble(loadfile.ReadLine)
                 r = CInt(loadfile.ReadLine)
@@ -242,7 +242,7 @@ Partial Module loadSettings
                 Dim myScreenX As Double = StringToDouble(loadfile.ReadLine)
                 Dim myScreenY As Double = StringToDouble(loadfile.ReadLine)
                 aMarkerItem.ScreenPoint = New System.Windows.Point(myScreenX, myScreenY)
-                TorlaBex.MarkerCol.Add(aMarkerItem, NewText)
+                TorlaBex.MarkerCol.Add(aMarkerItem, markerName)
             Next
 
             ' This flag appears twice in the file. Both lines are consumed, and the read further
@@ -252,9 +252,9 @@ Partial Module loadSettings
 
             TorlaBex.PBIP = loadfile.ReadLine
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
-            ' tmpBool holds the Art-Net switch and is applied only after the file is closed. If
+            ' EnableArtnet holds the Art-Net switch and is applied only after the file is closed. If
             ' the block aborts before this line, it stays False and Art-Net is switched off.
-            tmpBool = CBool(loadfile.ReadLine)
+            EnableArtnet = CBool(loadfile.ReadLine)
 
 
             ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)
@@ -276,11 +276,11 @@ Partial Module loadSettings
             TorlaBex.CamLookZ = StringToDouble(loadfile.ReadLine)
 
             TorlaBex.CamFov = StringToDouble(loadfile.ReadLine)
-            ' The value read into Frequency is the camera roll.
-            Frequency = StringToDouble(loadfile.ReadLine)
+            ' The value read into CamRoll is the camera roll.
+            CamRoll = StringToDouble(loadfile.ReadLine)
             ' Assigning outside a NumericUpDown's Minimum/Maximum throws, which ends the block
             ' here. The same assignments after the Try are not caught and reach the caller.
-            toolbox.numCamRoll.Value = Frequency
+            toolbox.numCamRoll.Value = CamRoll
             toolbox.numCamAspect.Value = StringToDouble(loadfile.ReadLine)
             toolbox.numLensX.Value = StringToDouble(loadfile.ReadLine)
             toolbox.numLensY.Value = StringToDouble(loadfile.ReadLine)
@@ -502,8 +502,8 @@ Partial Module loadSettings
         toolbox.numArtStart.Value = CInt(ArtnetInput.InputStartAddress)
 
         ' The Art-Net state is switched before the checkbox is set.
-        toolbox.SwitchArtnet(tmpBool)
-        toolbox.cbxEnableArtnet.Checked = tmpBool
+        toolbox.SwitchArtnet(EnableArtnet)
+        toolbox.cbxEnableArtnet.Checked = EnableArtnet
         toolbox.cbxPBLink.Checked = SolvoToEnabled
 
 
