@@ -183,10 +183,10 @@ Partial Public Class ToolboxDialog
     End Sub
 
     Private Sub CustomOutputToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CustomOutputToolStripMenuItem.Click
-        Dim ncis As New WarperCustomSize
-        If ncis.ShowDialog = Windows.Forms.DialogResult.OK Then
+        Dim customSizeDialog As New WarperCustomSize
+        If customSizeDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' CType rounds the Decimal spinner values to Integer, for example 1279.5 becomes 1280.
-            TorlaBex.MeToCustomResolution(True, New Point(CType(ncis.numX.Value, Integer), CType(ncis.numY.Value, Integer)), New Size(CType(ncis.numWidth.Value, Integer), CType(ncis.numHeight.Value, Integer)), True)
+            TorlaBex.MeToCustomResolution(True, New Point(CType(customSizeDialog.numX.Value, Integer), CType(customSizeDialog.numY.Value, Integer)), New Size(CType(customSizeDialog.numWidth.Value, Integer), CType(customSizeDialog.numHeight.Value, Integer)), True)
             ' The toolbox is placed 100 px right of the main window's left edge at y = 100. The
             ' mesh list and title are then refreshed for the new size.
             Me.Location = New Point(TorlaBex.Location.X + 100, 100)
@@ -196,11 +196,11 @@ Partial Public Class ToolboxDialog
     End Sub
 
     Private Sub CustomSplitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CustomSplitToolStripMenuItem.Click
-        Dim ncis As New WarperCustomSplit
-        If ncis.ShowDialog = Windows.Forms.DialogResult.OK Then
+        Dim customSplitDialog As New WarperCustomSplit
+        If customSplitDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' The split and part numbers are rounded from Decimal the same way as the custom size
             ' values.
-            TorlaBex.MeToCustomSplit(True, CType(ncis.numSplit.Value, Integer), CType(ncis.numPart.Value, Integer), ncis.cbxMosaic.Checked)
+            TorlaBex.MeToCustomSplit(True, CType(customSplitDialog.numSplit.Value, Integer), CType(customSplitDialog.numPart.Value, Integer), customSplitDialog.cbxMosaic.Checked)
             Me.Location = New Point(TorlaBex.Location.X + 100, 100)
             RefreshMeshList()
             UpdateMeText()

@@ -364,10 +364,10 @@ Function Distance3D(x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 A
 
                     ' The look target is one LookDirection length ahead of the position, so
                     ' scaling it also scales that length.
-                    Dim paktlook As Point3D = CType(nobj.value, PerspectiveCamera).Position + CType(nobj.value, PerspectiveCamera).LookDirection
-                    Dim xLook As Double = paktlook.X
-                    Dim yLook As Double = paktlook.Y
-                    Dim zLook As Double = paktlook.Z * -1.0
+                    Dim lookAtPoint As Point3D = CType(nobj.value, PerspectiveCamera).Position + CType(nobj.value, PerspectiveCamera).LookDirection
+                    Dim xLook As Double = lookAtPoint.X
+                    Dim yLook As Double = lookAtPoint.Y
+                    Dim zLook As Double = lookAtPoint.Z * -1.0
 
                     Dim nearPlane As Double = CType(nobj.value, PerspectiveCamera).NearPlaneDistance
                     Dim farPlane As Double = CType(nobj.value, PerspectiveCamera).FarPlaneDistance

@@ -22,7 +22,7 @@ Partial Public Class TorlaBex
     ''' mesh. Each one is found by Vertex3dsID in Out3dsGeometry3D.TextureCoordinates.
     ''' </summary>
     Private Sub Edit_Move_UV_3D(ByVal DeltaX As Double, ByVal DeltaY As Double)
-        Dim dummyx, dummyy As Double
+        Dim u, v As Double
 
         UpdateSelectedWireFrame = True
         ' The mesh is looked up by name on each access, so CurrentMeshName must name a MeshItem in
@@ -34,57 +34,57 @@ Partial Public Class TorlaBex
                 ' Hard-selected vertices whose ID is past the end of the texture coordinate list
                 ' are skipped instead of raising an index error.
                 If (mv.Vertex3dsID < CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Count) Then
-                    dummyx = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
-                    dummyy = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
+                    u = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
+                    v = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
                     ' With no axis key held, u and v both follow the drag. X limits the move to u
                     ' and Y to v. Z on its own leaves texture coordinates unchanged.
                     If ((Not ((Xpressed)) And Not ((Ypressed)) And Not ((Zpressed)))) Then
                         ' A 100 pixel drag shifts the texture coordinate by 100 / 10000 = 0.01.
-                        dummyx -= DeltaX / 10000
-                        dummyy -= DeltaY / 10000
+                        u -= DeltaX / 10000
+                        v -= DeltaY / 10000
                     End If
 
                     If ((Xpressed)) Then
-                        dummyx -= DeltaX / 10000
+                        u -= DeltaX / 10000
                     End If
 
 
 
 
                     If ((Ypressed)) Then
-                        dummyy -= DeltaY / 10000
+                        v -= DeltaY / 10000
                     End If
 
                     ' Point is a structure, so the indexer hands back a copy. The changed
                     ' coordinate has to be written back as a new Point for the mesh to see it.
-                    CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(dummyx, dummyy)
+                    CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(u, v)
                 End If
                 doUpdateMorph = True
             End If
             If (mv.softSelected) Then
                 changesmade = True
                 exitwithsave = True
-                dummyx = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
-                dummyy = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
+                u = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
+                v = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
                 ' Soft falloff runs from 1 at distance 0 down to 0 at the edge of the range. With
                 ' SoftSelectionRange = 10: d = 0 gives sin(pi/2) = 1, d = 5 gives sin(pi/4) ≈
                 ' 0.707, and d = 10 gives 0. A range of 0 makes the Double division give NaN or
                 ' infinity, not an exception.
                 Dim softPercentage As Double = Math.Sin(((SoftSelectionRange - mv.softSelectedDistance) / SoftSelectionRange) * 0.5 * Math.PI)
                 If ((Not ((Xpressed)) And Not ((Ypressed)) And Not ((Zpressed)))) Then
-                    dummyx -= softPercentage * DeltaX / 10000
-                    dummyy -= softPercentage * DeltaY / 10000
+                    u -= softPercentage * DeltaX / 10000
+                    v -= softPercentage * DeltaY / 10000
                 End If
 
                 If ((Xpressed)) Then
-                    dummyx -= softPercentage * DeltaX / 10000
+                    u -= softPercentage * DeltaX / 10000
                 End If
 
                 If ((Ypressed)) Then
-                    dummyy -= softPercentage * DeltaY / 10000
+                    v -= softPercentage * DeltaY / 10000
                 End If
 
-                CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(dummyx, dummyy)
+                CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(u, v)
 
                 meshdirty = True
                 doUpdateMorph = True

@@ -424,14 +424,14 @@ Partial Public Class TorlaBex
         'Create_Bitmap_From_ByteArray
         Dim Newbmpp = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
         Dim fbp As New FastBitmap(Newbmpp)
-        Dim coun As Integer
+        Dim pixelIndex As Integer
 
         fbp.LockImage()
 
         For y As Integer = 0 To CInt(tbm.Height - 1)
             For x As Integer = 0 To CInt(tbm.Width - 1)
-                coun = CInt((y * MaskCanvas.ICMask.Width * 4) + (x * 4))
-                fbp.SetPixel(x, y, Color.FromArgb(255, ByteArray(coun), ByteArray(coun + 1), ByteArray(coun + 2)))
+                pixelIndex = CInt((y * MaskCanvas.ICMask.Width * 4) + (x * 4))
+                fbp.SetPixel(x, y, Color.FromArgb(255, ByteArray(pixelIndex), ByteArray(pixelIndex + 1), ByteArray(pixelIndex + 2)))
             Next
         Next
 
@@ -486,9 +486,9 @@ Partial Public Class TorlaBex
                 fb.UnlockImage()
                 ' The received image may differ in size from the local mask, so it is scaled to
                 ' ICMask's size before it is applied.
-                Dim mkb = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-                Graphics.FromImage(mkb).DrawImage(btm, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-                MaskCanvas.ApplyMaskToBG(mkb)
+                Dim scaledMask = New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                Graphics.FromImage(scaledMask).DrawImage(btm, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                MaskCanvas.ApplyMaskToBG(scaledMask)
 
                 'Non-Essential steps
                 ServerMaskIndex = 0

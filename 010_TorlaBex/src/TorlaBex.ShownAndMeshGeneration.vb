@@ -638,7 +638,7 @@ Partial Public Class TorlaBex
         Dim i As Integer
         Dim k As Integer
         Dim step1 As Double
-        Dim demo As Double
+        Dim angle As Double
         step1 = 360 / SegmentCountX
         ' This is an upper bound, not a length: (SegmentCountX+1)*(CapSegmentCountY+1) elements in
         ' total.
@@ -648,20 +648,20 @@ Partial Public Class TorlaBex
             CirclePoints(z) = New PointF(centerX, centerY)
             z = z + 1
         Next
-        demo = 0
+        angle = 0
         For j = 1 To CapSegmentCountY
-            demo = 0
+            angle = 0
             For k = 1 To SegmentCountX
                 ' Angles start at 270 and decrease. With screen y growing downward, 270 degrees is
                 ' the top of the circle.
-                CirclePoints(z) = PointOnCircle(Radius * j / CapSegmentCountY, 270 - 1 * demo, CirclePoints(0))
-                demo = demo + step1
+                CirclePoints(z) = PointOnCircle(Radius * j / CapSegmentCountY, 270 - 1 * angle, CirclePoints(0))
+                angle = angle + step1
                 z = z + 1
             Next
-            demo = 0
+            angle = 0
             ' The last point of each ring repeats the 270 degree start, so u = 0 and u = 1 share a
             ' position and the texture seam closes.
-            CirclePoints(z) = PointOnCircle(Radius * j / CapSegmentCountY, 270 - 1 * demo, CirclePoints(0))
+            CirclePoints(z) = PointOnCircle(Radius * j / CapSegmentCountY, 270 - 1 * angle, CirclePoints(0))
             z = z + 1
         Next
 

@@ -591,8 +591,8 @@ Partial Public Class TorlaBex
                 Dim sc As New StylusPointCollection
                 ' Mask dabs use pressure 1 and erase dabs use 0.5. The pressure is the only
                 ' difference between the two stroke kinds handed to AddCustomStroke.
-                Dim whatever As New StylusPoint(pt.X, pt.Y, 1)
-                sc.Add(whatever)
+                Dim dab As New StylusPoint(pt.X, pt.Y, 1)
+                sc.Add(dab)
                 MaskCanvas.ICMask.AddCustomStroke(sc)
                 changesmade = True
                 exitwithsave = True
@@ -602,8 +602,8 @@ Partial Public Class TorlaBex
             MaskCanvas.ICMask.EditingMode = System.Windows.Controls.InkCanvasEditingMode.Ink
             If pt <> Nothing Then
                 Dim sc As New StylusPointCollection
-                Dim whatever As New StylusPoint(pt.X, pt.Y, 0.5)
-                sc.Add(whatever)
+                Dim dab As New StylusPoint(pt.X, pt.Y, 0.5)
+                sc.Add(dab)
                 MaskCanvas.ICMask.AddCustomStroke(sc)
                 changesmade = True
                 exitwithsave = True

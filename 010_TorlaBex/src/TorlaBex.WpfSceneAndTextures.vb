@@ -310,14 +310,14 @@ Partial Public Class TorlaBex
         VP3dOverlay.Children.Remove(Swire)
         VP3dOverlay.Children.Remove(FFDwire)
 
-        Dim MSTOADD As Boolean = False
+        Dim addModel As Boolean = False
         For Each item As MeshItem In MeshCol
             If item.Name.Contains("Mesh") Then
                 If VP3d.Children.Contains(item.Model) = False Then VP3d.Children.Add(item.Model)
                 If item.Name = name Then
                     If VP3d.Children.Contains(item.Model) = True Then
                         VP3d.Children.Remove(item.Model)
-                        MSTOADD = True
+                        addModel = True
                     End If
                 ElseIf item.ShowInRenderer = False Then
                     If VP3d.Children.Contains(item.Model) = True Then
@@ -327,7 +327,7 @@ Partial Public Class TorlaBex
 
             End If
             ' This check runs after the "Mesh" check, so a name containing both strings ends with
-            ' MSTOADD cleared.
+            ' addModel cleared.
             If item.Name.Contains("3d") Then
                 If VP3d.Children.Contains(item.Out3dsModel3d) = False Then VP3d.Children.Add(item.Out3dsModel3d)
                 If Not item.Name = name Then
@@ -338,11 +338,11 @@ Partial Public Class TorlaBex
                     End If
                 End If
                 If item.Name = name Then
-                    MSTOADD = False
+                    addModel = False
                 End If
             End If
         Next
-        If MSTOADD = True Then VP3d.Children.Add(Model)
+        If addModel = True Then VP3d.Children.Add(Model)
         'Add wire
         VP3dOverlay.Children.Add(Swire)
         VP3dOverlay.Children.Add(FFDwire)

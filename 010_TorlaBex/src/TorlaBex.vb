@@ -605,7 +605,7 @@ Partial Public Class TorlaBex
         ResetWireBit()
 
         Dim would_resize As Boolean = False
-        Dim would_keep As Boolean = False
+        Dim would_rebuild As Boolean = False
 
         ' Every caller except MeToCustomResolution sets LastStrechedOrientation just before
         ' calling, so for them this test never fires and only a size change leads to the prompt.
@@ -621,19 +621,19 @@ Partial Public Class TorlaBex
             would_resize = True
         End If
 
-        ' Answering OK rebuilds the planar map and grid. Any other result leaves would_keep False
+        ' Answering OK rebuilds the planar map and grid. Any other result leaves would_rebuild False
         ' and keeps the existing grid.
         If DoNotAskToResize = False Then
             If would_resize = True Then
                 Dim result As DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to create a new warp object?", "Display Mode Change", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
                 If result = DialogResult.OK Then
                     planarMap1to1()
-                    would_keep = True
+                    would_rebuild = True
                 ElseIf result = DialogResult.Cancel Then
-                    would_keep = False
+                    would_rebuild = False
                 End If
             End If
-            If would_keep = True Then
+            If would_rebuild = True Then
                 UpdateGrid.UpdateNXY(2, 2, True, 1, False, 16, 12)
             End If
         End If

@@ -94,14 +94,14 @@ Public Class cFolderBrowserDialog
 
         ' Get the full path of the Desktop
         Dim DesktopPath As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Desktop)
-        Dim dtknod As New TreeNode("Desktop")
-        dtknod.Text = "Desktop"
-        dtknod.Tag = DesktopPath ' Store its full path in the .Tag-Property
-        dtknod.ImageIndex = GetIconOfFile_Folder(DesktopPath)
-        dtknod.SelectedImageIndex = dtknod.ImageIndex
-        trvFileSystem.Nodes.Add(dtknod)
+        Dim desktopNode As New TreeNode("Desktop")
+        desktopNode.Text = "Desktop"
+        desktopNode.Tag = DesktopPath ' Store its full path in the .Tag-Property
+        desktopNode.ImageIndex = GetIconOfFile_Folder(DesktopPath)
+        desktopNode.SelectedImageIndex = desktopNode.ImageIndex
+        trvFileSystem.Nodes.Add(desktopNode)
         ' Add a child node (A dummy) so the TreeViewEvent "BeforeExpand" fires (It fires only if a Node has expandable Children)
-        dtknod.Nodes.Add("*")
+        desktopNode.Nodes.Add("*")
         ' Iterate all drives (A:\,...,C:\)
         For Each d As DriveInfo In drives
             ' Create a TreeNode and show the name of the drive in its Text-Property
