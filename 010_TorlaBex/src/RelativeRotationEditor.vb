@@ -144,11 +144,11 @@ Public Class RelativeRotationEditor
                     ' quadrant tests below and keep its old position. Nudging zero to 0.00001
                     ' sends it into a quadrant. A point exactly at the centre ends up about
                     ' 0.000014 from it.
-                    If dx = 0 Then dx = CDbl(0.00001)
-                    If dy = 0 Then dy = CDbl(0.00001)
+                    If dx = 0 Then dx = 0.00001
+                    If dy = 0 Then dy = 0.00001
 
-                    If dx = 0 Then dx = CDbl(0.00001)
-                    If dy = 0 Then dy = CDbl(0.00001)
+                    If dx = 0 Then dx = 0.00001
+                    If dy = 0 Then dy = 0.00001
 
 
 
@@ -295,8 +295,8 @@ Public Class RelativeRotationEditor
 
                         ' The same nudge as above keeps points on an axis through the centre
                         ' inside one of the quadrant tests.
-                        If dx = 0 Then dx = CDbl(0.00001)
-                        If dy = 0 Then dy = CDbl(0.00001)
+                        If dx = 0 Then dx = 0.00001
+                        If dy = 0 Then dy = 0.00001
 
                         '***************************************************************
                         'main select
@@ -427,8 +427,8 @@ Public Class RelativeRotationEditor
                         dx = fx + ox - Cx
                         dy = fy + oy - Cy
 
-                        If dx = 0 Then dx = CDbl(0.00001)
-                        If dy = 0 Then dy = CDbl(0.00001)
+                        If dx = 0 Then dx = 0.00001
+                        If dy = 0 Then dy = 0.00001
 
                         '***************************************************************
                         'main select
@@ -597,8 +597,8 @@ Public Class RelativeRotationEditor
 
                 End If
 
-                If dx = 0 Then dx = CDbl(0.00001)
-                If dy = 0 Then dy = CDbl(0.00001)
+                If dx = 0 Then dx = 0.00001
+                If dy = 0 Then dy = 0.00001
 
                 Dim theta As Double
                 Dim chypo1 As Double
@@ -783,8 +783,8 @@ Public Class RelativeRotationEditor
 
                     End If
 
-                    If dx = 0 Then dx = CDbl(0.00001)
-                    If dy = 0 Then dy = CDbl(0.00001)
+                    If dx = 0 Then dx = 0.00001
+                    If dy = 0 Then dy = 0.00001
 
                     Dim theta As Double
                     Dim chypo1 As Double

@@ -102,7 +102,7 @@ Partial Module loadSettings
             TorlaBex.ZOffset = StringToDouble(loadfile.ReadLine)
 
             TorlaBex.StrechedMode = CBool(loadfile.ReadLine)
-            TorlaBex.StrechedOrientation = CStr(loadfile.ReadLine)
+            TorlaBex.StrechedOrientation = loadfile.ReadLine
 
             ' These four values are only used for the "Custom" screen layout: (ia, ib) is the
             ' location and (ic, id) is the size.

@@ -41,7 +41,7 @@ Partial Module loadSettings
             TorlaBex.ShowScreenID = CBool(loadfile.ReadLine)
             TorlaBex.ShowIP = CBool(loadfile.ReadLine)
             TorlaBex.Precision = CDbl(loadfile.ReadLine)
-            TorlaBex.TextureFile = CStr(loadfile.ReadLine)
+            TorlaBex.TextureFile = loadfile.ReadLine
             'End with Revision 37 (save as Rev 37)
             TorlaBex.INVX = CBool(loadfile.ReadLine)
             TorlaBex.INVY = CBool(loadfile.ReadLine)
@@ -51,7 +51,7 @@ Partial Module loadSettings
             TorlaBex.YOffset = CDbl(loadfile.ReadLine)
             TorlaBex.ZOffset = CDbl(loadfile.ReadLine)
             TorlaBex.StrechedMode = CBool(loadfile.ReadLine)
-            TorlaBex.StrechedOrientation = CStr(loadfile.ReadLine)
+            TorlaBex.StrechedOrientation = loadfile.ReadLine
             For idx = 0 To TorlaBex.ResolutionX
                 For idy = 0 To TorlaBex.ResolutionY
                     TorlaBex.OutP(idx, idy).NotInUse = CBool(loadfile.ReadLine)
@@ -65,7 +65,7 @@ Partial Module loadSettings
             For nc As Integer = 1 To CInt(loadfile.ReadLine)
                 Dim MItem As New MeshItem
                 With MItem
-                    .Name = CStr(loadfile.ReadLine)
+                    .Name = loadfile.ReadLine
                     ' Every loaded mesh becomes an FFD mesh; no type is stored in the file.
                     .Type = TorlaBex.Meshtypes.FFDMesh
                     .NX = CInt(loadfile.ReadLine)
@@ -113,7 +113,7 @@ Partial Module loadSettings
             TorlaBex.SwitchToSelectedObj(TorlaBex.CurrentMeshName)
 
             'End of 1.03
-            TorlaBex.PBIP = CStr(loadfile.ReadLine)
+            TorlaBex.PBIP = loadfile.ReadLine
             TorlaBex.PBDomain = CInt(loadfile.ReadLine)
             EnableArtnet = CBool(loadfile.ReadLine)
             ArtnetInput.InputSubnet = CInt(loadfile.ReadLine)

@@ -41,9 +41,9 @@ Partial Module loadSettings
     ' gives 25 points and 75 lines.
     For i = 0 To TorlaBex.NX
       For j = 0 To TorlaBex.NY
-        TorlaBex.InP(i, j).x = StringToDouble(CStr(loadfile.ReadLine))
-        TorlaBex.InP(i, j).y = StringToDouble(CStr(loadfile.ReadLine))
-        TorlaBex.InP(i, j).z = StringToDouble(CStr(loadfile.ReadLine))
+        TorlaBex.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+        TorlaBex.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+        TorlaBex.InP(i, j).z = StringToDouble(loadfile.ReadLine)
       Next
     Next
 
@@ -51,9 +51,9 @@ Partial Module loadSettings
     ' new resolution is set.
     For i = 0 To TorlaBex.ResolutionX
       For j = 0 To TorlaBex.ResolutionY
-        TorlaBex.OutP(i, j).xoffset = StringToDouble(CStr(loadfile.ReadLine))
-        TorlaBex.OutP(i, j).yoffset = StringToDouble(CStr(loadfile.ReadLine))
-        TorlaBex.OutP(i, j).zoffset = StringToDouble(CStr(loadfile.ReadLine))
+        TorlaBex.OutP(i, j).xoffset = StringToDouble(loadfile.ReadLine)
+        TorlaBex.OutP(i, j).yoffset = StringToDouble(loadfile.ReadLine)
+        TorlaBex.OutP(i, j).zoffset = StringToDouble(loadfile.ReadLine)
       Next
     Next
 
@@ -69,13 +69,13 @@ Partial Module loadSettings
 
       TorlaBex.Precision = StringToDouble(loadfile.ReadLine)
 
-      TorlaBex.TextureFile = CStr(loadfile.ReadLine)
+      TorlaBex.TextureFile = loadfile.ReadLine
 
       TorlaBex.INVX = CBool(loadfile.ReadLine)
       TorlaBex.INVY = CBool(loadfile.ReadLine)
 
       TorlaBex.DrawBackGround = CBool(loadfile.ReadLine)
-      TorlaBex.BGTextureFile = CStr(loadfile.ReadLine)
+      TorlaBex.BGTextureFile = loadfile.ReadLine
       ' A missing or unreadable background image is ignored, but DrawBackGround still decides
       ' between ShowBG and HideBG.
       Try
@@ -106,7 +106,7 @@ Partial Module loadSettings
       TorlaBex.ZOffset = StringToDouble(loadfile.ReadLine)
 
       TorlaBex.StrechedMode = CBool(loadfile.ReadLine)
-      TorlaBex.StrechedOrientation = CStr(loadfile.ReadLine)
+      TorlaBex.StrechedOrientation = loadfile.ReadLine
 
       ' The NotInUse flags come as a separate block after the camera offsets, in the same i-then-j
       ' order as the offsets above.
@@ -227,7 +227,7 @@ Partial Module loadSettings
 
 
       ' The selected name comes after all objects, so it can refer to any of them.
-      TorlaBex.CurrentMeshName = CStr(loadfile.ReadLine)
+      TorlaBex.CurrentMeshName = loadfile.ReadLine
       TorlaBex.UpdateCurrentWarpItem(TorlaBex.CurrentMeshName)
       TorlaBex.SwitchToSelectedObj(TorlaBex.CurrentMeshName)
 
@@ -243,9 +243,9 @@ Partial Module loadSettings
       ' makes Color.FromArgb throw, and a duplicate name throws on Add; either ends reading.
       For y = 1 To MarkerColSize
         name = loadfile.ReadLine
-        X3D = StringToDouble(CStr(loadfile.ReadLine))
-        Y3D = StringToDouble(CStr(loadfile.ReadLine))
-        Z3D = StringToDouble(CStr(loadfile.ReadLine))
+        X3D = StringToDouble(loadfile.ReadLine)
+        Y3D = StringToDouble(loadfile.ReadLine)
+        Z3D = StringToDouble(loadfile.ReadLine)
 
         Dim newmarker As New MarkerItem(name, New Point3D(X3D, Y3D, Z3D))
         newmarker.Radius = StringToDouble(loadfile.ReadLine)
@@ -264,7 +264,7 @@ Partial Module loadSettings
 
 
       'solvoto settings
-      TorlaBex.PBIP = CStr(loadfile.ReadLine)
+      TorlaBex.PBIP = loadfile.ReadLine
       TorlaBex.PBDomain = CInt(loadfile.ReadLine)
       ' This is the Art-Net enabled flag; if reading stops before it, it stays False and Art-Net
       ' is switched off below.

@@ -78,14 +78,14 @@ Partial Module loadSettings
 
             TorlaBex.Precision = StringToDouble(loadfile.ReadLine()) '  (Double)
 
-            TorlaBex.TextureFile = CType(loadfile.ReadLine(), String) ''(String)
+            TorlaBex.TextureFile = loadfile.ReadLine() ''(String)
 
             TorlaBex.INVX = CType(loadfile.ReadLine, Boolean)
             TorlaBex.INVY = CType(loadfile.ReadLine, Boolean)
             TorlaBex.SWAPXY = CType(loadfile.ReadLine, Boolean)
 
             TorlaBex.DrawBackGround = CType(loadfile.ReadLine, Boolean)
-            TorlaBex.BGTextureFile = CType(loadfile.ReadLine(), String)
+            TorlaBex.BGTextureFile = loadfile.ReadLine()
             ' A missing or unreadable background image is ignored, but the DrawBackGround flag is
             ' still applied.
             Try
@@ -111,7 +111,7 @@ Partial Module loadSettings
             TorlaBex.YOffset = StringToDouble(loadfile.ReadLine()) '(Double)
             TorlaBex.ZOffset = StringToDouble(loadfile.ReadLine()) ' (Double)
             TorlaBex.StrechedMode = CType(loadfile.ReadLine(), Boolean)
-            TorlaBex.StrechedOrientation = CType(loadfile.ReadLine(), String)
+            TorlaBex.StrechedOrientation = loadfile.ReadLine()
 
             ' The usage flags come in their own pass over the same inclusive grid, after the
             ' scalar settings.
@@ -132,7 +132,7 @@ Partial Module loadSettings
             For m As Integer = 1 To MeshItemsCount
 
                 Dim NewWarpItem As New MeshItem
-                NewWarpItem.Name = CType(loadfile.ReadLine(), String)
+                NewWarpItem.Name = loadfile.ReadLine()
                 ' Every item is typed as FFDMesh, including those that carry 3D geometry.
                 NewWarpItem.Type = TorlaBex.Meshtypes.FFDMesh
 
@@ -242,7 +242,7 @@ Partial Module loadSettings
 
             ' The selected mesh name follows the whole list, so it can refer to any item just
             ' loaded.
-            TorlaBex.CurrentMeshName = CType(loadfile.ReadLine(), String)
+            TorlaBex.CurrentMeshName = loadfile.ReadLine()
             TorlaBex.UpdateCurrentWarpItem(TorlaBex.CurrentMeshName)
             TorlaBex.SwitchToSelectedObj(TorlaBex.CurrentMeshName)
 
@@ -252,7 +252,7 @@ Partial Module loadSettings
             Dim MarkerItemsCount As Integer = CType(loadfile.ReadLine(), Integer)
 
             For m As Integer = 1 To MarkerItemsCount
-                Dim thisname As String = CType(loadfile.ReadLine(), String)
+                Dim thisname As String = loadfile.ReadLine()
                 Dim x1 As Double = StringToDouble(loadfile.ReadLine())
                 Dim y1 As Double = StringToDouble(loadfile.ReadLine())
                 Dim z1 As Double = StringToDouble(loadfile.ReadLine())
@@ -271,7 +271,7 @@ Partial Module loadSettings
             General.toolbox.cbxShow3DMarker.Checked = CType(loadfile.ReadLine(), Boolean)
             General.toolbox.UpdateMarkerList()
 
-            TorlaBex.PBIP = CType(loadfile.ReadLine(), String)
+            TorlaBex.PBIP = loadfile.ReadLine()
             TorlaBex.PBDomain = CType(loadfile.ReadLine(), Integer)
             ' This is held locally and applied after the block. If the read fails, Art-Net stays
             ' switched off.
@@ -332,7 +332,7 @@ Partial Module loadSettings
             For m As Integer = 1 To CamItemsCount
 
                 Dim NewCamItem As New CamItem
-                NewCamItem.Name = CType(loadfile.ReadLine(), String)
+                NewCamItem.Name = loadfile.ReadLine()
                 ' The camera values are also parsed with the current thread culture.
                 NewCamItem.XPos = CType(loadfile.ReadLine(), Double)
                 NewCamItem.YPos = CType(loadfile.ReadLine(), Double)
@@ -355,7 +355,7 @@ Partial Module loadSettings
             Next m
 
             ' The current camera name follows the whole camera list.
-            TorlaBex.CurrentCamName = CType(loadfile.ReadLine(), String)
+            TorlaBex.CurrentCamName = loadfile.ReadLine()
             TorlaBex.UpdateCurrentCamItem(TorlaBex.CurrentCamName)
             TorlaBex.SwitchToSelectedCam(TorlaBex.CurrentCamName)
 
