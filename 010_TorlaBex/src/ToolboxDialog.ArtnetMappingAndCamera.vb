@@ -250,8 +250,7 @@ Partial Public Class ToolboxDialog
         'Light 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
 
         TorlaBex.UpdateCam()
@@ -263,8 +262,7 @@ Partial Public Class ToolboxDialog
         'Light 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
 
         TorlaBex.UpdateCam()
@@ -277,8 +275,7 @@ Partial Public Class ToolboxDialog
 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
 
         TorlaBex.UpdateCam()
@@ -335,8 +332,7 @@ Partial Public Class ToolboxDialog
         'Light 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
         TorlaBex.UpdateCam()
     End Sub
@@ -347,8 +343,7 @@ Partial Public Class ToolboxDialog
         'Light 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
         TorlaBex.UpdateCam()
     End Sub
@@ -359,8 +354,7 @@ Partial Public Class ToolboxDialog
         'Light 
         Dim upos As Media3D.Point3D = New Media3D.Point3D(CDbl(numCamX.Value), CDbl(numCamY.Value), CDbl(-numCamZ.Value))
         Dim lpos As Media3D.Point3D = New Media3D.Point3D(CDbl(numLookX.Value), CDbl(numLookY.Value), CDbl(numLookZ.Value))
-        Dim dv As Media3D.Vector3D = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
-        TorlaBex.WpfDirLight.Direction = dv
+        TorlaBex.WpfDirLight.Direction = New Media3D.Vector3D(lpos.X - upos.X, lpos.Y - upos.Y, lpos.Z - upos.Z)
 
         TorlaBex.UpdateCam()
     End Sub

@@ -77,13 +77,11 @@ Partial Public Class TorlaBex
     End Sub
     Public Sub UDPSendStatusRequest()
         'UDP send PB listeners a 49999 UDP packet
-        Dim msg As String = "(PBRemoting,StatusRequest)"
-        UDPSend(msg, 49999)
+        UDPSend("(PBRemoting,StatusRequest)", 49999)
     End Sub
     Public Sub UDPStartWarperPrimary(ByVal ip As String)
         'UDP send PB listeners a 49999 UDP packet telling them to start or make sure PB is running
-        Dim msg As String = "(PBRemoting," & ip & ",PBApplicationStart,PandorasBoxWarp)"
-        UDPSend(msg, 49999)
+        UDPSend("(PBRemoting," & ip & ",PBApplicationStart,PandorasBoxWarp)", 49999)
     End Sub
     Private Sub TCPClientConnected(ByVal msg As Boolean)
         If msg = True Then
