@@ -316,8 +316,8 @@ Public Class OpenSaveFileDialog
 
     Private Function GetIconOfFile_Folder(ByVal Path As String) As Int32
         Dim fi As SHFILEINFO
-        ' &H101 asks SHGetFileInfo for the small icon (SHGFI_ICON Or SHGFI_SMALLICON).
-        Win32.SHGetFileInfo(Path, 0, fi, Marshal.SizeOf(fi), &H101)
+        ' Asks SHGetFileInfo for the small icon.
+        Win32.SHGetFileInfo(Path, 0, fi, Marshal.SizeOf(fi), Win32.SHGFI_ICON Or Win32.SHGFI_SMALLICON)
         Dim ic As Icon = Icon.FromHandle(fi.hIcon)
         Dim thisExt As String = IO.Path.GetExtension(Path)
         ' Only consecutive repeats of one extension reuse an icon: after a folder, a.txt, b.txt,

@@ -234,7 +234,7 @@ Public Class cFolderBrowserDialog
         f = New SHFILEINFO
 
         ' Get ImageList-Index of the current Item
-        Win32.SHGetFileInfo(Path, 0, f, Marshal.SizeOf(f), 257)
+        Win32.SHGetFileInfo(Path, 0, f, Marshal.SizeOf(f), Win32.SHGFI_ICON Or Win32.SHGFI_SMALLICON)
 
         ' Get Icon
         Dim ico As Icon
