@@ -294,11 +294,11 @@ Partial Public Class ToolboxDialog
 	End Sub
 
 	Private Sub btnCalc_Click(sender As System.Object, e As System.EventArgs) Handles btnCalc.Click
-		Dim F1 = New FOV_Calculator
-		Dim r As Windows.Forms.DialogResult = F1.ShowDialog(General.toolbox)
+		Dim fovCalculator = New FOV_Calculator
+		Dim r As Windows.Forms.DialogResult = fovCalculator.ShowDialog(General.toolbox)
 		' The FOV field is changed only when the calculator closes with OK.
 		If r = Windows.Forms.DialogResult.OK Then
-			numCamFOV.Value = F1.resultvalue
+			numCamFOV.Value = fovCalculator.resultvalue
 		End If
 	End Sub
 

@@ -198,17 +198,17 @@ Partial Public Class TorlaBex
                                 Case "MaskBitmap"
                                     If IsNumeric(mList(2)) And IsNumeric(mList(3)) Then
                                         'set up receive buffer and necessary variables
-                                        Dim testx, testy As Integer
-                                        testx = CInt(mList(2))
-                                        testy = CInt(mList(3))
-                                        If testx <= 0 OrElse testy <= 0 Then Exit Select
-                                        If CLng(testx) * CLng(testy) * 4L >= CLng(Integer.MaxValue) Then Exit Select
+                                        Dim maskWidth, maskHeight As Integer
+                                        maskWidth = CInt(mList(2))
+                                        maskHeight = CInt(mList(3))
+                                        If maskWidth <= 0 OrElse maskHeight <= 0 Then Exit Select
+                                        If CLng(maskWidth) * CLng(maskHeight) * 4L >= CLng(Integer.MaxValue) Then Exit Select
                                         GC.Collect()
                                         GC.WaitForPendingFinalizers()
                                         ServerMaskIndex = 0
                                         With ServerMaskSize
-                                            .Width = testx
-                                            .Height = testy
+                                            .Width = maskWidth
+                                            .Height = maskHeight
                                         End With
 
                                         ReDim ServerMaskBytes(ServerMaskSize.Width * ServerMaskSize.Height * 4) ' pixels * Bits per Pixel/ 8. 
