@@ -268,22 +268,22 @@ Public Class OpenSaveFileDialog
                 ListViewFiles.Items.Add(item)
             Next
             For Each f As String In fileArray
-                Dim fil As String = IO.Path.GetExtension(New IO.FileInfo(f).Name).ToLower()
-                Dim bl2 As Boolean
-                bl2 = False
+                Dim ext As String = IO.Path.GetExtension(New IO.FileInfo(f).Name).ToLower()
+                Dim matchesFilter As Boolean
+                matchesFilter = False
                 Try
                     ' This is a substring test, so ".jpg;.png" matches both extensions. A file
                     ' with no extension gives "" and always passes. With no filter item selected
                     ' the index is -1, the lookup throws, and only the "All Files" texts below let
                     ' files through.
-                    If m_FilterExtensions(cmbFilter.SelectedIndex).ToLower.Contains(fil.ToLower) Then
-                        bl2 = True
+                    If m_FilterExtensions(cmbFilter.SelectedIndex).ToLower.Contains(ext.ToLower) Then
+                        matchesFilter = True
                     End If
                 Catch ex As Exception
 
                 End Try
                 ' These two texts show every file whatever the extension array holds.
-                If cmbFilter.Text = "All Files *.*" Or cmbFilter.Text = "All Files(*.*)" Or bl2 Then
+                If cmbFilter.Text = "All Files *.*" Or cmbFilter.Text = "All Files(*.*)" Or matchesFilter Then
                     Dim item As New ListViewItem
                     item.Text = New IO.FileInfo(f).Name
                     item.ImageIndex = GetIconOfFile_Folder(f)
