@@ -1,5 +1,5 @@
 ' Stand-in for Emgu CV 2.x (the .NET wrapper of OpenCV), which 010 uses for its camera and lens
-' calibration, homographies and lens-correction image (TorlaBex.8.vb, TorlaBex_Core.vb). Emgu CV is
+' calibration, homographies and lens-correction image (TorlaBex.TransformsAndCalibration.vb, TorlaBex_Core.vb). Emgu CV is
 ' not served here. Only the members 010 calls, written from those calls: the matrices and images
 ' keep their data in managed arrays, and their Ptr is a header (MCvMat: type, step, data, rows,
 ' cols) over the pinned data, as the CvInvoke calls take them. The linear algebra (solving,
