@@ -11,9 +11,13 @@ export MONO_IOMAP=all
 # settings there, which other runs on this machine change.
 home=$(mktemp -d); export HOME=$home; trap 'rm -rf "$home"' EXIT
 passed=0; failed=0
+display=100
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do
+  # Each test project starts Xvfb on a display number of its own (xvfb-run -a goes up from it while one is taken):
+  # reusing the number of a server that is still going down can leave the next run without a display.
+  display=$((display + 1))
   # A test folder holding libSerialLines.so (stubs/SerialLines) runs with it preloaded, for its pseudo-terminals.
-  out=$(cd "$(dirname "$dll")" && LD_PRELOAD=$(ls "$PWD/libSerialLines.so" 2>/dev/null) xvfb-run -a mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
+  out=$(cd "$(dirname "$dll")" && LD_PRELOAD=$(ls "$PWD/libSerialLines.so" 2>/dev/null) xvfb-run -a -n $display mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
   echo "$out"
   summary=$(echo "$out" | grep -E "^ +$(basename "$dll" .dll) +Total:")
   if [ -z "$summary" ]; then failed=$((failed + 1)); continue; fi
