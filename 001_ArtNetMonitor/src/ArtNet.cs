@@ -75,8 +75,6 @@ namespace ArtNetMonitor
                             }
                         }
                     }
-                    
-                    client.Close();
                 }
                 catch (Exception)
                 {
