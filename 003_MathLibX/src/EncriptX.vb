@@ -36,6 +36,7 @@ Public Class EncriptX
                 newoffset = newoffset - factor
                 If newoffset < 0 Then newoffset += maxoffset
                 If newoffset > maxoffset Then newoffset -= maxoffset
+                If factor > 0 And Asc(smarker) = 0 Then newoffset = maxoffset
                 smarker = Chr(newoffset)
                 outstring = outstring & smarker
             Next
@@ -58,6 +59,10 @@ Public Class EncriptX
             End If
             If newoffset < 0 Then newoffset += maxoffset
             If newoffset > maxoffset Then newoffset -= maxoffset
+            ' Wrapping by 255 would give code 255 the result of code 0, so 255 is written as 0,
+            ' which no other code gives while factor is above 0.
+            If factor > 0 And forward And Asc(smarker) = maxoffset Then newoffset = 0
+            If factor > 0 And Not forward And Asc(smarker) = 0 Then newoffset = maxoffset
             smarker = Chr(newoffset)
             outstring = outstring & smarker
         Next
