@@ -207,6 +207,10 @@ calculationerror:
         idum = setisign2(-2)
         idum = -2
         IFFT = rfft(Data, number_of_data * 2, idum)
+        Dim i As Long
+        For i = 0 To number_of_data * 2 - 1
+            Data(i) = Data(i) / number_of_data
+        Next i
     End Function
     Private Function IFFT2(ByVal Data() As Double, ByVal number_of_data As Long) As Long
         Dim idum As Long
