@@ -109,6 +109,7 @@ polyfit_error:
         ReDim atry(numco), betatry(numco), alphaP(numco, numpoints), alphaPrime(numco, 1), beta1(numpoints, 0)
         ReDim alphaPrime(numco, 1), beta1(numpoints, 0), alpha(numco, numco), beta(numpoints, 0)
         Dim c1(numpoints) As Double
+        EPS = 0.000001
         On Error GoTo dofit_error
 
         'Matrix Setup
