@@ -122,6 +122,16 @@ Imports System.IO
         Return obj
     End Function
 
+    Private Function Snapshot() As DMXFixture
+        Dim ms As New MemoryStream
+        Dim bf As New BinaryFormatter
+        bf.Serialize(ms, Me)
+        ms.Position = 0
+        Dim obj As DMXFixture = CType(bf.Deserialize(ms), DMXFixture)
+        ms.Close()
+        Return obj
+    End Function
+
     Public Property IsDMXFixture() As Boolean
         Get
             Return m_isDMXFixture
@@ -942,27 +952,30 @@ Imports System.IO
         End If
 
 
-        ' Draws a line from each pixel to the pixel whose ID is exactly one higher, for IDs up to
-        ' 512, running from cell centre to cell centre. Pixel (2,1) at gridsize 20 maps to
+        ' Draws a line from each pixel to the pixel with the next higher ID, for IDs up to 512,
+        ' running from cell centre to cell centre. Pixel (2,1) at gridsize 20 maps to
         ' (30,10). The lines use gridsize only, not the DrawingSize stretch.
         If ShowDMXOrder And IsDMXFixture Then
             Dim pointStart As Point
             Dim pointEnd As Point
 
+            Dim hasStart As Boolean = False
             For idindex As Integer = 1 To 512
+                Dim hasEnd As Boolean = False
                 For Each pix As DMXPixel In m_PixelList
                     If pix.ID = idindex Then
                         pointStart.X = pix.Position.X
                         pointStart.Y = pix.Position.Y
-
+                        hasStart = True
                     ElseIf pix.ID = (idindex + 1) Then
                         pointEnd.X = pix.Position.X
                         pointEnd.Y = pix.Position.Y
-
-                        g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
-
+                        hasEnd = True
                     End If
                 Next
+                If hasStart And hasEnd Then
+                    g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
+                End If
             Next
         End If
 
@@ -1055,20 +1068,23 @@ Imports System.IO
             Dim pointStart As Point
             Dim pointEnd As Point
 
+            Dim hasStart As Boolean = False
             For idindex As Integer = 1 To 512
+                Dim hasEnd As Boolean = False
                 For Each pix As DMXPixel In m_PixelList
                     If pix.ID = idindex Then
                         pointStart.X = pix.Position.X
                         pointStart.Y = pix.Position.Y
-
+                        hasStart = True
                     ElseIf pix.ID = (idindex + 1) Then
                         pointEnd.X = pix.Position.X
                         pointEnd.Y = pix.Position.Y
-
-                        g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
-
+                        hasEnd = True
                     End If
                 Next
+                If hasStart And hasEnd Then
+                    g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
+                End If
             Next
         End If
 
@@ -1161,20 +1177,23 @@ Imports System.IO
                 Dim pointStart As Point
                 Dim pointEnd As Point
 
+                Dim hasStart As Boolean = False
                 For idindex As Integer = 1 To 512
+                    Dim hasEnd As Boolean = False
                     For Each pix As DMXPixel In m_PixelList
                         If pix.ID = idindex Then
                             pointStart.X = pix.Position.X
                             pointStart.Y = pix.Position.Y
-
+                            hasStart = True
                         ElseIf pix.ID = (idindex + 1) Then
                             pointEnd.X = pix.Position.X
                             pointEnd.Y = pix.Position.Y
-
-                            g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
-
+                            hasEnd = True
                         End If
                     Next
+                    If hasStart And hasEnd Then
+                        g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
+                    End If
                 Next
             End If
 
@@ -1228,6 +1247,7 @@ Imports System.IO
                 For Each pix As DMXPixel In m_PixelList
                     If pix.isUsed Then
                         If IsDMXFixture Then
+                            g.FillEllipse(brush, CInt(pix.Position.X * MapDrawingSize.Width / MapSize.Width * gridsize - gridsize * MapDrawingSize.Width / MapSize.Width * 1), CInt(pix.Position.Y * MapDrawingSize.Height / MapSize.Height * gridsize - gridsize * MapDrawingSize.Height / MapSize.Height * 1), CInt(DrawingSize.Width / MapSize.Width * 1 * gridsize), CInt(DrawingSize.Height / MapSize.Height * 1 * gridsize))
                             g.DrawEllipse(Pens.Black, CInt(pix.Position.X * MapDrawingSize.Width / MapSize.Width * gridsize - gridsize * MapDrawingSize.Width / MapSize.Width * 1), CInt(pix.Position.Y * MapDrawingSize.Height / MapSize.Height * gridsize - gridsize * MapDrawingSize.Height / MapSize.Height * 1), CInt(DrawingSize.Width / MapSize.Width * 1 * gridsize), CInt(DrawingSize.Height / MapSize.Height * 1 * gridsize))
                         End If
                     Else
@@ -1257,20 +1277,23 @@ Imports System.IO
                 Dim pointStart As Point
                 Dim pointEnd As Point
 
+                Dim hasStart As Boolean = False
                 For idindex As Integer = 1 To 512
+                    Dim hasEnd As Boolean = False
                     For Each pix As DMXPixel In m_PixelList
                         If pix.ID = idindex Then
                             pointStart.X = pix.Position.X
                             pointStart.Y = pix.Position.Y
-
+                            hasStart = True
                         ElseIf pix.ID = (idindex + 1) Then
                             pointEnd.X = pix.Position.X
                             pointEnd.Y = pix.Position.Y
-
-                            g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
-
+                            hasEnd = True
                         End If
                     Next
+                    If hasStart And hasEnd Then
+                        g.DrawLine(Pens.Red, CInt((pointStart.X) * gridsize - (gridsize / 2)), CInt(pointStart.Y * gridsize - (gridsize / 2)), CInt(pointEnd.X * gridsize - (gridsize / 2)), CInt(pointEnd.Y * gridsize - (gridsize / 2)))
+                    End If
                 Next
             End If
 
@@ -1474,6 +1497,7 @@ Imports System.IO
             pix.ID = Nothing
             Dim g As Graphics = Graphics.FromImage(m_Image)
             g.FillRectangle(Brushes.White, CInt((pix.Position.X * gridsize) - (gridsize - 1)), CInt((pix.Position.Y * gridsize) - (gridsize - 1)), CInt(gridsize - 1), CInt(gridsize - 1))
+            g.Dispose()
         Next
         UpdatePixelImage(True, gridsize)
         UpdatePixelMapImage(True, gridsize)
@@ -1619,11 +1643,12 @@ Imports System.IO
     ''' at grid size 20.
     ''' </summary>
     Public Sub Rotate90CW()
-        ' The clone is the snapshot that is read from while this instance's pixel list is rebuilt.
-        Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
+        ' The copy is the snapshot that is read from while this instance's pixel list is rebuilt.
+        Dim dmxf As DMXFixture = Snapshot()
         ' The Size setter also resets DrawingSize, so DrawingSize is set after it to carry over
         ' the old drawing size with its sides swapped.
         Me.Size = New Size(dmxf.Size.Height, dmxf.Size.Width)
+        Me.MapSize = New Size(dmxf.MapSize.Height, dmxf.MapSize.Width)
         Me.DrawingSize = New Size(CInt(dmxf.DrawingSize.Height), CInt(dmxf.DrawingSize.Width))
         Me.IsDMXFixture = dmxf.IsDMXFixture
         m_PixelList.Clear()
@@ -1654,8 +1679,9 @@ Imports System.IO
     ''' to (1,3).
     ''' </summary>
     Public Sub Rotate90CCW()
-        Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
+        Dim dmxf As DMXFixture = Snapshot()
         Me.Size = New Size(dmxf.Size.Height, dmxf.Size.Width)
+        Me.MapSize = New Size(dmxf.MapSize.Height, dmxf.MapSize.Width)
 
         Me.DrawingSize = New Size(CInt(dmxf.DrawingSize.Height), CInt(dmxf.DrawingSize.Width))
         Me.IsDMXFixture = dmxf.IsDMXFixture
@@ -1685,7 +1711,7 @@ Imports System.IO
     ''' Mirrors left to right: (x,y) moves to (W - x + 1, y). Size is unchanged.
     ''' </summary>
     Public Sub MirrorHorizontal()
-        Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
+        Dim dmxf As DMXFixture = Snapshot()
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
         Dim oldWidth As Integer = dmxf.Size.Width
@@ -1713,7 +1739,7 @@ Imports System.IO
     ''' Mirrors top to bottom: (x,y) moves to (x, H - y + 1). Size is unchanged.
     ''' </summary>
     Public Sub MirrorVertical()
-        Dim dmxf As DMXFixture = CType(Clone(), DMXFixture)
+        Dim dmxf As DMXFixture = Snapshot()
         m_PixelList.Clear()
         Me.InitializePixelList(Me.Size)
         Dim oldWidth As Integer = dmxf.Size.Width
