@@ -157,7 +157,9 @@ Partial Public Class Main
                     ' Each image is read once per fixture name. A missing file leaves no entry.
                     If Not FixturePixelImageList.ContainsKey(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_px.png") Then
                         Dim pixelStream As New FileStream(imagePath & newFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
-                        pixelImage = Image.FromStream(pixelStream)
+                        Using loadedImage As Image = Image.FromStream(pixelStream)
+                            pixelImage = New Bitmap(loadedImage)
+                        End Using
                         pixelStream.Close()
                         FixturePixelImageList.Add(newFixture.Name, CType(pixelImage, Bitmap))
                     End If
@@ -165,7 +167,9 @@ Partial Public Class Main
                     Dim pixelSelectedImage As Image
                     If Not FixturePixelSelectedImageList.ContainsKey(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_pxSel.png") Then
                         Dim pixelSelectedStream As New FileStream(imagePath & newFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
-                        pixelSelectedImage = Image.FromStream(pixelSelectedStream)
+                        Using loadedImage As Image = Image.FromStream(pixelSelectedStream)
+                            pixelSelectedImage = New Bitmap(loadedImage)
+                        End Using
                         pixelSelectedStream.Close()
                         FixturePixelSelectedImageList.Add(newFixture.Name, CType(pixelSelectedImage, Bitmap))
                     End If
@@ -175,7 +179,9 @@ Partial Public Class Main
                     ' item before the key.
                     If Not FixtureMapImageList.Contains(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_map.png") Then
                         Dim mapStream As New FileStream(imagePath & newFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
-                        mapImage = Image.FromStream(mapStream)
+                        Using loadedImage As Image = Image.FromStream(mapStream)
+                            mapImage = New Bitmap(loadedImage)
+                        End Using
                         mapStream.Close()
                         FixtureMapImageList.Add(mapImage, newFixture.Name)
                     End If
@@ -183,7 +189,9 @@ Partial Public Class Main
                     Dim mapSelectedImage As Image
                     If Not FixtureMapSelectedImageList.Contains(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_mapSel.png") Then
                         Dim mapSelectedStream As New FileStream(imagePath & newFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
-                        mapSelectedImage = Image.FromStream(mapSelectedStream)
+                        Using loadedImage As Image = Image.FromStream(mapSelectedStream)
+                            mapSelectedImage = New Bitmap(loadedImage)
+                        End Using
                         mapSelectedStream.Close()
                         FixtureMapSelectedImageList.Add(mapSelectedImage, newFixture.Name)
                     End If
@@ -211,9 +219,9 @@ Partial Public Class Main
                         ' The address has already moved past this fixture. Wrap to the next
                         ' universe when that address is past 512, or when another fixture of the
                         ' same channel count would not fit. For example, 500 + 8 = 508, and 508 +
-                        ' 8 = 516 > 512, so the next fixture starts at address 1 in the next
+                        ' 8 - 1 = 515 > 512, so the next fixture starts at address 1 in the next
                         ' universe.
-                        If m_DMXAddress > 512 Or m_DMXAddress + newFixture.DMXChannelCount > 512 Then
+                        If m_DMXAddress > 512 Or m_DMXAddress + newFixture.DMXChannelCount - 1 > 512 Then
                             m_DMXAddress = 1
                             m_DMXUniverse += 1
                             ' Universe and subnet each run from 0 to 15. Running past universe 15
