@@ -165,12 +165,13 @@ Partial Public Class Main
                 ' On an empty patch SelectionIndex becomes 1 and this test fails, so nothing is
                 ' selected.
                 If DMXPatchList.Count >= SelectionIndex Then
-                    DMXPatchList(SelectionIndex).Selected = True
-                    If selectionCollection.Contains(DMXPatchList(SelectionIndex).index) = False Then
-                        selectionCollection.Add(DMXPatchList(SelectionIndex), DMXPatchList(SelectionIndex).index)
+                    Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+                    stepFixture.Selected = True
+                    If selectionCollection.Contains(stepFixture.index) = False Then
+                        selectionCollection.Add(stepFixture, stepFixture.index)
                     End If
 
-                    UpdateTextFields(DMXPatchList(SelectionIndex), FixtureModes.Patch)
+                    UpdateTextFields(stepFixture, FixtureModes.Patch)
                 End If
                 Me.Invalidate()
                 Panel1.Refresh()
@@ -184,11 +185,12 @@ Partial Public Class Main
                     SelectionIndex += 1
                 End If
                 If DMXPatchList.Count >= SelectionIndex Then
-                    DMXPatchList(SelectionIndex).Selected = True
-                    If selectionCollection.Contains(DMXPatchList(SelectionIndex).index) = False Then
-                        selectionCollection.Add(DMXPatchList(SelectionIndex), DMXPatchList(SelectionIndex).index)
+                    Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+                    stepFixture.Selected = True
+                    If selectionCollection.Contains(stepFixture.index) = False Then
+                        selectionCollection.Add(stepFixture, stepFixture.index)
                     End If
-                    UpdateTextFields(DMXPatchList(SelectionIndex), FixtureModes.Patch)
+                    UpdateTextFields(stepFixture, FixtureModes.Patch)
                 End If
                 Me.Invalidate()
                 Panel1.Refresh()
@@ -206,11 +208,12 @@ Partial Public Class Main
                 End If
                 If SelectionIndex <> 0 Then
                     If DMXPatchList.Count >= SelectionIndex Then
-                        DMXPatchList(SelectionIndex).Selected = True
-                        If selectionCollection.Contains(DMXPatchList(SelectionIndex).index) = False Then
-                            selectionCollection.Add(DMXPatchList(SelectionIndex), DMXPatchList(SelectionIndex).index)
+                        Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+                        stepFixture.Selected = True
+                        If selectionCollection.Contains(stepFixture.index) = False Then
+                            selectionCollection.Add(stepFixture, stepFixture.index)
                         End If
-                        UpdateTextFields(DMXPatchList(SelectionIndex), FixtureModes.Patch)
+                        UpdateTextFields(stepFixture, FixtureModes.Patch)
                     End If
                     Me.Invalidate()
                     Panel1.Refresh()
@@ -226,11 +229,12 @@ Partial Public Class Main
                 End If
                 If SelectionIndex <> 0 Then
                     If DMXPatchList.Count >= SelectionIndex Then
-                        DMXPatchList(SelectionIndex).Selected = True
-                        If selectionCollection.Contains(DMXPatchList(SelectionIndex).index) = False Then
-                            selectionCollection.Add(DMXPatchList(SelectionIndex), DMXPatchList(SelectionIndex).index)
+                        Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+                        stepFixture.Selected = True
+                        If selectionCollection.Contains(stepFixture.index) = False Then
+                            selectionCollection.Add(stepFixture, stepFixture.index)
                         End If
-                        UpdateTextFields(DMXPatchList(SelectionIndex), FixtureModes.Patch)
+                        UpdateTextFields(stepFixture, FixtureModes.Patch)
                     End If
                     Me.Invalidate()
                     Panel1.Refresh()

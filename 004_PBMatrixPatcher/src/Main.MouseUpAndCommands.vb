@@ -1,4 +1,5 @@
 Imports Sellaza.Tools.Ui
+Imports System.Linq
 
 Partial Public Class Main
     Inherits System.Windows.Forms.Form
@@ -211,15 +212,14 @@ Partial Public Class Main
         End If
 
         If DMXPatchList.Count >= SelectionIndex Then
-            ' Positions are used as dictionary keys. This assumes the keys run from 1 to Count
-            ' with no gaps; a missing key throws KeyNotFoundException.
-            DMXPatchList.Item(SelectionIndex).Selected = True
+            Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+            stepFixture.Selected = True
 
-            If Not selectionCollection.Contains(DMXPatchList.Item(SelectionIndex).index) Then
-                selectionCollection.Add(DMXPatchList.Item(SelectionIndex), DMXPatchList.Item(SelectionIndex).index)
+            If Not selectionCollection.Contains(stepFixture.index) Then
+                selectionCollection.Add(stepFixture, stepFixture.index)
             End If
 
-            UpdateTextFields(DMXPatchList.Item(SelectionIndex), FixtureModes.Patch)
+            UpdateTextFields(stepFixture, FixtureModes.Patch)
         End If
 
         Refresh()
@@ -239,13 +239,14 @@ Partial Public Class Main
         End If
 
         If DMXPatchList.Count >= SelectionIndex Then
-            DMXPatchList.Item(SelectionIndex).Selected = True
+            Dim stepFixture As DMXFixture = DMXPatchList.Values.ElementAt(SelectionIndex - 1)
+            stepFixture.Selected = True
 
-            If Not selectionCollection.Contains(DMXPatchList.Item(SelectionIndex).index) Then
-                selectionCollection.Add(DMXPatchList.Item(SelectionIndex), DMXPatchList.Item(SelectionIndex).index)
+            If Not selectionCollection.Contains(stepFixture.index) Then
+                selectionCollection.Add(stepFixture, stepFixture.index)
             End If
 
-            UpdateTextFields(DMXPatchList.Item(SelectionIndex), FixtureModes.Patch)
+            UpdateTextFields(stepFixture, FixtureModes.Patch)
         End If
 
         Refresh()
