@@ -58,6 +58,7 @@ Partial Public Class Main
                     e.Graphics.DrawLine(penGrid, 0 + Viewoffset.X, i + Viewoffset.Y, CInt(PatchWidth * Gridspace) + Viewoffset.X, i + Viewoffset.Y)
                 End If
             Next
+            penGrid.Dispose()
         End If
 
 
@@ -440,17 +441,21 @@ Partial Public Class Main
 
             ' Hidden is not tested here, so every fixture is drawn into the export.
             For Each fixture As KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
-                If FixturePixelImageList.ContainsKey(fixture.Value.Name) Then
+                If FixturePixelSelectedImageList.ContainsKey(fixture.Value.Name) Then
                     g.DrawImage(FixturePixelSelectedImageList(fixture.Value.Name), fixture.Value.ImagePoints(Gridspace, True))
                 End If
             Next
 
-            ' Any exception from Save is caught and dropped, so a failed save gives no message,
-            ' and the zoom is still restored.
+            ' Any exception from Save is caught and shown in a message box, and the zoom is still
+            ' restored.
             Try
                 bit.Save(_save.FileName)
             Catch ex As Exception
+                Sellaza.Tools.Ui.MsgBox.Show(ex.Message, Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             End Try
+
+            g.Dispose()
+            bit.Dispose()
 
             numZoom.Value = storeZoom
 

@@ -76,7 +76,7 @@ Partial Public Class Main
         g.Clear(Color.Black)
         For Each d In DMXPatchList
             If d.Value.IsDMXFixture Then
-                If FixturePixelImageList.ContainsKey(d.Value.Name) Then
+                If FixturePixelSelectedImageList.ContainsKey(d.Value.Name) Then
                     g.DrawImage(FixturePixelSelectedImageList(d.Value.Name), d.Value.ImagePoints(GridSpace, True))
                 End If
             End If
