@@ -52,12 +52,16 @@ Partial Public Class Main
                 End If
             Next
             Try
-                ' Any exception from Save is discarded, so the zoom below is still restored.
+                ' Any exception from Save is caught and shown, so the zoom below is still restored.
                 BMP.Save(save.FileName)
             Catch ex As Exception
+                Sellaza.Tools.Ui.MsgBox.Show(ex.Message, Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             End Try
+            g.Dispose()
+            BMP.Dispose()
             numZoom.Value = tmpZoom
         End If
+        save.Dispose()
     End Sub
 
     Public Function GenerateThumbnailString() As String
@@ -83,7 +87,7 @@ Partial Public Class Main
         Next
         Dim zBMP As New Bitmap(100, 75)
         Dim zg As Graphics = Graphics.FromImage(zBMP)
-        g.InterpolationMode =
+        zg.InterpolationMode =
                         InterpolationMode.HighQualityBicubic
         zg.Clear(Color.Black)
         ' The whole patch is stretched to exactly 100 x 75 whatever its aspect ratio, so the pixel
@@ -157,6 +161,8 @@ Partial Public Class Main
             Next
         Next
         FBMP.UnlockImage()
+        zg.Dispose()
+        g.Dispose()
         zBMP.Dispose()
         BMP.Dispose()
         Dim mystring As String = Convert.ToBase64String(b_array)
@@ -431,8 +437,8 @@ Partial Public Class Main
             m_DMXAddress += stepsDMX
             ' Rollover order is address, then universe, then subnet. For example, address 511 plus
             ' 4 channels gives 515, which becomes address 1 in the next universe. When the subnet
-            ' passes 15, the sub returns before the fields are updated and before Refresh and
-            ' StoreToUndoStack.
+            ' passes 15, the sub runs Refresh and StoreToUndoStack, then returns before the fields
+            ' are updated.
             If m_DMXAddress > 512 Then
                 m_DMXAddress = 1
                 m_DMXUniverse += 1
@@ -441,6 +447,8 @@ Partial Public Class Main
                     m_DMXSubnet += 1
                     If m_DMXSubnet > 15 Then
                         Sellaza.Tools.Ui.MsgBox.Show("End of last available DMX Universe reached!", Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+                        Me.Refresh()
+                        StoreToUndoStack()
                         Exit Sub
                     End If
                 End If
@@ -534,9 +542,9 @@ Partial Public Class Main
     End Sub
 
     Private Sub cbxShowGrid_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxShowGrid.CheckedChanged
+        showPixelGrid = cbxShowGrid.Checked
         Invalidate()
         Panel1.Refresh()
-        showPixelGrid = cbxShowGrid.Checked
     End Sub
 
     Private Sub cbxBG_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxBG.CheckedChanged
