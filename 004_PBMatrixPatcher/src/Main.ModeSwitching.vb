@@ -159,7 +159,7 @@ Partial Public Class Main
         ' e.Node is the node that just became selected. Its Name is stored before the mode
         ' changes.
         CreateFixtureName = e.Node.Name
-        InputMode = Inputmodes.addItem
+        AddMode()
 
     End Sub
 
