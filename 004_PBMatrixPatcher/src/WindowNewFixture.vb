@@ -90,6 +90,11 @@ Public Class WindowNewFixture
     Private Sub cbxDMXFixture_Click(sender As Object, e As EventArgs) Handles cbxDMXFixture.Click
         If Not cbxDMXFixture.Checked Then
             RB1.Checked = True
+            RB0.Checked = False
+            RB2.Checked = False
+            RB3.Checked = False
+            numOffset.Value = 3
+            RB0.Enabled = False
             RB1.Enabled = False
             RB2.Enabled = False
             RB3.Enabled = False
@@ -102,6 +107,7 @@ Public Class WindowNewFixture
             cbxSync.Checked = False
             cbxVideoTile.Checked = True
         Else
+            RB0.Enabled = True
             RB1.Enabled = True
             RB2.Enabled = True
             RB3.Enabled = True
@@ -120,6 +126,7 @@ Public Class WindowNewFixture
 
     Private Sub cbxVideoTile_Click(sender As Object, e As EventArgs) Handles cbxVideoTile.Click
         If Not cbxVideoTile.Checked Then
+            RB0.Enabled = True
             RB1.Enabled = True
             RB2.Enabled = True
             RB3.Enabled = True
@@ -134,6 +141,11 @@ Public Class WindowNewFixture
             cbxDMXFixture.Checked = True
         Else
             RB1.Checked = True
+            RB0.Checked = False
+            RB2.Checked = False
+            RB3.Checked = False
+            numOffset.Value = 3
+            RB0.Enabled = False
             RB1.Enabled = False
             RB2.Enabled = False
             RB3.Enabled = False
@@ -177,6 +189,7 @@ Public Class WindowNewFixture
             cbxSync.Enabled = False
         ElseIf cmbDmxProtocol.Text.Contains("KiNet V1") Then
             cbxChromAsic.Checked = False
+            cbxSync.Checked = False
             cbxChromAsic.Enabled = False
             cbxSync.Enabled = False
         ElseIf cmbDmxProtocol.Text.Contains("KiNet V2") Then
