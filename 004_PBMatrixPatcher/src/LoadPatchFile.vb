@@ -184,9 +184,12 @@ Module LoadPatchFile
 
     Private Function ReadImage(ByVal path As String) As Bitmap
         Dim fs As New FileStream(path, FileMode.Open, FileAccess.Read)
-        Dim img As Image = Image.FromStream(fs)
+        Dim img As Bitmap
+        Using loadedImage As Image = Image.FromStream(fs)
+            img = New Bitmap(loadedImage)
+        End Using
         fs.Close()
-        Return CType(img, Bitmap)
+        Return img
     End Function
 
 End Module

@@ -175,21 +175,27 @@ Partial Public Class Main
                     ' a missing file leaves no cache entry and is looked for again on the next
                     ' placement.
                     fms = New FileStream(imagePath & myFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
-                    fimg = Image.FromStream(fms)
+                    Using loadedImage As Image = Image.FromStream(fms)
+                        fimg = New Bitmap(loadedImage)
+                    End Using
                     fms.Close()
                     FixturePixelImageList.Add(myFixture.Name, CType(fimg, Bitmap))
                 End If
 
                 If (Not FixturePixelSelectedImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_pxSel.png")) Then
                     fms = New FileStream(imagePath & myFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
-                    sfimg = Image.FromStream(fms)
+                    Using loadedImage As Image = Image.FromStream(fms)
+                        sfimg = New Bitmap(loadedImage)
+                    End Using
                     fms.Close()
                     FixturePixelSelectedImageList.Add(myFixture.Name, CType(sfimg, Bitmap))
                 End If
                 'Loads normal and selected matrix image for map view
                 If (Not FixtureMapImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_map.png")) Then
                     fms = New FileStream(imagePath & myFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
-                    mimg = Image.FromStream(fms)
+                    Using loadedImage As Image = Image.FromStream(fms)
+                        mimg = New Bitmap(loadedImage)
+                    End Using
                     fms.Close()
                     ' The two map lists are checked with Contains and take the image first and
                     ' the name second, the reverse of the Add order on the pixel lists above.
@@ -198,7 +204,9 @@ Partial Public Class Main
 
                 If (Not FixtureMapSelectedImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_mapSel.png")) Then
                     fms = New FileStream(imagePath & myFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
-                    smimg = Image.FromStream(fms)
+                    Using loadedImage As Image = Image.FromStream(fms)
+                        smimg = New Bitmap(loadedImage)
+                    End Using
                     fms.Close()
                     FixtureMapSelectedImageList.Add(smimg, myFixture.Name)
                 End If

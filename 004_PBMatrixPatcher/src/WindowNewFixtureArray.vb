@@ -404,7 +404,10 @@ Public Class WindowNewFixtureArray
                 If Not .FixturePixelImageList.ContainsKey(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_px.png") Then
                         Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_px.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim PxOff As Image = Drawing.Image.FromStream(filestream)
+                        Dim PxOff As Image
+                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
+                            PxOff = New Bitmap(srcimg)
+                        End Using
                         filestream.Close()
                         .FixturePixelImageList.Add(tempfixture.Name, PxOff)
                     End If
@@ -413,7 +416,10 @@ Public Class WindowNewFixtureArray
                 If Not .FixturePixelSelectedImageList.ContainsKey(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_pxSel.png") Then
                         Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_pxSel.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim PxSel As Image = Drawing.Image.FromStream(filestream)
+                        Dim PxSel As Image
+                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
+                            PxSel = New Bitmap(srcimg)
+                        End Using
                         filestream.Close()
                         .FixturePixelSelectedImageList.Add(tempfixture.Name, PxSel)
                     End If
@@ -424,7 +430,10 @@ Public Class WindowNewFixtureArray
                 If Not .FixtureMapImageList.Contains(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_map.png") Then
                         Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_map.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim MpOff As Image = Drawing.Image.FromStream(filestream)
+                        Dim MpOff As Image
+                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
+                            MpOff = New Bitmap(srcimg)
+                        End Using
                         filestream.Close()
                         .FixtureMapImageList.Add(MpOff, tempfixture.Name)
                     End If
@@ -433,7 +442,10 @@ Public Class WindowNewFixtureArray
                 If Not .FixtureMapSelectedImageList.Contains(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_mapSel.png") Then
                         Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_mapSel.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim MpSel As Image = Drawing.Image.FromStream(filestream)
+                        Dim MpSel As Image
+                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
+                            MpSel = New Bitmap(srcimg)
+                        End Using
                         filestream.Close()
                         .FixtureMapSelectedImageList.Add(MpSel, tempfixture.Name)
                     End If
