@@ -188,7 +188,7 @@ Partial Public Class Main
 
         ' ScreenCollection is 1-based and the combo box is 0-based, hence the +1. This relies on
         ' the combo items being in the same order as the collection.
-        If ComboBox1.Items.Count > 0 And Me.ScreenCollection.Count >= ComboBox1.SelectedIndex + 1 Then
+        If ComboBox1.Items.Count > 0 And ComboBox1.SelectedIndex >= 0 And Me.ScreenCollection.Count >= ComboBox1.SelectedIndex + 1 Then
             Dim Screen As OutputScreen = ScreenCollection.Item(ComboBox1.SelectedIndex + 1)
             Screen.EnableResize = ResizeToolStripButton.Checked
         End If
