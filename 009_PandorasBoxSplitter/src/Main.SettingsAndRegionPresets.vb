@@ -188,6 +188,10 @@ Partial Public Class Main
             savefile.Write(SourceImgSeqFolder & vbLf)
             savefile.Close()
         Catch ex As Exception
+            Try
+                savefile.Close()
+            Catch ex2 As Exception
+            End Try
         End Try
 
     End Sub
