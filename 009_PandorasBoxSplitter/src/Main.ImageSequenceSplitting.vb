@@ -130,9 +130,9 @@ Partial Public Class Main
                         ' The decoded image is copied into a new Bitmap before the stream is
                         ' closed. GDI+ needs the stream to stay open for as long as an image made
                         ' by FromStream is in use.
-                        Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                        origbitmap = New Bitmap(System.Drawing.Image.FromStream(fs))
-                        fs.Close()
+                        Using fs As New FileStream(filename, FileMode.Open, FileAccess.Read), img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                            origbitmap = New Bitmap(img)
+                        End Using
                     End If
 
                 Case Else
@@ -141,9 +141,9 @@ Partial Public Class Main
                     ' Any extension not listed here or in the cases above makes the input invalid.
                     If vExt.ToLower = ".gif" Or vExt.ToLower = ".jpg" Or vExt.ToLower = ".jpeg" Or vExt.ToLower = ".tif" Or vExt.ToLower = ".tiff" Or vExt.ToLower = ".png" Then
                         Try
-                            Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                            origbitmap = New Bitmap(System.Drawing.Image.FromStream(fs))
-                            fs.Close()
+                            Using fs As New FileStream(filename, FileMode.Open, FileAccess.Read), img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                                origbitmap = New Bitmap(img)
+                            End Using
 
                         Catch ex As System.Exception
                             Return False
@@ -310,7 +310,7 @@ Partial Public Class Main
                     ' VB's Mod keeps the sign of the dividend, so a negative offset has to be
                     ' shifted back by inputwidth instead of just taking the remainder.
                     If rx < 0 Then
-                        rx = inputwidth + (rx Mod inputwidth)
+                        rx = (inputwidth + (rx Mod inputwidth)) Mod inputwidth
                     End If
 
                     ' ###
@@ -319,7 +319,7 @@ Partial Public Class Main
                         ry = ry Mod (inputheight)
                     End If
                     If ry < 0 Then
-                        ry = inputheight + (ry Mod inputheight)
+                        ry = (inputheight + (ry Mod inputheight)) Mod inputheight
                     End If
 
                     ' GetPixel runs on the wrapped (rx, ry) while SetPixel runs on (i, j), which

@@ -69,12 +69,13 @@ Partial Public Class Main
 
                 Case ".bmp", ".gif", ".jpg", ".jpeg", ".tif", ".tiff", ".png" 'these .Net Framework can handle on its own.
 
-                    Dim t_fileStream As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                    ' Image.FromStream needs its stream open for as long as the image lives.
-                    ' Copying it into a new Bitmap lets the file be closed right away.
-                    Bmp = New Bitmap(System.Drawing.Image.FromStream(t_fileStream))
-
-                    t_fileStream.Close()
+                    Using t_fileStream As New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                        ' Image.FromStream needs its stream open for as long as the image lives.
+                        ' Copying it into a new Bitmap lets the file be closed right away.
+                        Using t_image As System.Drawing.Image = System.Drawing.Image.FromStream(t_fileStream)
+                            Bmp = New Bitmap(t_image)
+                        End Using
+                    End Using
                 Case Else
                     Return False
             End Select
@@ -162,11 +163,11 @@ Partial Public Class Main
                         ' gives 250, and X + w = -30 gives -30 Mod 1000 = -30, then 1000 + -30 =
                         ' 970.
                         If t_offsetX > 0 Then t_offsetX = (t_offsetX Mod t_width)
-                        If t_offsetX < 0 Then t_offsetX = t_width + (t_offsetX Mod t_width)
+                        If t_offsetX < 0 Then t_offsetX = (t_width + (t_offsetX Mod t_width)) Mod t_width
 
                         t_offsetY = Y + h
                         If t_offsetY > 0 Then t_offsetY = (t_offsetY Mod t_height)
-                        If t_offsetY < 0 Then t_offsetY = t_height + (t_offsetY Mod t_height)
+                        If t_offsetY < 0 Then t_offsetY = (t_height + (t_offsetY Mod t_height)) Mod t_height
 
                         bmpTargetData.SetPixel(w, h, bmpSourceData.GetPixel(t_offsetX, t_offsetY))
                     Next
@@ -318,11 +319,11 @@ Partial Public Class Main
 
                         t_offsetX = X + w
                         If t_offsetX > 0 Then t_offsetX = (t_offsetX Mod t_width)
-                        If t_offsetX < 0 Then t_offsetX = t_width + (t_offsetX Mod t_width)
+                        If t_offsetX < 0 Then t_offsetX = (t_width + (t_offsetX Mod t_width)) Mod t_width
 
                         t_offsetY = Y + h
                         If t_offsetY > 0 Then t_offsetY = (t_offsetY Mod t_height)
-                        If t_offsetY < 0 Then t_offsetY = t_height + (t_offsetY Mod t_height)
+                        If t_offsetY < 0 Then t_offsetY = (t_height + (t_offsetY Mod t_height)) Mod t_height
 
                         bmpTargetData.SetPixel(w, h, bmpSourceData.GetPixel(t_offsetX, t_offsetY))
                     Next

@@ -485,12 +485,12 @@ Partial Public Class Main
                         If CheckBMPFileFor32bit(imgInfo.FullName) Then
                             LoadPBbmapFile(SourceImg, imgInfo.FullName)
                         Else
-                            Dim fs As New FileStream(imgInfo.FullName, FileMode.Open, FileAccess.Read)
                             ' GDI+ needs the stream of Image.FromStream kept open for that image's
                             ' lifetime. Copying into a new Bitmap lets the stream close without
                             ' locking the file.
-                            SourceImg = New System.Drawing.Bitmap(Image.FromStream(fs))
-                            fs.Close()
+                            Using fs As New FileStream(imgInfo.FullName, FileMode.Open, FileAccess.Read), img As Image = Image.FromStream(fs)
+                                SourceImg = New System.Drawing.Bitmap(img)
+                            End Using
                         End If
                         End If
                     Case Else
@@ -502,9 +502,9 @@ Partial Public Class Main
                                 FileExt.ToLower() = ".png" Then
                             i += 1
                             If i = 1 Then
-                                Dim fs As New FileStream(imgInfo.FullName, FileMode.Open, FileAccess.Read)
-                                SourceImg = New System.Drawing.Bitmap(Image.FromStream(fs))
-                                fs.Close()
+                                Using fs As New FileStream(imgInfo.FullName, FileMode.Open, FileAccess.Read), img As Image = Image.FromStream(fs)
+                                    SourceImg = New System.Drawing.Bitmap(img)
+                                End Using
                             End If
                         End If
                 End Select

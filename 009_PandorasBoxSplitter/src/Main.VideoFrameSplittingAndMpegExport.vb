@@ -132,10 +132,10 @@ Partial Public Class Main
                     ' VB Mod keeps the sign of the dividend, so negative offsets need their own
                     ' branch. Example: width 1920 and monX -10 gives 1920 + (-10) = 1910.
                     If monX > 0 Then monX = monX Mod MonitorWidth
-                    If monX < 0 Then monX = MonitorWidth + (monX Mod MonitorWidth)
+                    If monX < 0 Then monX = (MonitorWidth + (monX Mod MonitorWidth)) Mod MonitorWidth
                     monY = targetY + Ty
                     If monY > 0 Then monY = monY Mod MonitorHeight
-                    If monY < 0 Then monY = MonitorHeight + (monY Mod MonitorHeight)
+                    If monY < 0 Then monY = (MonitorHeight + (monY Mod MonitorHeight)) Mod MonitorHeight
                     export_fastbmp.SetPixel(Tx, Ty, origin_fastbmp.GetPixel(monX, monY))
                 Next
             Next
