@@ -115,7 +115,7 @@ Public Class MultiBatchInstanceDialog
     Private Sub btnSourceFolder_Click(sender As Object, e As EventArgs) Handles btnSourceFolder.Click
         Dim fb As New FolderBrowserDialog
         Try
-            fb.SelectedPath = Main.TargetOutputFolder
+            fb.SelectedPath = Main.SourceImgSeqFolder
         Catch ex As Exception
         End Try
         If fb.ShowDialog = Windows.Forms.DialogResult.OK Then
