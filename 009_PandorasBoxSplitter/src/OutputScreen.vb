@@ -178,7 +178,7 @@ Public Class OutputScreen
         m_region(2).Rectangle = Drawing.Rectangle.Intersect(New Drawing.Rectangle(m_videoSize.Width, 0 - m_videoSize.Height, m_videoSize.Width, m_videoSize.Height), New Drawing.Rectangle(Me.m_location.X, Me.m_location.Y, Me.m_size.Width, Me.m_size.Height))
         If m_region(2).Rectangle.Width > 0 And m_region(2).Rectangle.Height > 0 Then
             m_region(2).InUse = True
-            m_region(2).Rectangle = New Drawing.Rectangle(m_videoSize.Width - m_region(2).Rectangle.X, m_videoSize.Height + m_region(2).Rectangle.Y, m_region(2).Rectangle.Width, m_region(2).Rectangle.Height)
+            m_region(2).Rectangle = New Drawing.Rectangle(m_region(2).Rectangle.X - m_videoSize.Width, m_videoSize.Height + m_region(2).Rectangle.Y, m_region(2).Rectangle.Width, m_region(2).Rectangle.Height)
         Else
             m_region(2).InUse = False
         End If
@@ -202,7 +202,7 @@ Public Class OutputScreen
         m_region(5).Rectangle = Drawing.Rectangle.Intersect(New Drawing.Rectangle(m_videoSize.Width, 0, m_videoSize.Width, m_videoSize.Height), New Drawing.Rectangle(Me.m_location.X, Me.m_location.Y, Me.m_size.Width, Me.m_size.Height))
         If m_region(5).Rectangle.Width > 0 And m_region(5).Rectangle.Height > 0 Then
             m_region(5).InUse = True
-            m_region(5).Rectangle = New Drawing.Rectangle(m_videoSize.Width - m_region(5).Rectangle.X, m_region(5).Rectangle.Y, m_region(5).Rectangle.Width, m_region(5).Rectangle.Height)
+            m_region(5).Rectangle = New Drawing.Rectangle(m_region(5).Rectangle.X - m_videoSize.Width, m_region(5).Rectangle.Y, m_region(5).Rectangle.Width, m_region(5).Rectangle.Height)
         Else
             m_region(5).InUse = False
         End If
@@ -225,7 +225,7 @@ Public Class OutputScreen
         m_region(8).Rectangle = Drawing.Rectangle.Intersect(New Drawing.Rectangle(m_videoSize.Width, m_videoSize.Height, m_videoSize.Width, m_videoSize.Height), New Drawing.Rectangle(Me.m_location.X, Me.m_location.Y, Me.m_size.Width, Me.m_size.Height))
         If m_region(8).Rectangle.Width > 0 And m_region(8).Rectangle.Height > 0 Then
             m_region(8).InUse = True
-            m_region(8).Rectangle = New Drawing.Rectangle(m_videoSize.Width - m_region(8).Rectangle.X, m_region(8).Rectangle.Y - m_videoSize.Height, m_region(8).Rectangle.Width, m_region(8).Rectangle.Height)
+            m_region(8).Rectangle = New Drawing.Rectangle(m_region(8).Rectangle.X - m_videoSize.Width, m_region(8).Rectangle.Y - m_videoSize.Height, m_region(8).Rectangle.Width, m_region(8).Rectangle.Height)
         Else
             m_region(8).InUse = False
         End If
