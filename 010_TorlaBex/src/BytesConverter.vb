@@ -98,10 +98,10 @@ Module BytesConverter
                 Next
 
                 For l As Integer = 0 To SrcBytes.Length - 1
-                    ' The "d" test runs before the "h" test, so a token with both letters is read
-                    ' as decimal. The control names are upper case, so they never match either
+                    ' The "d" test only matches a leading "d", so a hex token such as "h0d" reaches
+                    ' the "h" test. The control names are upper case, so they never match either
                     ' test.
-                    If SrcBytes(l).Contains("d") Then
+                    If SrcBytes(l).StartsWith("d", StringComparison.Ordinal) Then
                         ' The first character is the prefix and the rest is the number, e.g. "d13"
                         ' gives 13.
                         Dim TestByteString As Integer = CInt(SrcBytes(l).Substring(1))
