@@ -24,12 +24,15 @@ Module ImportFBXSDK
             FBXSDK.LoadFile(iArr(0))
         Catch ex As Exception
             Sellaza.Tools.Ui.MsgBox.Show(ex.ToString)
+            Try
+                FBXSDK.ShutDownSDK()
+            Catch shutEx As Exception
+            End Try
             Return False
         End Try
 
         Dim ObjCount As Integer = FBXSDK.GetObjectCount
-        ' With no objects reported, the loop still runs once, for object 1.
-        If ObjCount = 0 Then ObjCount = 1
+        ' With no objects reported, the object loops do not run.
 
         Dim scalef As Double = 1.0
         Dim ox As Double = 0.0
@@ -39,7 +42,13 @@ Module ImportFBXSDK
         If askforscaling Then
             Dim ImpScaleForm As New ImportFBXRescale
             ' Cancelling leaves the function with False before any mesh is touched.
-            If ImpScaleForm.ShowDialog(General.toolbox) <> Windows.Forms.DialogResult.OK Then Exit Function
+            If ImpScaleForm.ShowDialog(General.toolbox) <> Windows.Forms.DialogResult.OK Then
+                Try
+                    FBXSDK.ShutDownSDK()
+                Catch ex As Exception
+                End Try
+                Exit Function
+            End If
             iscalefactor = ImpScaleForm.Factor
             scalef = iscalefactor
         End If
@@ -121,7 +130,7 @@ Module ImportFBXSDK
                             Dim TPoint As Point3D = New Point3D(vx, vy, vz)
                             Dim NPoint As Point3D = tmat.Transform(TPoint)
 
-                            MeshSG.Positions.Add(New Point3D(NPoint.X * scalef + ox, NPoint.Y * scalef + oy, NPoint.Z * scalef + oz))
+                            MeshSG.Positions.Add(New Point3D(NPoint.X, NPoint.Y, NPoint.Z))
                             Dim TNormal As New Vector3D(nx, ny, nz)
                             ' Transforming a Vector3D ignores the translation row; the result is
                             ' renormalized because scale in the matrix changes its length.
@@ -282,9 +291,10 @@ Module ImportFBXSDK
                                                       tmat.M44)
 
 
-                ' This mode reads every vertex of every face, with no vertex-count check.
+                ' This mode reads only faces with three vertices; other faces are skipped.
                 For i = 0 To numpoly - 1
                     Dim nverts As Integer = FBXSDK.GetObjectPolyVertexCount(objnr, i)
+                    If nverts <> 3 Then Continue For
 
                     For j = 0 To nverts - 1
                         FBXSDK.GetObjectVertex(objnr, i, j, vx, vy, vz, nx, ny, nz, tu, tv)
