@@ -25,7 +25,7 @@ Public Class LensDistortionOverlay
         e.Graphics.Clear(Color.Black)
         Select Case m_paintstate
             Case 0
-                If bmpLens Is Nothing Then Return
+                If bmpVP3D Is Nothing Then Return
                 e.Graphics.DrawImageUnscaled(bmpVP3D, 0, 0)
             Case 1
                 If bmpLens Is Nothing Then Return
@@ -59,7 +59,7 @@ Public Class LensDistortionOverlay
     Private Sub Test_Dialog_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         ' Every show or hide resets to the lens-correction view.
         m_paintstate = 1
-        btnClose.Location = New Point(Me.Location.X + Me.Width - 12 - btnClose.Width, Me.Location.Y + 12)
+        btnClose.Location = New Point(Me.Width - 12 - btnClose.Width, 12)
     End Sub
 
     Private Sub LensDistortionOverlay_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
