@@ -60,7 +60,9 @@ Public Class MaskCanvas
         ' The background starts as a white bitmap of the warp size. ICMask and ICCur are resized
         ' to the warp area, replacing the form size set in initCanvas.
         MaskBGbitmap = New Bitmap(TorlaBex.WarpWidth, TorlaBex.WarpHeight)
-        Graphics.FromImage(MaskBGbitmap).Clear(System.Drawing.Color.White)
+        Using g As Graphics = Graphics.FromImage(MaskBGbitmap)
+            g.Clear(System.Drawing.Color.White)
+        End Using
         ICMask.Width = TorlaBex.WarpWidth
         ICMask.Height = TorlaBex.WarpHeight
         canvasgrid.Children.Add(ICMask)
@@ -313,9 +315,9 @@ Public Class MaskCanvas
                 Dim tmpwmaskheightratio As Double = (TorlaBex.ConnectedResolution.Height / TorlaBex.ConnectedResolution.Width) * ICMask.Width
                 Dim tfy As Double = ((ICMask.Height / tmpwmaskheightratio) * tfx)
 
-                ' MaskSize.Width already includes MaskStechFactor here. The cursor sizes below
-                ' multiply by it again, and by MaskCurSizeFactor.
-                MaskSize = New Size(tfx * MaskStechFactor, tfy)
+                ' MaskSize.Width does not include MaskStechFactor here. The cursor sizes below
+                ' multiply by it, and by MaskCurSizeFactor.
+                MaskSize = New Size(tfx, tfy)
                 CurCircular.Width = MaskSize.Width * MaskStechFactor * MaskCurSizeFactor
                 CurCircular.Height = MaskSize.Height * MaskCurSizeFactor
                 CurSquare.Width = MaskSize.Width * MaskStechFactor * MaskCurSizeFactor
@@ -425,7 +427,7 @@ Public Class MaskCanvas
         Dim hBmp As IntPtr
         ' GetHbitmap composites the alpha over the given colour. The resulting GDI handle has to
         ' be released with DeleteObject, which is done below.
-        If bwcolor Then hBmp = bl.GetHbitmap(System.Drawing.Color.Black) Else hBmp = bl.GetHbitmap(System.Drawing.Color.White)
+        If bwcolor Then hBmp = bl.GetHbitmap(System.Drawing.Color.White) Else hBmp = bl.GetHbitmap(System.Drawing.Color.Black)
         Dim sizeOptions As Int32Rect = New System.Windows.Int32Rect(0, 0, bSize, bSize)
         MaskSrc = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBmp, IntPtr.Zero, sizeOptions, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
         TorlaBex.DeleteObject(hBmp)
