@@ -122,6 +122,9 @@ Module NatNet
             m_OthermarkersCount = System.BitConverter.ToInt32(pData, m_readindex)
             m_readindex += 4
 
+            ' The corner arrays are filled only once all four markers are known to be present.
+            If m_OthermarkersCount = 4 AndAlso Not CanRead(pData, 4 * 12) Then Exit Sub
+
 
             For i = 0 To m_OthermarkersCount - 1
 
