@@ -103,7 +103,7 @@ Public Class RelativeRotationEditor
                         opx = fx
                         opy = fy
                         opz = fz
-                        tacd = -numZ.Value
+                        tacd = numZ.Value
 
 
                     End If
@@ -171,7 +171,7 @@ Public Class RelativeRotationEditor
                         ' same distance from the centre.
                         chypo1 = Sqrt(dx ^ 2 + dy ^ 2)
 
-                        theta = theta + CDec(numZ.Value)
+                        theta = theta + tacd
 
                         dfy = (Sin((theta / 180) * PI) * chypo1)
                         dfx = (Cos((theta / 180) * PI) * chypo1)
@@ -190,7 +190,7 @@ Public Class RelativeRotationEditor
                         ' Second quadrant, 180 - theta. Example: dx = -3, dy = 4 gives 126.87.
                         theta = 90 + (90 - theta)
                         chypo1 = Sqrt(dx ^ 2 + dy ^ 2)
-                        theta = theta + CDec(numZ.Value)
+                        theta = theta + tacd
 
                         dfy = (Sin((theta / 180) * PI) * chypo1)
                         dfx = (Cos((theta / 180) * PI) * chypo1)
@@ -205,7 +205,7 @@ Public Class RelativeRotationEditor
                         ' Third quadrant, 180 + theta. Example: dx = -3, dy = -4 gives 233.13.
                         theta = 180 + theta
                         chypo1 = Sqrt(dx ^ 2 + dy ^ 2)
-                        theta = theta + CDec(numZ.Value)
+                        theta = theta + tacd
 
                         dfy = (Sin((theta / 180) * PI) * chypo1)
                         dfx = (Cos((theta / 180) * PI) * chypo1)
@@ -223,7 +223,7 @@ Public Class RelativeRotationEditor
                         ' dx = 3, dy = -4 gives 306.87.
                         theta = 270 + (90 - theta)
                         chypo1 = Sqrt(dx ^ 2 + dy ^ 2)
-                        theta = theta + CDec(numZ.Value)
+                        theta = theta + tacd
 
                         dfy = (Sin((theta / 180) * PI) * chypo1)
                         dfx = (Cos((theta / 180) * PI) * chypo1)
@@ -239,6 +239,18 @@ Public Class RelativeRotationEditor
                         TorlaBex.InP(i, j).y = opy
                         TorlaBex.InP(i, j).z = opz
 
+                    End If
+
+                    If cbxY.Checked = True Then
+                        TorlaBex.InP(i, j).x = opx
+                        TorlaBex.InP(i, j).y = opz
+                        TorlaBex.InP(i, j).z = opy
+                    End If
+
+                    If cbxX.Checked = True Then
+                        TorlaBex.InP(i, j).x = opz
+                        TorlaBex.InP(i, j).y = opx
+                        TorlaBex.InP(i, j).z = opy
                     End If
 
 
