@@ -498,45 +498,49 @@ Module SolvoTo
 
         ' 2048×128 pixels × 4 bytes hold 1,048,576 bytes, which is 65,536 vertices. Records past
         ' that are not written, and unused pixels stay zero.
-        Dim bmp As New System.Drawing.Bitmap(2048, 128)
-        Dim fastBmp As New BitmapProcessing.FastBitmap(bmp)
-        fastBmp.LockImage()
+        Using bmp As New System.Drawing.Bitmap(2048, 128)
+            Dim fastBmp As New BitmapProcessing.FastBitmap(bmp)
+            fastBmp.LockImage()
+            Try
 
-        Dim bytesByPix As Integer = Math.Round(myArr.Length / 4)
-        Dim myB, myG, myR, myA As Byte
-        Dim pixIdx As Integer = 0
+                Dim bytesByPix As Integer = Math.Round(myArr.Length / 4)
+                Dim myB, myG, myR, myA As Byte
+                Dim pixIdx As Integer = 0
 
-        Dim myExit = False
-        For y As Integer = 0 To 127
-            If myExit Then Exit For
-            For x As Integer = 0 To 2047
+                Dim myExit = False
+                For y As Integer = 0 To 127
+                    If myExit Then Exit For
+                    For x As Integer = 0 To 2047
 
-                ' This needs at least one vertex, because an empty array fails on this read.
-                myB = myArr(pixIdx)
-                pixIdx += 1
-                myG = myArr(pixIdx)
-                pixIdx += 1
-                myR = myArr(pixIdx)
-                pixIdx += 1
-                myA = myArr(pixIdx)
-                pixIdx += 1
+                        ' This needs at least one vertex, because an empty array fails on this read.
+                        myB = myArr(pixIdx)
+                        pixIdx += 1
+                        myG = myArr(pixIdx)
+                        pixIdx += 1
+                        myR = myArr(pixIdx)
+                        pixIdx += 1
+                        myA = myArr(pixIdx)
+                        pixIdx += 1
 
-                ' FromArgb takes A, R, G, B, so the bytes land in memory as B, G, R, A, the same
-                ' order as the array.
-                fastBmp.SetPixel(x, y, Color.FromArgb(myA, myR, myG, myB))
+                        ' FromArgb takes A, R, G, B, so the bytes land in memory as B, G, R, A, the same
+                        ' order as the array.
+                        fastBmp.SetPixel(x, y, Color.FromArgb(myA, myR, myG, myB))
 
-                ' The array length is always a multiple of 16, so this matches exactly after the
-                ' fourth pixel of the last record.
-                If pixIdx = myArr.Length Then
-                    myExit = True
-                    Exit For
-                End If
+                        ' The array length is always a multiple of 16, so this matches exactly after the
+                        ' fourth pixel of the last record.
+                        If pixIdx = myArr.Length Then
+                            myExit = True
+                            Exit For
+                        End If
 
-            Next
-        Next
-        fastBmp.UnlockImage()
+                    Next
+                Next
+            Finally
+                fastBmp.UnlockImage()
+            End Try
 
-        bmp.Save(filename)
+            bmp.Save(filename)
+        End Using
 
     End Sub
 
