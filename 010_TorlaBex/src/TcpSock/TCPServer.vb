@@ -177,6 +177,11 @@ Public Class TCPServer
         'Start a TCP/IP client and connect to a remote server
         m_TCPClientOnlyModeThread = New Threading.Thread(AddressOf TCPClient)
         m_TCPClientOnlyModeThread.Name = "TCPClientOnlyModeThread on IP " & IP & " on Port " & Port.ToString
+        ' Clears any earlier stop request, including one left by StopConnection while this mode
+        ' was not running.
+        SyncLock Me
+            m_StopClientOnlyMode = False
+        End SyncLock
         m_TCPClientOnlyModeThread.Start()
 
         ' Set once the thread is started, not when a connection exists. It is cleared only by
@@ -249,7 +254,7 @@ Public Class TCPServer
                 SocketType.Stream, ProtocolType.Tcp)
 
             'Declare the socketoption before starting the TCP listener
-            If m_NoDelay Then listener.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Debug, 1)
+            If m_NoDelay Then listener.SetSocketOption(SocketOptionLevel.Tcp, SocketOptionName.NoDelay, 1)
 
         Catch
             RaiseStatusEvent("Server could not be started. Check Port settings.")
@@ -268,6 +273,7 @@ Public Class TCPServer
             listener.Bind(localEndPoint)
             listener.Listen(32)
         Catch
+            listener.Close()
             MsgBox.Show("Could not create Server, Port " & m_Port & " is already in use.", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             Exit Sub
         End Try
@@ -281,50 +287,57 @@ Public Class TCPServer
         RaiseStatusEvent("Server on Port" & m_Port & " started - Client count: " & ClientCount)
         RaiseConnectionCountEvent(ClientCount)
         While True
+            Dim stopServer As Boolean = False
             SyncLock Me
-                ' The kill flag is never reset. This thread then leaves without closing the
-                ' listener or the clients and without changing State. Any later multi-client start
-                ' on this instance ends on its first pass.
+                ' The kill flag is never reset. This thread then shuts down the listener and the
+                ' clients as for a stop. Any later multi-client start on this instance ends on its
+                ' first pass.
                 If m_KillMultiClientServerMode = True Then
-                    Exit While
+                    stopServer = True
                 End If
                 ' The flag is reset when consumed so that a new StartMultiClientServerMode can
                 ' run. A flag set while no server was running stays set and stops the next server
                 ' at once.
                 If m_StopMultiClientServerMode Then
                     m_StopMultiClientServerMode = False
-                    ' stop server, shutdown Client connections
-                    Try
-                        ' Shutdown on a listening socket normally throws because it has no
-                        ' connection, hence the empty catch.
-                        listener.Shutdown(SocketShutdown.Both)
-                    Catch
-                    End Try
-                    listener.Close()
-                    listener = Nothing
-                    For i As Integer = 0 To Clients.Count - 1
-                        If Not Clients.Item(i) Is Nothing Then
-
-                            CType(Clients.Item(i), TcpSock).tcpSock.Shutdown(SocketShutdown.Both)
-                            CType(Clients.Item(i), TcpSock).tcpSock.Close()
-                            Console.WriteLine("Client {0} disconnected.", i)
-                            ClientCount -= 1
-                            RaiseStatusEvent("Client " & CType(Clients.Item(i), TcpSock).tcpClientIP.ToString & " disconnected, client count " & ClientCount)
-                            RaiseStatusEvent("remove" & CType(Clients.Item(i), TcpSock).tcpClientIP.ToString)
-                            RaiseConnectionCountEvent(ClientCount)
-                            Clients.Item(i) = Nothing
-
-                        End If
-                    Next
-
-                    State = "Stopped"
-                    Console.WriteLine("MultiClientServer on Port " & m_Port & " disposed.")
-                    RaiseStatusEvent("Server on Port" & m_Port & "stopped.")
-                    ' -1 tells handlers the server stopped, as opposed to zero connected clients.
-                    RaiseConnectionCountEvent(-1)
-                    Exit While
+                    stopServer = True
                 End If
             End SyncLock
+
+            If stopServer Then
+                ' stop server, shutdown Client connections
+                Try
+                    ' Shutdown on a listening socket normally throws because it has no
+                    ' connection, hence the empty catch.
+                    listener.Shutdown(SocketShutdown.Both)
+                Catch
+                End Try
+                listener.Close()
+                listener = Nothing
+                For i As Integer = 0 To Clients.Count - 1
+                    If Not Clients.Item(i) Is Nothing Then
+
+                        CType(Clients.Item(i), TcpSock).tcpSock.Shutdown(SocketShutdown.Both)
+                        CType(Clients.Item(i), TcpSock).tcpSock.Close()
+                        Console.WriteLine("Client {0} disconnected.", i)
+                        ClientCount -= 1
+                        RaiseStatusEvent("Client " & CType(Clients.Item(i), TcpSock).tcpClientIP.ToString & " disconnected, client count " & ClientCount)
+                        RaiseStatusEvent("remove" & CType(Clients.Item(i), TcpSock).tcpClientIP.ToString)
+                        RaiseConnectionCountEvent(ClientCount)
+                        Clients.Item(i) = Nothing
+
+                    End If
+                Next
+
+                SyncLock Me
+                    State = "Stopped"
+                End SyncLock
+                Console.WriteLine("MultiClientServer on Port " & m_Port & " disposed.")
+                RaiseStatusEvent("Server on Port" & m_Port & "stopped.")
+                ' -1 tells handlers the server stopped, as opposed to zero connected clients.
+                RaiseConnectionCountEvent(-1)
+                Exit While
+            End If
 
             ' check incoming connections
             If listener.Poll(0, SelectMode.SelectRead) Then
@@ -449,7 +462,7 @@ Public Class TCPServer
             listener = New Socket(localEndPoint.Address.AddressFamily, _
                 SocketType.Stream, ProtocolType.Tcp)
             'Declare the socketoption before starting the TCP listener
-            If m_NoDelay Then listener.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Debug, 1)
+            If m_NoDelay Then listener.SetSocketOption(SocketOptionLevel.Tcp, SocketOptionName.NoDelay, 1)
 
         Catch
             RaiseStatusEvent("Server could not be started. Check Port settings.")
@@ -465,6 +478,7 @@ Public Class TCPServer
             listener.Bind(localEndPoint)
             listener.Listen(0)
         Catch e As Exception
+            listener.Close()
             RaiseStatusEvent("Could not create Server, Port " & m_Port & " is already in use.")
             Exit Sub
         End Try
@@ -493,7 +507,6 @@ Public Class TCPServer
                     End If
                     State = "Stopped"
                     Console.WriteLine("SingleClientServer on Port " & m_Port & " disposed.")
-                    RaiseStatusEvent("Server on Port " & m_Port & " stopped.")
                     Exit While
                 End If
             End SyncLock
@@ -553,6 +566,8 @@ Public Class TCPServer
             'Impose a break time, otherwise the 3D visualization will stutter a lot
             Threading.Thread.Sleep(2)
         End While
+        ' Raised once the lock is released, as a handler on the GUI thread may take it.
+        RaiseStatusEvent("Server on Port " & m_Port & " stopped.")
 
     End Sub
 
@@ -602,12 +617,12 @@ Public Class TCPServer
         Console.WriteLine("Trying to connect to IP " & m_IP & " on Port " & m_Port)
         RaiseStatusEvent("Waiting for connection...")
 
-        ' Clears any earlier stop request, including one left by StopConnection while this mode
-        ' was not running.
-        m_StopClientOnlyMode = False
+        Dim stopped As Boolean = False
         While True
             SyncLock Me
-                If m_StopClientOnlyMode Then
+                ' A later StartClientOnlyMode clears the stop flag, so a thread it replaced stops
+                ' by itself.
+                If m_StopClientOnlyMode OrElse m_TCPClientOnlyModeThread IsNot Threading.Thread.CurrentThread Then
                     ' stop client, shutdown server connection
                     If Not server Is Nothing Then
                         server.Close()
@@ -615,8 +630,7 @@ Public Class TCPServer
                     End If
                     State = "Stopped"
                     Console.WriteLine("Client on Port " & m_Port & " disposed.")
-                    RaiseStatusEvent("Client stopped.")
-                    RaiseClientConnectedEvent(False)
+                    stopped = True
                     Exit While
                 End If
             End SyncLock
@@ -628,7 +642,7 @@ Public Class TCPServer
             If server Is Nothing Then
                 Try
                     server = New Socket(localEndPoint.Address.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
-                    If m_NoDelay Then server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Debug, 1)
+                    If m_NoDelay Then server.SetSocketOption(SocketOptionLevel.Tcp, SocketOptionName.NoDelay, 1)
                     server.Connect(m_IP, m_Port)
                     SyncLock Me
                         State = "Connected"
@@ -637,6 +651,7 @@ Public Class TCPServer
                     RaiseStatusEvent("Client connected.")
                     RaiseClientConnectedEvent(True)
                 Catch ex As Exception
+                    If server IsNot Nothing Then server.Close()
                     server = Nothing
                 End Try
             End If
@@ -670,11 +685,7 @@ Public Class TCPServer
                         ' disconnect. With Available = 5 the array is data(4), five bytes.
                         avail = server.Available
                         Dim data(avail - 1) As Byte
-                        Try
-                            avail = server.Receive(data, 0, avail, SocketFlags.Partial)
-                        Catch
-                            ' something went wrong?
-                        End Try
+                        avail = server.Receive(data, 0, avail, SocketFlags.None)
 
                         ' Only the array length decides here, not the count that Receive returned.
                         If data.Length > 0 Then
@@ -712,6 +723,11 @@ Public Class TCPServer
             'Impose a break time, otherwise the 3D visualization will stutter a lot
             Threading.Thread.Sleep(2)
         End While
+        ' Raised once the lock is released, as a handler on the GUI thread may take it.
+        If stopped Then
+            RaiseStatusEvent("Client stopped.")
+            RaiseClientConnectedEvent(False)
+        End If
     End Sub
 
     Private m_TCPMulitClientServerThread As Threading.Thread
