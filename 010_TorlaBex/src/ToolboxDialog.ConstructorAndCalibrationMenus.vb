@@ -93,13 +93,14 @@ Partial Public Class ToolboxDialog
     End Sub
 
     ''' <summary>
-    ''' CloseMainWindow only posts a close request to every other process on the machine that has a
-    ''' main window. Nothing waits for them to close before ExitWarper runs.
+    ''' CloseMainWindow only posts a close request to every other running instance of this program
+    ''' that has a main window. Nothing waits for them to close before ExitWarper runs.
     ''' </summary>
     Private Sub ExitAll()
         Dim currentProcess As Integer = System.Diagnostics.Process.GetCurrentProcess.Id
+        Dim currentName As String = System.Diagnostics.Process.GetCurrentProcess.ProcessName
         For Each proc As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
-            If proc.Id <> currentProcess Then
+            If proc.Id <> currentProcess AndAlso proc.ProcessName = currentName Then
                 proc.CloseMainWindow()
             End If
         Next
