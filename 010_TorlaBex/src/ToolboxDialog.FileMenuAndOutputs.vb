@@ -36,6 +36,7 @@ Partial Public Class ToolboxDialog
                     If TorlaBex.isConnected Then TorlaBex.UpdateOutP(X, Y, 0, 0)
                     If TorlaBex.MeshCol.Contains(TorlaBex.CurrentMeshName) Then CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).OutP(X, Y).xoffset = 0
                     If TorlaBex.MeshCol.Contains(TorlaBex.CurrentMeshName) Then CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).OutP(X, Y).yoffset = 0
+                    If TorlaBex.MeshCol.Contains(TorlaBex.CurrentMeshName) Then CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).OutP(X, Y).zoffset = 0
 
                     If TorlaBex.MeshCol.Contains(TorlaBex.CurrentMeshName) Then CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).OutP(X, Y).u = (X * 1) / TorlaBex.ResolutionX
                     If TorlaBex.MeshCol.Contains(TorlaBex.CurrentMeshName) Then CType(TorlaBex.MeshCol(TorlaBex.CurrentMeshName), MeshItem).OutP(X, Y).v = 1 - (Y * 1) / TorlaBex.ResolutionY
@@ -213,12 +214,13 @@ Partial Public Class ToolboxDialog
         Dim currentDir As New System.IO.DirectoryInfo(Application.StartupPath)
 
         For Each tmpfile As System.IO.FileInfo In currentDir.GetFiles
-            If tmpfile.FullName.Contains("tmp_") Then System.IO.File.Delete(tmpfile.FullName)
+            If tmpfile.Name.Contains("tmp_") Then System.IO.File.Delete(tmpfile.FullName)
         Next
 
         Dim fileNames As String = ""
 
         Dim Item As Integer = 1
+        Dim firstobject As String = TorlaBex.CurrentMeshName
 
         For Each obj As MeshItem In TorlaBex.MeshCol
 
@@ -247,13 +249,14 @@ Partial Public Class ToolboxDialog
         Next
 
         TorlaBex.UpdateCurrentWarpItem(TorlaBex.CurrentMeshName)
+        TorlaBex.SwitchObj(firstobject)
         Dim splitnames() As String = fileNames.Split("|")
         ReDim Preserve splitnames(splitnames.Length - 2)
 
         mergeDxFiles.ExportMergeAllDx(SaveFileName, splitnames, NotifyPB)
 
         For Each tmpfile As System.IO.FileInfo In currentDir.GetFiles
-            If tmpfile.FullName.Contains("tmp_") Then System.IO.File.Delete(tmpfile.FullName)
+            If tmpfile.Name.Contains("tmp_") Then System.IO.File.Delete(tmpfile.FullName)
         Next
 
     End Sub
