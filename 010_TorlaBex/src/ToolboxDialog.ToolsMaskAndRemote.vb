@@ -30,9 +30,12 @@ Partial Public Class ToolboxDialog
         ' Cleared so the dialog does not offer the previously chosen name.
         TorlaBex.sfile.FileName = ""
         If TorlaBex.sfile.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If Not StoreMask(TorlaBex.sfile.FileName.ToString()) Then
+                Sellaza.Tools.Ui.MsgBox.Show("The mask could not be saved to " & TorlaBex.sfile.FileName.ToString())
+                Exit Sub
+            End If
             ' Stored as the path that later automatic outputs reuse.
             TorlaBex.CurrentSavePath = TorlaBex.sfile.FileName.ToString()
-            StoreMask(TorlaBex.sfile.FileName.ToString())
 
             'send output file path to applet for automatic input to 3ds max database
             PBAutomation.AutoAddContentFromLocalNodeW(TorlaBex.sfile.FileName.ToString())
@@ -40,8 +43,8 @@ Partial Public Class ToolboxDialog
 
     End Sub
 
-    'generate and save the mask
-    Sub StoreMask(ByVal lfile As String)
+    'generate and save the mask; False when the file could not be written
+    Function StoreMask(ByVal lfile As String) As Boolean
 
         'capture as RenderTargetBitmap
         Dim sourceBitmap As New RenderTargetBitmap(MaskCanvas.ICMask.Width, MaskCanvas.ICMask.Height, 96, 96, System.Windows.Media.PixelFormats.Pbgra32)
@@ -73,6 +76,7 @@ Partial Public Class ToolboxDialog
 
         ' The canvas size can differ from the warp output size. In that case the mask is stretched
         ' to WarpWidth x WarpHeight so the saved PNG matches the warp resolution.
+        Dim saved As Boolean = True
         If TorlaBex.WarpWidth <> MaskCanvas.ICMask.Width Or TorlaBex.WarpHeight <> MaskCanvas.ICMask.Height Then
             Dim tempbitmap As New Bitmap(TorlaBex.WarpWidth, TorlaBex.WarpHeight)
             Dim g As Graphics = Graphics.FromImage(tempbitmap)
@@ -80,6 +84,7 @@ Partial Public Class ToolboxDialog
             Try
                 tempbitmap.Save(lfile, System.Drawing.Imaging.ImageFormat.Png)
             Catch
+                saved = False
             End Try
             tempbitmap.Dispose()
             g.Dispose()
@@ -87,6 +92,7 @@ Partial Public Class ToolboxDialog
             Try
                 temp.Save(lfile, System.Drawing.Imaging.ImageFormat.Png)
             Catch
+                saved = False
             End Try
 
         End If
@@ -96,8 +102,9 @@ Partial Public Class ToolboxDialog
         ' each export are reclaimed before returning.
         GC.Collect()
         GC.WaitForPendingFinalizers()
+        Return saved
 
-    End Sub
+    End Function
 
     'get Bitmap of mask from screen (not from inputs array)
     Public Function GetMaskBitmap() As Bitmap
@@ -154,7 +161,7 @@ Partial Public Class ToolboxDialog
                 ' Same row and column indexing as the mask capture, here with the host width as
                 ' the row length.
                 indx = yy * TorlaBex.host.Width * 4 + xx * 4
-                outimg.SetPixel(xx, yy, Color.FromArgb(bPixels(indx), bPixels(indx + 1), bPixels(indx + 2), bPixels(indx + 3)))
+                outimg.SetPixel(xx, yy, Color.FromArgb(bPixels(indx + 3), bPixels(indx + 2), bPixels(indx + 1), bPixels(indx)))
             Next xx
         Next yy
         outimg.UnlockImage()
