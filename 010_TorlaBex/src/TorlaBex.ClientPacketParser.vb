@@ -353,7 +353,7 @@ Partial Public Class TorlaBex
                                 Case "ShowBorder"
                                     toolbox.cbxBorder.Checked = True
                                     Border = True
-                                    wpfgrid.Children.Add(VPBorder) 'add border
+                                    If Not wpfgrid.Children.Contains(VPBorder) Then wpfgrid.Children.Add(VPBorder) 'add border
                                 Case "HideBorder"
                                     toolbox.cbxBorder.Checked = False
                                     Border = False
