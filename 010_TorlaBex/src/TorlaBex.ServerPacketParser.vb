@@ -113,16 +113,16 @@ Partial Public Class TorlaBex
                                     changesmade = True
                                 Case "SetFFD"
                                     Try
-                                        InP(CInt(mList(2)), CInt(mList(3))).x = CDbl(mList(4))
-                                        InP(CInt(mList(2)), CInt(mList(3))).y = CDbl(mList(5))
+                                        InP(CInt(mList(2)), CInt(mList(3))).x = Double.Parse(mList(4), CultureInfo.InvariantCulture)
+                                        InP(CInt(mList(2)), CInt(mList(3))).y = Double.Parse(mList(5), CultureInfo.InvariantCulture)
                                         changesmade = True
                                     Catch ex As Exception
                                     End Try
 
                                 Case "SetMesh"
                                     Try
-                                        OutP(CInt(mList(2)), CInt(mList(3))).xoffset = CDbl(mList(4))
-                                        OutP(CInt(mList(2)), CInt(mList(3))).yoffset = CDbl(mList(5))
+                                        OutP(CInt(mList(2)), CInt(mList(3))).xoffset = Double.Parse(mList(4), CultureInfo.InvariantCulture)
+                                        OutP(CInt(mList(2)), CInt(mList(3))).yoffset = Double.Parse(mList(5), CultureInfo.InvariantCulture)
                                         changesmade = True
                                     Catch ex As Exception
                                     End Try
@@ -142,8 +142,8 @@ Partial Public Class TorlaBex
                                     OutP(CInt(mList(2)), CInt(mList(3))).xoffset = Double.Parse(mList(4), CultureInfo.InvariantCulture) / ConnectedResolution.Width * WarpWidth
                                     OutP(CInt(mList(2)), CInt(mList(3))).yoffset = Double.Parse(mList(5), CultureInfo.InvariantCulture) / ConnectedResolution.Height * WarpHeight
                                     OutP(CInt(mList(2)), CInt(mList(3))).NotInUse = CBool(mList(6))
-                                    OutP(CInt(mList(2)), CInt(mList(3))).u = CDbl(mList(7))
-                                    OutP(CInt(mList(2)), CInt(mList(3))).v = CDbl(mList(8))
+                                    OutP(CInt(mList(2)), CInt(mList(3))).u = Double.Parse(mList(7), CultureInfo.InvariantCulture)
+                                    OutP(CInt(mList(2)), CInt(mList(3))).v = Double.Parse(mList(8), CultureInfo.InvariantCulture)
                                 Case "ResetFFDPoint"
                                     InP(CInt(mList(2)), CInt(mList(3))).x = Double.Parse(mList(4), CultureInfo.InvariantCulture) / ConnectedResolution.Width * WarpWidth
                                     InP(CInt(mList(2)), CInt(mList(3))).y = Double.Parse(mList(5), CultureInfo.InvariantCulture) / ConnectedResolution.Height * WarpHeight
@@ -213,13 +213,18 @@ Partial Public Class TorlaBex
 
                                         ReDim ServerMaskBytes(ServerMaskSize.Width * ServerMaskSize.Height * 4) ' pixels * Bits per Pixel/ 8. 
                                         ServerReceiveMode = ReceiveMode.MaskBytes
+                                        ' The lead byte stays 0, as when the header arrives alone, and this packet's
+                                        ' pixel bytes follow it. The reader then takes each grey pixel's B, G, R as
+                                        ' its R, G, B and the alpha byte before them as A.
                                         Dim remainingBytes(Rbytes.Length - (b + 1)) As Byte
-                                        Dim C = 0
+                                        Dim C = 1
                                         For A = (b + 1) To Rbytes.Length - 1
                                             remainingBytes(C) = Rbytes(A)
                                             C += 1
                                         Next
                                         ServerReceiveMaskBytes(remainingBytes)
+                                        'the remaining bytes of this packet belong to the mask
+                                        b = Rbytes.Length - 1
                                     End If
 
                             End Select
