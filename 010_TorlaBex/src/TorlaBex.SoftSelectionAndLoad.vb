@@ -47,21 +47,22 @@ Partial Public Class TorlaBex
             dist2 = Distance3D(LastmeshHitResult.PointHit.X, LastmeshHitResult.PointHit.Y, LastmeshHitResult.PointHit.Z, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex2).X, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex2).Y, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex2).Z)
             dist3 = Distance3D(LastmeshHitResult.PointHit.X, LastmeshHitResult.PointHit.Y, LastmeshHitResult.PointHit.Z, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex3).X, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex3).Y, DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(LastmeshHitResult.VertexIndex3).Z)
 
-            ' These comparisons are strict, so when two corners are equally near none of the three
-            ' tests passes and v keeps 0.
-            If (dist1 < dist2 And dist1 < dist3) Then v = LastmeshHitResult.VertexIndex1
-            If (dist2 < dist1 And dist2 < dist3) Then v = LastmeshHitResult.VertexIndex2
+            ' When two corners are equally near, the one with the lower position in the triangle
+            ' order is taken.
+            If (dist1 <= dist2 And dist1 <= dist3) Then v = LastmeshHitResult.VertexIndex1
+            If (dist2 < dist1 And dist2 <= dist3) Then v = LastmeshHitResult.VertexIndex2
             If (dist3 < dist2 And dist3 < dist1) Then v = LastmeshHitResult.VertexIndex3
 
             Dim avert As New XYZVector
             avert.Vertex3dsID = v
             avert.selected = True
             ' Out3dsSelectedVertices is keyed by the vertex index as a string, and Collection.Add
-            ' with an existing key throws, hence this test. An entry already present keeps its
-            ' flags, so a vertex stored earlier as soft-selected is not switched to selected.
-            If Not DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Contains(v.ToString) Then
-                DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Add(avert, v.ToString)
+            ' with an existing key throws, hence this test. An entry already present is replaced,
+            ' so a vertex stored earlier as soft-selected is switched to selected.
+            If DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Contains(v.ToString) Then
+                DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Remove(v.ToString)
             End If
+            DirectCast(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Add(avert, v.ToString)
 
             Dim dist As Double = 0
             If (UseSoftSelection) Then
@@ -437,9 +438,9 @@ Partial Public Class TorlaBex
 
         Dim currentP As New Diagnostics.Process
         Dim currentPID As Integer = Diagnostics.Process.GetCurrentProcess.Id
-        ' Keys are 0, 1, 2... in the order Process.GetProcesses returns matching processes, so
-        ' AppCount ends as this process's 1-based place in that order. For example, three
-        ' instances listed as A, this one, C get keys 0 to 2, and AppCount becomes 2.
+        ' Keys are start times in milliseconds from midnight, so AppCount ends as this process's
+        ' 1-based place in start order. For example, three instances started as A, this one, C
+        ' are sorted in that order, and AppCount becomes 2.
         Dim sl As New SortedList(Of Integer, Integer) 'Time from midnight and process ID
         Try
             ' ProcessName.Contains is a substring test, so any process whose name includes TorlaBex
@@ -448,7 +449,7 @@ Partial Public Class TorlaBex
             For Each proc As Process In Process.GetProcesses
                 If proc.ProcessName.Contains("TorlaBex") Then
                     Dim millisec As Integer = proc.StartTime.Hour * 60 * 60 * 1000 + proc.StartTime.Minute * 60 * 1000 + proc.StartTime.Second * 1000 + proc.StartTime.Millisecond
-                    sl.Add(AppCount, proc.Id)
+                    sl.Add(millisec, proc.Id)
                     AppCount += 1
                 End If
             Next
@@ -456,9 +457,9 @@ Partial Public Class TorlaBex
         End Try
 
         For i As Integer = 0 To sl.Count - 1
-            ' Because the keys run from 0 to Count-1, the key lookup sl(i) is also the i-th entry.
+            ' Values(i) is the process ID of the i-th earliest start.
             ' If this process was never added, AppCount keeps the total count of matches.
-            If (currentPID = sl(i)) Then
+            If (currentPID = sl.Values(i)) Then
                 AppCount = i + 1
                 Exit For
             End If
