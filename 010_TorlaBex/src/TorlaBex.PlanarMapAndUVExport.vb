@@ -404,11 +404,14 @@ Partial Public Class TorlaBex
                         k0 = BezierBlend(i, u, NX)
                         For j = 0 To NY
                             k1 = BezierBlend(j, v, NY)
-                            OutP(ix, iy).x += (InP(i, j).x * k0 * k1 + OutP(ix, iy).xoffset)
-                            OutP(ix, iy).y += (InP(i, j).y * k0 * k1 + OutP(ix, iy).yoffset)
-                            OutP(ix, iy).z += (InP(i, j).z * k0 * k1 + OutP(ix, iy).zoffset)
+                            OutP(ix, iy).x += (InP(i, j).x * k0 * k1)
+                            OutP(ix, iy).y += (InP(i, j).y * k0 * k1)
+                            OutP(ix, iy).z += (InP(i, j).z * k0 * k1)
                         Next
                     Next
+                    OutP(ix, iy).x += OutP(ix, iy).xoffset
+                    OutP(ix, iy).y += OutP(ix, iy).yoffset
+                    OutP(ix, iy).z += OutP(ix, iy).zoffset
                 Next
             Next
         End If
@@ -479,6 +482,8 @@ Partial Public Class TorlaBex
             Next
         End If
         nBmp.Save(m_filename)
+        ng.Dispose()
+        nBmp.Dispose()
     End Sub
     Private Sub ExportUVDrawCurrentMesh(ByVal cMeshName As String, ByVal ng As System.Drawing.Graphics, ByVal m_width As Integer, ByVal m_height As Integer, ByVal drawlines As Boolean, ByVal drawpoints As Boolean)
 
