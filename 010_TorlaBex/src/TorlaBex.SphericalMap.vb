@@ -54,9 +54,10 @@ Partial Public Class TorlaBex
                 y = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.X).Y
                 z = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.X).Z
                 ' U runs from -180 to 180 degrees around Y, scaled to 0..1. For example, x = 1, z
-                ' = 0 gives 90 degrees and U = 0.75, and x = -1 gives 0.25. With x = 0 Sign
-                ' returns 0 and U is 0.5. With x and z both 0 the division yields NaN.
-                U = Sign(x) * Acos(z / Sqrt(z * z + x * x))
+                ' = 0 gives 90 degrees and U = 0.75, and x = -1 gives 0.25. With x = 0 the sign
+                ' is taken as negative, matching the x <= 0 side of the seam. With x and z both 0
+                ' the division yields NaN.
+                U = If(x > 0, 1, -1) * Acos(z / Sqrt(z * z + x * x))
                 ' V is the angle from +Y, 0..180 degrees, mapped to 1..2. So y = r gives 1, y = 0
                 ' gives 1.5, and y = -r gives 2, which Mod 2 below turns into 0.
                 V = Acos(y / Sqrt(x * x + y * y + z * z))
@@ -65,14 +66,14 @@ Partial Public Class TorlaBex
                 d = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Y).X
                 e = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Y).Y
                 f = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Y).Z
-                k1 = Sign(d) * Acos(f / Sqrt(f * f + d * d))
+                k1 = If(d > 0, 1, -1) * Acos(f / Sqrt(f * f + d * d))
                 l1 = Acos(e / Sqrt(d * d + e * e + f * f))
                 k1 = ((k1 * 180 / PI) + 180) / 360
                 l1 = ((l1 * 180 / PI) + 180) / 180
                 g = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Z).X
                 h = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Z).Y
                 i = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Item(loc.Z).Z
-                u1 = Sign(g) * Acos(i / Sqrt(i * i + g * g))
+                u1 = If(g > 0, 1, -1) * Acos(i / Sqrt(i * i + g * g))
                 v1 = Acos(h / Sqrt(g * g + h * h + i * i))
                 u1 = ((u1 * 180 / PI) + 180) / 360
                 v1 = ((v1 * 180 / PI) + 180) / 180
@@ -119,9 +120,8 @@ Partial Public Class TorlaBex
                     ' copies, and the others keep their plain U.
                     If x <= 0 And d > 0 And g > 0 Then
                         c = existsInCurrentMeshCol(New System.Windows.Media.Media3D.Vector3D(x, y, z), New System.Windows.Point(U + 1, V))
-                        ' When the copy is new, a second triangle using it is appended and the
-                        ' original triangle keeps its old vertex. When a copy already exists, the
-                        ' original triangle's slot is pointed at it instead.
+                        ' The original triangle's slot is pointed at the copy, whether the copy
+                        ' is new or already exists.
                         If c = -1 Then
                             ' Position and texture coordinate are added together so both
                             ' collections keep the same count, and the index from Positions.Count
@@ -131,9 +131,7 @@ Partial Public Class TorlaBex
                             index1 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(x, y, z), New System.Windows.Point(U + 1, V), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
 
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index1)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Y)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Z)
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l) = index1
                         Else
                             index1 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(U + 1, V)
@@ -154,6 +152,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(U + 1, V))
                             index1 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(x, y, z), New System.Windows.Point(U + 1, V), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l) = index1
                         Else
                             index1 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(U + 1, V)
@@ -166,11 +165,8 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(k1 + 1, l1))
                             index2 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(d, e, f), New System.Windows.Point(k1 + 1, l1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
-                            ' The appended triangle uses index1 from the step above, whether that
-                            ' was a new copy or a found one.
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index1)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index2)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Z)
+                            ' The original triangle's second slot is pointed at the new copy.
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 1) = index2
                         Else
                             index2 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(k1 + 1, l1)
@@ -186,9 +182,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(k1 + 1, l1))
                             index2 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(d, e, f), New System.Windows.Point(k1 + 1, l1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.X)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index2)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Z)
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 1) = index2
                         Else
                             index2 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(k1 + 1, l1)
@@ -205,6 +199,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(k1 + 1, l1))
                             index2 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(d, e, f), New System.Windows.Point(k1 + 1, l1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 1) = index2
                         Else
                             index2 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(k1 + 1, l1)
@@ -217,9 +212,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(u1 + 1, v1))
                             index3 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(g, h, i), New System.Windows.Point(u1 + 1, v1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.X)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index2)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index3)
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 2) = index3
                         Else
                             index3 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(u1 + 1, v1)
@@ -236,9 +229,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(u1 + 1, v1))
                             index3 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(g, h, i), New System.Windows.Point(u1 + 1, v1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.X)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Y)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index3)
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 2) = index3
                         Else
                             index3 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(u1 + 1, v1)
@@ -255,6 +246,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(u1 + 1, v1))
                             index3 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(g, h, i), New System.Windows.Point(u1 + 1, v1), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l + 2) = index3
                         Else
                             index3 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(u1 + 1, v1)
@@ -267,9 +259,7 @@ Partial Public Class TorlaBex
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Add(New System.Windows.Point(U + 1, V))
                             index1 = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             List.Add(New DVector3D(New System.Windows.Media.Media3D.Vector3D(x, y, z), New System.Windows.Point(U + 1, V), CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1))
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index1)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(loc.Y)
-                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Add(index3)
+                            CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TriangleIndices.Item(l) = index1
                         Else
                             index1 = c
                             CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Item(c) = New System.Windows.Point(U + 1, V)
