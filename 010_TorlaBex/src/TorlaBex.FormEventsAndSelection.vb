@@ -272,7 +272,7 @@ Partial Public Class TorlaBex
                                     ' calculate angle later with reference angle
                                     ' test all four quadrants
                                     ' first quadrant check
-                                    If xrel > 0 And yrel > 0 Then
+                                    If xrel > 0 And yrel >= 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate distance
@@ -286,7 +286,7 @@ Partial Public Class TorlaBex
                                         InP(i, k).y = newyTree + selCentery
                                     End If
                                     ' second quadrant check
-                                    If xrel < 0 And yrel > 0 Then
+                                    If xrel <= 0 And yrel > 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -302,7 +302,7 @@ Partial Public Class TorlaBex
                                         InP(i, k).y = newyTree + selCentery
                                     End If
                                     ' third quadrant check
-                                    If xrel < 0 And yrel < 0 Then
+                                    If xrel < 0 And yrel <= 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -318,7 +318,7 @@ Partial Public Class TorlaBex
                                         InP(i, k).y = newyTree + selCentery
                                     End If
                                     ' fourth quadrant check
-                                    If xrel > 0 And yrel < 0 Then
+                                    If xrel >= 0 And yrel < 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -384,7 +384,7 @@ Partial Public Class TorlaBex
                                     ' calculate angle later with reference angle
                                     ' test all four quadrants
                                     ' first quadrant check
-                                    If xrel > 0 And yrel > 0 Then
+                                    If xrel > 0 And yrel >= 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate distance
@@ -398,7 +398,7 @@ Partial Public Class TorlaBex
                                         OutP(i, k).yoffset = newyTree + selCentery - iy
                                     End If
                                     ' second quadrant check
-                                    If xrel < 0 And yrel > 0 Then
+                                    If xrel <= 0 And yrel > 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -414,7 +414,7 @@ Partial Public Class TorlaBex
                                         OutP(i, k).yoffset = newyTree + selCentery - iy
                                     End If
                                     ' third quadrant check
-                                    If xrel < 0 And yrel < 0 Then
+                                    If xrel < 0 And yrel <= 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -430,7 +430,7 @@ Partial Public Class TorlaBex
                                         OutP(i, k).yoffset = newyTree + selCentery - iy
                                     End If
                                     ' fourth quadrant check
-                                    If xrel > 0 And yrel < 0 Then
+                                    If xrel >= 0 And yrel < 0 Then
                                         'calculate reference angle
                                         angTree = Math.Atan(Math.Abs(yrel) / Math.Abs(xrel)) * 180 / Math.PI
                                         ' calculate real angle
@@ -683,11 +683,14 @@ Partial Public Class TorlaBex
                     UpdateCurrentWarpItem(CurrentMeshName)
                     Dim path As String = ""
                     Dim filename As String = ""
-                    ' The shutdown steps below run whatever savesettings returns.
+                    ' The shutdown steps below run only when savesettings succeeds.
                     If saveSettings.savesettings(path, filename) Then
                         Me.Hide()
                         RemoteList.Hide()
                         Me.Hide()
+                    Else
+                        e.Cancel = True
+                        Exit Sub
                     End If
                     Exit Select
                 Case DialogResult.No
