@@ -168,7 +168,9 @@ Partial Public Class TorlaBex
                     ' Selected vertices are drawn as one pixel in VertexSelectedCol, and the
                     ' others as two by two red squares.
                     If CType(MeshCol(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Contains(i2.ToString) Then
-                        g.FillRectangle(New Drawing.SolidBrush(VertexSelectedCol), _x, _y, 1, 1)
+                        Using selBrush As New Drawing.SolidBrush(VertexSelectedCol)
+                            g.FillRectangle(selBrush, _x, _y, 1, 1)
+                        End Using
                     Else
                         g.FillRectangle(Drawing.Brushes.Red, _x, _y, 2, 2)
                     End If
@@ -180,6 +182,7 @@ Partial Public Class TorlaBex
             Dim hBitMap As IntPtr = bmp.GetHbitmap
             imgMarkerOverlayBrush.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap( _
             hBitMap, IntPtr.Zero, System.Windows.Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
+            g.Dispose()
             bmp.Dispose()
 
             DeleteObject(hBitMap)
@@ -243,7 +246,7 @@ Partial Public Class TorlaBex
                                 _x2 = (_ptB.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptB.Y / 2 + 0.5) * WarpHeight
                                 ' draw triangle A to B
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False Then
+                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
 
@@ -251,7 +254,7 @@ Partial Public Class TorlaBex
                                 _y1 = (-_ptB.Y / 2 + 0.5) * WarpHeight
                                 _x2 = (_ptC.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptC.Y / 2 + 0.5) * WarpHeight
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False Then
+                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
                                 'draw triangle C to A
@@ -259,7 +262,7 @@ Partial Public Class TorlaBex
                                 _y1 = (-_ptC.Y / 2 + 0.5) * WarpHeight
                                 _x2 = (_ptA.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptA.Y / 2 + 0.5) * WarpHeight
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False Then
+                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
                             End If
@@ -283,9 +286,10 @@ Partial Public Class TorlaBex
                         If _draw3Dwire Then
                             If CheckIf3dVertexIsMemberOfaFaceOrientedTowardsCamera(i) Then
                                 _pt = Windows.Media.Media3D.Point3D.Multiply(CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions(i), m_ViewProjection)
-                                ' Only X is tested here. Rows outside the area are dropped by
-                                ' SetWirePixel.
-                                If _pt.X > -1 And _pt.X < 1 Then
+                                ' X is held to the view and Y to twice its height, so the
+                                ' Integer conversion cannot overflow. Rows outside the area are
+                                ' dropped by SetWirePixel.
+                                If _pt.X > -1 And _pt.X < 1 And _pt.Y > -2 And _pt.Y < 2 Then
                                     _x = (_pt.X / 2 + 0.5) * WarpWidth
                                     _y = (-_pt.Y / 2 + 0.5) * WarpHeight
                                     If CType(MeshCol(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Contains(i.ToString) Then
@@ -416,6 +420,11 @@ Partial Public Class TorlaBex
     Private Function CalcSpatialValueCamPlanes(value As Double) As Double
         ' Converts plane units: 50 becomes 1.
         Return value / 50
+    End Function
+
+    Private Function WireCoordFits(value As Single) As Boolean
+        ' Keeps a coordinate, and the span between two of them, inside the Integer range.
+        Return Math.Abs(value) < Integer.MaxValue / 2
     End Function
 
     Public Function CalcRadians(value As Double) As Double
