@@ -63,9 +63,9 @@ Partial Public Class TorlaBex
     Inherits System.Windows.Forms.Form
 
     Public Sub UpdateBGTextureFile()
-        ' This is a case-sensitive substring test. Only names containing lower-case .bmp, .jpg or
-        ' .png load; any other name returns without a message.
-        If BGTextureFile.Contains(".bmp") Or BGTextureFile.Contains(".jpg") Or BGTextureFile.Contains(".png") Then
+        ' This is a case-insensitive substring test. Only names containing .bmp, .jpg or .png
+        ' load; any other name returns without a message.
+        If BGTextureFile.ToLowerInvariant().Contains(".bmp") Or BGTextureFile.ToLowerInvariant().Contains(".jpg") Or BGTextureFile.ToLowerInvariant().Contains(".png") Then
             Try
                 'NOTE: at this time it is possible to set a more fancy textureFile System.
                 imgBGBrush.Stretch = System.Windows.Media.Stretch.Fill

@@ -111,7 +111,9 @@ Partial Public Class TorlaBex
         ' bounds of the mesh being painted.
         imgBrush.ViewportUnits = System.Windows.Media.BrushMappingMode.Absolute
         imgBrush.TileMode = TileMode.Tile
-        imgBrush.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(rsc.GetHbitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+        Dim gridMap As IntPtr = rsc.GetHbitmap
+        imgBrush.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(gridMap, IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+        DeleteObject(gridMap)
         VideoBrush.SetValue(RenderOptions.CachingHintProperty, CachingHint.Cache)
         VideoBrush.ViewportUnits = System.Windows.Media.BrushMappingMode.Absolute
         VideoBrush.TileMode = TileMode.Tile
@@ -433,7 +435,10 @@ Partial Public Class TorlaBex
         Dim font As New System.Drawing.Font("Arial Unicode MS", 32)
         Dim infoSi As SizeF = g.MeasureString(info, font)
         g.DrawString(info, font, System.Drawing.Brushes.White, WarpWidth / 2 - infoSi.Width / 2, WarpHeight / 16)
+        font.Dispose()
+        g.Dispose()
 
+        If CurrentTextureBitmap IsNot Nothing Then CurrentTextureBitmap.Dispose()
         CurrentTextureBitmap = bmp
         ' GetHbitmap creates a GDI handle that the garbage collector does not free. DeleteObject
         ' releases it once the BitmapSource has been built.
@@ -471,12 +476,12 @@ Partial Public Class TorlaBex
         Catch ex As Exception
 
         End Try
-        ' These are case-sensitive substring matches anywhere in the path, so ".JPG" is not
-        ' recognised and ".tif" does not match ".tiff".
-        If TextureFile.Contains(".bmp") Or _
-           TextureFile.Contains(".jpg") Or _
-           TextureFile.Contains(".png") Or _
-           TextureFile.Contains(".tiff") Then
+        ' These are case-insensitive substring matches anywhere in the path, so ".tif" does not
+        ' match ".tiff".
+        If TextureFile.ToLowerInvariant().Contains(".bmp") Or _
+           TextureFile.ToLowerInvariant().Contains(".jpg") Or _
+           TextureFile.ToLowerInvariant().Contains(".png") Or _
+           TextureFile.ToLowerInvariant().Contains(".tiff") Then
 
             Try
                 ' A missing file is skipped silently. Only a failure while decoding shows the
@@ -495,11 +500,11 @@ Partial Public Class TorlaBex
 
         ' Video files are handled only on Windows 7. On other versions the current texture stays.
         If WindowsVersion = WinVersions.Win7 AndAlso _
-            (TextureFile.Contains(".m2v") Or _
-           TextureFile.Contains(".mpg") Or _
-           TextureFile.Contains(".mpv") Or _
-           TextureFile.Contains(".avi") Or _
-           TextureFile.Contains(".wmv")) Then
+            (TextureFile.ToLowerInvariant().Contains(".m2v") Or _
+           TextureFile.ToLowerInvariant().Contains(".mpg") Or _
+           TextureFile.ToLowerInvariant().Contains(".mpv") Or _
+           TextureFile.ToLowerInvariant().Contains(".avi") Or _
+           TextureFile.ToLowerInvariant().Contains(".wmv")) Then
 
             Try
                 If File.Exists(TextureFile) = True Then
