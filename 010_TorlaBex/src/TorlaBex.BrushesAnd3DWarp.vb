@@ -641,11 +641,11 @@ Partial Public Class TorlaBex
                             z = 0.0
                         End If
 
-                        ' A normal is normalized only when all three components differ. (0,0,0) is
-                        ' never normalized, so a zero length cannot turn into NaN. (0,0,2) and
-                        ' (0.5,0.5,0) keep their length, while (1,2,3) becomes about
+                        ' A normal is normalized unless all three components are zero. (0,0,0) is
+                        ' never normalized, so a zero length cannot turn into NaN. (0,0,2)
+                        ' becomes (0,0,1), while (1,2,3) becomes about
                         ' (0.27,0.53,0.80).
-                        If (x <> y) And (y <> z) And (x <> z) Then
+                        If (x <> 0.0) OrElse (y <> 0.0) OrElse (z <> 0.0) Then
                             v = New Vector3D(x, y, z)
                             v.Normalize()
                         Else
