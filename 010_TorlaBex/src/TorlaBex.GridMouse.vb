@@ -260,18 +260,18 @@ Partial Public Class TorlaBex
                     UpdateWire()
                     If FineTune = True Then
                         ' With the usual 120 per notch, one notch adds 0.01 in fine mode and 0.12
-                        ' otherwise. The NumericUpDown throws if the result falls outside its
+                        ' otherwise. The result is held within the NumericUpDown's
                         ' Minimum and Maximum.
-                        toolbox.numCamZ.Value += (e.Delta / 12000)
+                        toolbox.numCamZ.Value = Math.Max(toolbox.numCamZ.Minimum, Math.Min(toolbox.numCamZ.Maximum, toolbox.numCamZ.Value + CDec(e.Delta / 12000)))
                     Else
-                        toolbox.numCamZ.Value += (e.Delta / 1000)
+                        toolbox.numCamZ.Value = Math.Max(toolbox.numCamZ.Minimum, Math.Min(toolbox.numCamZ.Maximum, toolbox.numCamZ.Value + CDec(e.Delta / 1000)))
                     End If
 
                 End If
             End If
         End If
 
-        If emode = editmode.zoom And ctrlIsPressed = True Then
+        If emode = editmode.zoom And ctrlIsPressed = True And FineTune = False Then
             ' One notch of 120 adds 0.06. A step that would leave the range 1 to 99 is dropped
             ' whole, not clamped.
             If Zfactor + (e.Delta / 2000) >= 1 And Zfactor + (e.Delta / 2000) <= 99 Then
@@ -287,9 +287,10 @@ Partial Public Class TorlaBex
             exitwithsave = True
 
         End If
-        If emode = editmode.zoom And ctrlIsPressed = True Then
+        If emode = editmode.zoom And ctrlIsPressed = True And FineTune = True Then
+            ' In fine mode one notch adds 0.012.
             If Zfactor + (e.Delta / 10000) >= 1 And Zfactor + (e.Delta / 10000) <= 99 Then
-                Zfactor += (e.Delta / 2000)
+                Zfactor += (e.Delta / 10000)
                 toolbox.numZoom.Value = CDec(Zfactor)
                 If isConnected = True Then
                     UpdateSetZoomValue()
