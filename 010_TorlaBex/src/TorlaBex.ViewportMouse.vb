@@ -38,8 +38,9 @@ Partial Public Class TorlaBex
         Dim mousePosition As System.Windows.Point = e.GetPosition(viewport3D)
 
         If e.ChangedButton = MouseButton.Left Then
-            ' Hit testing runs only when the left button raised the event. For any other button
-            ' meshHitResult stays Nothing and LastmeshHitResult keeps its previous value.
+            ' Hit testing here runs only when the left button raised the event. For any other
+            ' button LastmeshHitResult keeps its previous value, and the Ctrl right-click branch
+            ' below runs its own hit test.
             meshHitResult = VisualTreeHelper.HitTest(viewport3D, mousePosition)
             LastmeshHitResult = meshHitResult
         End If
@@ -53,6 +54,7 @@ Partial Public Class TorlaBex
         ' Ctrl with only the right button pressed selects the hit mesh and clones it.
         If e.RightButton = MouseButtonState.Pressed And e.LeftButton = MouseButtonState.Released And ctrlIsPressed = True Then
             Dim foundItem As Boolean = False
+            meshHitResult = VisualTreeHelper.HitTest(viewport3D, mousePosition)
             For Each item As MeshItem In MeshCol
                 If meshHitResult Is Nothing Then
                     Exit For
@@ -291,10 +293,11 @@ Partial Public Class TorlaBex
                         If isConnected Then
                             UpdateMaskPaint(barycentericDrawPoint.X, barycentericDrawPoint.Y)
                         End If
+                    Else
+                        LastEmode = emode
                     End If
 
                     ' Mouse-up switches back to the paint brush only when LastEmode is mask.
-                    LastEmode = emode
                     If emode = editmode.mask Then
                         CurrentCursor = curMask
                         Me.Cursor = CurrentCursor
