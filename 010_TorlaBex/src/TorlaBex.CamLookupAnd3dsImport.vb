@@ -91,11 +91,11 @@ Partial Public Class TorlaBex
                     ' A result of 0, which is also what a miss returns, becomes 1. Values at or
                     ' past the size are clamped to the last index.
                     If (ty <= 0) Then
-                        ty = 1 + ty
+                        ty = 1
                     End If
 
                     If (tx <= 0) Then
-                        tx = 1 + tx
+                        tx = 1
                     End If
 
                     If (tx >= CamSize.Width) Then
@@ -134,7 +134,8 @@ Partial Public Class TorlaBex
 
             ExportingCamLookup = False
 
-            Dim tempstream As FileStream
+            Dim tempstream As FileStream = Nothing
+            Dim exportSaved As Boolean = False
 
             Try
                 ' FileMode.Create replaces an existing file.
@@ -152,13 +153,22 @@ Partial Public Class TorlaBex
                     Next
                 Next
                 writer.Close()
+                exportSaved = True
             Catch ex As Exception
+                If tempstream IsNot Nothing Then
+                    Try
+                        tempstream.Dispose()
+                    Catch
+                    End Try
+                End If
                 Sellaza.Tools.Ui.MsgBox.Show(ex.ToString, Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             End Try
 
             Dim spentTime = Now() - startTime
 
-            Sellaza.Tools.Ui.MsgBox.Show("Export Done!", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+            If exportSaved Then
+                Sellaza.Tools.Ui.MsgBox.Show("Export Done!", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+            End If
             General.toolbox.TabControl1.Enabled = True
             General.toolbox.MenuStrip1.Enabled = True
             General.toolbox.ToolStrip1.Enabled = True
@@ -166,7 +176,7 @@ Partial Public Class TorlaBex
 
             General.toolbox.Panel1.SendToBack()
         Else
-            StopExporting = True
+            StopExporting = False
             ExportingCamLookup = False
             General.toolbox.TabControl1.Enabled = True
             General.toolbox.MenuStrip1.Enabled = True
@@ -233,7 +243,7 @@ Partial Public Class TorlaBex
             AngleSum += GetAngle(points(i).X, points(i).Y, X, Y, points(i + 1).X, points(i + 1).Y)
         Next i
 
-        Return (Math.Abs(AngleSum) > 0.000001)
+        Return (Math.Abs(AngleSum) > Math.PI)
 
     End Function
 
@@ -431,7 +441,7 @@ Function Distance3D(x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 A
 
                         If (curmesh3ds.Normals.Count = 0) Then
                             For Each calcNormal In Elvozo.Utilities.MeshUtils.CalculateNormals(curmesh3ds)
-                                curmesh3ds.Normals.Add(calcNormal)
+                                mergedmesh.Normals.Add(calcNormal)
                             Next
                         End If
 
@@ -486,7 +496,7 @@ Function Distance3D(x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 A
 
                         If (curmesh3ds.Normals.Count = 0) Then
                             For Each calcNormal In Elvozo.Utilities.MeshUtils.CalculateNormals(curmesh3ds)
-                                curmesh3ds.Normals.Add(calcNormal)
+                                triMesh.Normals.Add(calcNormal)
                             Next
                         End If
 
