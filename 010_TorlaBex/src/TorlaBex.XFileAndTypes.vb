@@ -8,6 +8,7 @@ Imports System.ComponentModel.BackgroundWorker
 Imports System.Threading.Thread
 Imports System.Net.Sockets
 Imports System.Text
+Imports System.Globalization
 Imports Emgu.CV
 Imports Emgu.CV.CvEnum
 
@@ -44,6 +45,7 @@ Partial Public Class TorlaBex
     ''' error is caught and ignored, so a malformed file adds no mesh and shows no message.
     ''' </summary>
     Public Sub LoadXfile(ByVal filename As String)
+        Dim sr As StreamReader = Nothing
         Try
             Dim mesh As New MeshGeometry3D
             Dim model As New ModelVisual3D()
@@ -57,7 +59,7 @@ Partial Public Class TorlaBex
             TriangleFaces.Clear()
 
 
-            Dim sr As StreamReader = My.Computer.FileSystem.OpenTextFileReader(filename)
+            sr = My.Computer.FileSystem.OpenTextFileReader(filename)
             Dim line As String = ""
             Dim str As String
             Dim zup As Boolean = False
@@ -114,10 +116,10 @@ Partial Public Class TorlaBex
                 pt = line.Split(";")
                 If zup Then
 
-                    Dim P As New Point3D(CDbl(pt(0)), CDbl(pt(2)), -CDbl(pt(1)))
+                    Dim P As New Point3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(2), CultureInfo.InvariantCulture), -Double.Parse(pt(1), CultureInfo.InvariantCulture))
                     mesh.Positions.Add(P)
                 Else
-                    Dim P As New Point3D(CDbl(pt(0)), CDbl(pt(1)), -CDbl(pt(2)))
+                    Dim P As New Point3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(1), CultureInfo.InvariantCulture), -Double.Parse(pt(2), CultureInfo.InvariantCulture))
                     mesh.Positions.Add(P)
                 End If
 
@@ -131,10 +133,10 @@ Partial Public Class TorlaBex
 
                 If zup Then
 
-                    Dim P As New Point3D(CDbl(pt(0)), CDbl(pt(2)), -CDbl(pt(1)))
+                    Dim P As New Point3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(2), CultureInfo.InvariantCulture), -Double.Parse(pt(1), CultureInfo.InvariantCulture))
                     mesh.Positions.Add(P)
                 Else
-                    Dim P As New Point3D(CDbl(pt(0)), CDbl(pt(1)), -CDbl(pt(2)))
+                    Dim P As New Point3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(1), CultureInfo.InvariantCulture), -Double.Parse(pt(2), CultureInfo.InvariantCulture))
                     mesh.Positions.Add(P)
                 End If
 
@@ -201,10 +203,10 @@ Partial Public Class TorlaBex
                 pt = str.Split(";")
                 If zup Then
 
-                    Dim P As New Point3D(CDbl(pt(0)), CDbl(pt(2)), -CDbl(pt(1)))
+                    Dim P As New Point3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(2), CultureInfo.InvariantCulture), -Double.Parse(pt(1), CultureInfo.InvariantCulture))
                     mesh.Normals.Add(P)
                 Else
-                    Dim P As New Vector3D(CDbl(pt(0)), CDbl(pt(1)), -CDbl(pt(2)))
+                    Dim P As New Vector3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(1), CultureInfo.InvariantCulture), -Double.Parse(pt(2), CultureInfo.InvariantCulture))
                     mesh.Normals.Add(P)
                 End If
 
@@ -219,11 +221,11 @@ Partial Public Class TorlaBex
 
                 If zup Then
 
-                    Dim P As New Vector3D(CDbl(pt(0)), CDbl(pt(2)), -CDbl(pt(1)))
+                    Dim P As New Vector3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(2), CultureInfo.InvariantCulture), -Double.Parse(pt(1), CultureInfo.InvariantCulture))
                     mesh.Normals.Add(P)
 
                 Else
-                    Dim P As New Vector3D(CDbl(pt(0)), CDbl(pt(1)), -CDbl(pt(2)))
+                    Dim P As New Vector3D(Double.Parse(pt(0), CultureInfo.InvariantCulture), Double.Parse(pt(1), CultureInfo.InvariantCulture), -Double.Parse(pt(2), CultureInfo.InvariantCulture))
                     mesh.Normals.Add(P)
 
                 End If
@@ -282,7 +284,7 @@ Partial Public Class TorlaBex
                 Dim pt() As String
                 pt = str.Split(";")
 
-                Dim P As New System.Windows.Point((CDbl(pt(0))), (CDbl(pt(1))))
+                Dim P As New System.Windows.Point((Double.Parse(pt(0), CultureInfo.InvariantCulture)), (Double.Parse(pt(1), CultureInfo.InvariantCulture)))
                 mesh.TextureCoordinates.Add(P)
 
                 str = sr.ReadLine
@@ -295,7 +297,7 @@ Partial Public Class TorlaBex
                 Dim pt() As String
                 pt = str.Split(";")
 
-                Dim P As New System.Windows.Point((CDbl(pt(0))), (CDbl(pt(1))))
+                Dim P As New System.Windows.Point((Double.Parse(pt(0), CultureInfo.InvariantCulture)), (Double.Parse(pt(1), CultureInfo.InvariantCulture)))
                 mesh.TextureCoordinates.Add(P)
 
             End If
@@ -313,6 +315,8 @@ Partial Public Class TorlaBex
             changesmade = True
 
         Catch ex As Exception
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
 
         ' If the load failed, the current name may not be in the collection. The Collection is
