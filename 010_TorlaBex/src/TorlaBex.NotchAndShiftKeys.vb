@@ -43,8 +43,6 @@ Partial Public Class TorlaBex
                             ' were already selected are not resent.
                             UpdateInPSelection(v, j, True)
                         End If
-                        i += 1
-                        If i > NX Then i = NX
                     End If
                 Next
             Next
@@ -62,8 +60,6 @@ Partial Public Class TorlaBex
                         If isConnected = True Then
                             UpdateOutPSelection(v, j, True)
                         End If
-                        i += 1
-                        If i > ResolutionX Then i = ResolutionX
                     End If
                 Next
             Next
@@ -471,8 +467,8 @@ Partial Public Class TorlaBex
         ' never reach the points or the scale. Exit Sub keeps both from happening on one press.
         If toolbox.cbxMarkerOverlay.Checked = True Then
             ' NumericUpDown throws ArgumentOutOfRangeException when the new Value falls outside
-            ' Minimum to Maximum, so a press at the edge of the range fails here.
-            toolbox.numMarkerScreenY.Value -= 1
+            ' Minimum to Maximum, so the new Value is held at Minimum here.
+            toolbox.numMarkerScreenY.Value = Math.Max(toolbox.numMarkerScreenY.Minimum, toolbox.numMarkerScreenY.Value - 1)
             If liveRecalibration = True Then
                 ' With live recalibration on, every marker step triggers a recalibration at once.
                 ExecuteRecalibration(True, False)
@@ -508,7 +504,7 @@ Partial Public Class TorlaBex
 
     Public Sub ShiftLeft()
         If toolbox.cbxMarkerOverlay.Checked = True Then
-            toolbox.numMarkerScreenX.Value -= 1
+            toolbox.numMarkerScreenX.Value = Math.Max(toolbox.numMarkerScreenX.Minimum, toolbox.numMarkerScreenX.Value - 1)
             If liveRecalibration = True Then
                 ExecuteRecalibration(True, False)
             End If
