@@ -224,12 +224,12 @@ Partial Public Class TorlaBex
                         For i = 1 To CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Count
                             Dim selxyz As XYZVector = CType(CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices(i), XYZVector)
                             ' Steps back while ID - 1 stays above 0, else wraps to
-                            ' Positions.Count. With 10 positions, ID 2 goes to 1 and ID 1 goes to
-                            ' 10.
+                            ' Positions.Count - 1. With 10 positions, ID 2 goes to 1 and ID 1 goes to
+                            ' 9.
                             If selxyz.Vertex3dsID - 1 > 0 Then
                                 newID = selxyz.Vertex3dsID - 1
                             Else
-                                newID = CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count
+                                newID = CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
                             End If
                             CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Clear()
                             Dim NewIDxyz As New XYZVector
@@ -327,11 +327,11 @@ Partial Public Class TorlaBex
                         For i = 1 To CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Count
                             Dim selxyz As XYZVector = CType(CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices(i), XYZVector)
                             ' Same backward step and wrap as DownKey. With 10 positions, ID 1 goes
-                            ' to 10.
+                            ' to 9.
                             If selxyz.Vertex3dsID - 1 > 0 Then
                                 newID = selxyz.Vertex3dsID - 1
                             Else
-                                newID = CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count
+                                newID = CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsGeometry3D.Positions.Count - 1
 
                             End If
                             CType(MeshCol.Item(CurrentMeshName), MeshItem).Out3dsSelectedVertices.Clear()
