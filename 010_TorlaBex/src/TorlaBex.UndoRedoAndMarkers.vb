@@ -122,8 +122,8 @@ Partial Public Class TorlaBex 'UI_GUI
                 '-----------------------------------------------------------------
             ElseIf UndoRedoBufferIndex - 1 > 0 AndAlso CType(UndoRedoBuffer(UndoRedoBufferIndex - 1), undoItem).type = undoTypes.camSelection Then
 
-                ' If LastCam is no longer in CamCol, nothing is switched and the index stays on
-                ' this entry.
+                ' If LastCam is no longer in CamCol, nothing is switched and the entry is passed
+                ' over.
                 If CamCol.Contains(CType(UndoRedoBuffer(UndoRedoBufferIndex - 1), undoItem).LastCam) Then
                     ' Undoing a switch onto a newly created camera means deleting that camera, so
                     ' the user is asked first. The index does not move in this branch, whatever
@@ -144,6 +144,8 @@ Partial Public Class TorlaBex 'UI_GUI
                         toolbox.MuteUpdateCamIndexChangedUndo = False
                         UndoRedoBufferIndex -= 1
                     End If
+                Else
+                    UndoRedoBufferIndex -= 1
                 End If
 
                 Me.Invalidate()
