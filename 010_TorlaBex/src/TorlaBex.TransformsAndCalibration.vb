@@ -197,7 +197,7 @@ Partial Public Class TorlaBex
             If transmatrix IsNot Nothing Then
                 ' Windows.Media.Matrix keeps six entries only, so the points below get no w
                 ' division of the kind GetXYFrom3x3Matrix applies.
-                Dim m3Dmat3x3 As New Windows.Media.Matrix(transmatrix(0, 0), transmatrix(0, 1), transmatrix(1, 0), transmatrix(1, 1), transmatrix(2, 0), transmatrix(2, 1))
+                Dim m3Dmat3x3 As New Windows.Media.Matrix(transmatrix(0, 0), transmatrix(1, 0), transmatrix(0, 1), transmatrix(1, 1), transmatrix(0, 2), transmatrix(1, 2))
                 camera3DPoseFrom2DHomography(m3Dmat3x3)
                 Dim xpos As Integer
                 Dim ypos As Integer
@@ -253,7 +253,7 @@ Partial Public Class TorlaBex
                 camdata.CamOffsetX = Cam_Xoffset
                 camdata.CamOffsetY = Cam_Yoffset
                 camdata.CamFov = CamFov
-                ExecutePosit(MarkerCol, camdata, WarpWidth, WarpHeight, ShowWarnings)
+                If Not ExecutePosit(MarkerCol, camdata, WarpWidth, WarpHeight, ShowWarnings) Then Exit Select
                 'substitute parameters
                 Try
                     toolbox.numCamX.Value = CDec(camdata.CamX)
@@ -384,17 +384,19 @@ Partial Public Class TorlaBex
                 Dim rotations(8) As Single
                 Dim translations(2) As Single
                 Dim FL As Double
+                Dim posInst As IntPtr = IntPtr.Zero
 
                 Try
                     ' Horizontal FOV to focal length in pixels. Example: 90 degrees over 1920 px
                     ' gives 960.
                     FL = CalcFocalLength(icamdata.CamFov, iwidth, iheight)
-                    Dim posInst As IntPtr = CvInvoke.cvCreatePOSITObject(Objectpts, pointCount)
+                    posInst = CvInvoke.cvCreatePOSITObject(Objectpts, pointCount)
                     CvInvoke.cvPOSIT(posInst, Imagepts, FL, termCriteria, rotations, translations)
-                    CvInvoke.cvReleasePOSITObject(posInst)
                 Catch ex As Exception
                     If ShowWarnings Then Ui.MsgBox.Show("Please re-calibrate or choose different non co-planar Marker locations", "Bad 3D Pose")
                     Return False
+                Finally
+                    If posInst <> IntPtr.Zero Then CvInvoke.cvReleasePOSITObject(posInst)
                 End Try
 
                 ' Every rotation entry that is exactly zero is replaced with 1e-8 before the pose
