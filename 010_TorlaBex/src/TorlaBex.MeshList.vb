@@ -627,7 +627,7 @@ Partial Public Class TorlaBex
 
             MeshItemTemp.UpdateWireBrush()
 
-            MeshCol.Add(Item:=MeshItemTemp, key:=CurrentMeshName)
+            MeshCol.Add(Item:=MeshItemTemp, key:=name)
 
             changesmade = True
 
