@@ -625,7 +625,7 @@ Partial Public Class TorlaBex
         ' and keeps the existing grid.
         If DoNotAskToResize = False Then
             If would_resize = True Then
-                Dim result As DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to create a new warp object?", "Display Mode Change", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+                Dim result As DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to create a new warp object?", "Display Mode Change", MessageBoxButtons.OKCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
                 If result = DialogResult.OK Then
                     planarMap1to1()
                     would_rebuild = True
