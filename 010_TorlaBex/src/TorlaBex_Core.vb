@@ -278,7 +278,8 @@ Partial Public Class TorlaBex
     intrinsicParam.IntrinsicMatrix(1, 1) = CalcFocalLength(icamdata.CamFov, iwidth, iheight)
     ' Offsets are measured in a plane 16 units wide. At width 1920, CamOffsetX = 1 moves cx by 120
     ' px, to 840. The Y term divides by the plane height 16*h/w, so it uses the same 120 px per
-    ' unit: cy = 420 at 1080 high.
+    ' unit: cy = 420 at 1080 high. The caller passes Cam_Xoffset, which holds the X lens shift
+    ' negated, so cx lands on the side the full calibration measured, as in ExecutePosit.
     intrinsicParam.IntrinsicMatrix(0, 2) = iwidth / 2 - icamdata.CamOffsetX / 16 * iwidth
     intrinsicParam.IntrinsicMatrix(1, 2) = iheight / 2 - icamdata.CamOffsetY / (16 * iheight / iwidth) * iheight
     intrinsicParam.IntrinsicMatrix(2, 2) = 1
@@ -455,10 +456,12 @@ Partial Public Class TorlaBex
 
       ' Any failure while making the lens image is swallowed: bmpLens keeps its previous value and
       ' calibration continues.
+      Dim mapx As Matrix(Of Single) = Nothing, mapy As Matrix(Of Single) = Nothing
+      Dim loadedImage As Image(Of Bgr, Byte) = Nothing, w As Image(Of Bgr, Byte) = Nothing
       Try
 
-        Dim mapx As New Matrix(Of Single)(iheight, iwidth)
-        Dim mapy As New Matrix(Of Single)(iheight, iwidth)
+        mapx = New Matrix(Of Single)(iheight, iwidth)
+        mapy = New Matrix(Of Single)(iheight, iwidth)
 
         fx = intrinsicParam.intrinsicMatrix.Data(0, 0)
         fy = intrinsicParam.intrinsicMatrix.Data(1, 1)
@@ -472,8 +475,8 @@ Partial Public Class TorlaBex
         'get the Bitmap from BMP
         StoreVP3DtoBMP(bmpVP3d)
 
-        Dim loadedImage As Image(Of Bgr, Byte) = New Image(Of Bgr, Byte)(bmpVP3d)
-        Dim w As Image(Of Bgr, Byte) = New Image(Of Bgr, Byte)(bmpVP3d)
+        loadedImage = New Image(Of Bgr, Byte)(bmpVP3d)
+        w = New Image(Of Bgr, Byte)(bmpVP3d)
 
         ' The maps are iheight by iwidth and both images come from bmpVP3d, so the bitmap must be
         ' that size. Pixels sourced from outside the image are filled with 0.
@@ -483,11 +486,18 @@ Partial Public Class TorlaBex
         mapx = Nothing : mapy = Nothing
 
 
+        Dim oldLens As Bitmap = bmpLens
         bmpLens = w.ToBitmap
+        If oldLens IsNot Nothing Then oldLens.Dispose()
         loadedImage.Dispose()
         w.Dispose()
 
       Catch ex As Exception
+      Finally
+        If mapx IsNot Nothing Then mapx.Dispose()
+        If mapy IsNot Nothing Then mapy.Dispose()
+        If loadedImage IsNot Nothing Then loadedImage.Dispose()
+        If w IsNot Nothing Then w.Dispose()
       End Try
 
     End If
