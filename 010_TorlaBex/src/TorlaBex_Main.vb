@@ -445,7 +445,7 @@ Partial Public Class TorlaBex
         StrechedOrientation = "1:1"
         Dim a, b As Integer
         If StrechedOrientation <> LastStrechedOrientation Then
-            Dim c As System.Windows.Forms.DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to create a new warp object?", "Display Mode Change", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+            Dim c As System.Windows.Forms.DialogResult = Sellaza.Tools.Ui.MsgBox.Show("Do you want to create a new warp object?", "Display Mode Change", MessageBoxButtons.OKCancel, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             If c = System.Windows.Forms.DialogResult.OK Then
                 planarMap1to1()
             Else
