@@ -63,7 +63,7 @@ Public Class TrackingVector
             ' Must follow filter creation because the setter writes into both filters.
             Me.SigProcDamping = 1
             SigProcPX.alpha_beta(True, 0, Me.m_AlphaPX, Me.m_BetaPX)
-            SigProcPY.alpha_beta(True, 0, Me.m_AlphaPX, Me.m_BetaPY)
+            SigProcPY.alpha_beta(True, 0, Me.m_AlphaPY, Me.m_BetaPY)
         End If
     End Sub
 End Class
