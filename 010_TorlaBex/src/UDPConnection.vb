@@ -77,7 +77,9 @@ Public Class UDPConnection
     ''' </summary>
     Public Sub StopConnection()
         SyncLock Me
-            m_StopUDPConnection = True
+            If (m_UDPReceiveThread IsNot Nothing AndAlso m_UDPReceiveThread.IsAlive) OrElse (m_ThreadReceive IsNot Nothing AndAlso m_ThreadReceive.IsAlive) Then
+                m_StopUDPConnection = True
+            End If
         End SyncLock
     End Sub
 
@@ -105,8 +107,9 @@ Public Class UDPConnection
     ''' </summary>
     Public Sub StartConnection(ByVal InputPort As Integer, ByVal OutputPort As Integer, ByVal IP As String)
         Try
-            m_UDPClient = New UdpClient(InputPort)
+            m_UDPClient = New UdpClient()
             m_UDPClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+            m_UDPClient.Client.Bind(New IPEndPoint(IPAddress.Any, InputPort))
             m_GLOInputPORT = InputPort
 
             m_GLOIP = IPAddress.Parse(IP)
@@ -121,6 +124,10 @@ Public Class UDPConnection
             State = "Started"
             RaiseStatusEvent("UDPReceiver started on InputPort " & InputPort.ToString & " and OutputPort " & OutputPort.ToString)
         Catch ex As Exception
+            If m_UDPClient IsNot Nothing Then
+                m_UDPClient.Close()
+                m_UDPClient = Nothing
+            End If
             State = "Stopped"
             RaiseStatusEvent("UDPReceiver failed to start on InputPort " & InputPort.ToString & " and OutputPort " & OutputPort.ToString)
         End Try
@@ -131,7 +138,7 @@ Public Class UDPConnection
     ''' limited broadcast address, not the IP given to StartConnection.
     ''' </summary>
     Public Sub RestartConnection()
-        If m_UDPReceiveThread Is Nothing Then
+        If m_UDPReceiveThread Is Nothing OrElse Not m_UDPReceiveThread.IsAlive Then
             Try
                 m_UDPClient = New UdpClient(m_GLOInputPORT)
                 m_GLOIP = IPAddress.Parse("255.255.255.255")
@@ -188,7 +195,9 @@ Public Class UDPConnection
                 Try
                     ' If Send throws, the dequeued message is dropped and the loop continues with
                     ' the next one.
-                    bytesToSend = CType(m_OutputByteQue.Dequeue, Byte())
+                    SyncLock Me
+                        bytesToSend = CType(m_OutputByteQue.Dequeue, Byte())
+                    End SyncLock
                     m_UDPServer.Send(bytesToSend, bytesToSend.Length)
 
 
@@ -225,7 +234,7 @@ Public Class UDPConnection
 
     Public Sub StartConnectionMulticast(ByVal InputPort As Integer, ByVal IP As String)
         Try
-            If m_UDPClient IsNot Nothing Then
+            If m_receivingUdpClient IsNot Nothing Then
                 m_receivingUdpClient.Close()
             End If
             m_InPort = InputPort
@@ -258,7 +267,7 @@ Public Class UDPConnection
     Public Sub RestartMulticast()
 
         Try
-            If m_UDPClient IsNot Nothing Then
+            If m_receivingUdpClient IsNot Nothing Then
                 m_receivingUdpClient.Close()
             End If
 
