@@ -43,9 +43,9 @@ Public Class OpenFileDialogExt
     ''' because ShowDialog blocks until the user closes the dialog.
     ''' </summary>
     Public Function ShowDialog(parent As Form, Optional X As Integer = 100, Optional Y As Integer = 100)
-        Dim pt As New Point(parent.Location.X + X, parent.Location.Y)
-        ' Example: a parent at (300, 200) with X = 100 gives (400, 200), and after this offset
-        ' (420, 220).
+        Dim pt As New Point(parent.Location.X + X, parent.Location.Y + Y)
+        ' Example: a parent at (300, 200) with X = 100 and Y = 100 gives (400, 300), and after
+        ' this offset (420, 320).
         pt.Offset(20, 20)
         ' The worker finds the dialog by this caption, so the title must be set before the
         ' worker starts. Any other visible standard dialog with the same caption could be
@@ -132,7 +132,7 @@ Public Class SaveFileDialogExt
 
   
     Public Function ShowDialog(parent As Form, Optional X As Integer = 100, Optional Y As Integer = 100)
-        Dim pt As New Point(parent.Location.X + X, parent.Location.Y)
+        Dim pt As New Point(parent.Location.X + X, parent.Location.Y + Y)
         pt.Offset(20, 20)
         dlg.Title = "Save"
         ' Same timing as the Open dialog: the worker must start before the blocking ShowDialog
