@@ -29,10 +29,10 @@ Public Class FileList
       If My.Settings.LastLoadedFiles.Contains(Item) Then
          My.Settings.LastLoadedFiles.Remove(Item)
       End If
-      ' At the cap, index 0 is the oldest entry and is dropped.
-      If My.Settings.LastLoadedFiles.Count = m_maximum Then
+      ' At or over the cap, index 0 is the oldest entry and is dropped until there is room.
+      While My.Settings.LastLoadedFiles.Count >= m_maximum AndAlso My.Settings.LastLoadedFiles.Count > 0
          My.Settings.LastLoadedFiles.RemoveAt(0)
-      End If
+      End While
 
       My.Settings.LastLoadedFiles.Add(Item)
       My.Settings.Save()
