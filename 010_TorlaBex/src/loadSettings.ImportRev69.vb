@@ -31,11 +31,11 @@ Partial Module loadSettings
     TorlaBex.NX = CInt(loadfile.ReadLine)
     TorlaBex.NY = CInt(loadfile.ReadLine)
 
-    toolbox.numResX.Value = CInt(TorlaBex.ResolutionX)
-    toolbox.numResY.Value = CInt(TorlaBex.ResolutionY)
-
     TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
     TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+
+    toolbox.numResX.Value = CInt(TorlaBex.ResolutionX)
+    toolbox.numResY.Value = CInt(TorlaBex.ResolutionY)
 
     ' Bounds are inclusive, so the grid holds (NX+1)*(NY+1) points of three lines each; NX=4, NY=4
     ' gives 25 points and 75 lines.
@@ -80,7 +80,9 @@ Partial Module loadSettings
       ' between ShowBG and HideBG.
       Try
 
+        Dim oldBackGround = TorlaBex.bitBackGround
         TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
+        If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
         TorlaBex.UpdateBGTextureFile()
 
         TorlaBex.Invalidate()
@@ -145,9 +147,9 @@ Partial Module loadSettings
 
           For i = 0 To newmesh.NX
             For j = 0 To newmesh.NY
-              newmesh.InP(i, j).x = CDbl(loadfile.ReadLine)
-              newmesh.InP(i, j).y = CDbl(loadfile.ReadLine)
-              newmesh.InP(i, j).z = CDbl(loadfile.ReadLine)
+              newmesh.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+              newmesh.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+              newmesh.InP(i, j).z = StringToDouble(loadfile.ReadLine)
             Next
           Next
 
@@ -411,6 +413,8 @@ Partial Module loadSettings
       graphmask = Graphics.FromImage(b)
       graphmask.Clear(Color.White)
       graphmask.DrawImage(tempmaskbmp, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+      graphmask.Dispose()
+      tempmaskbmp.Dispose()
 
       MaskCanvas.ApplyMaskToBG(b)
 
