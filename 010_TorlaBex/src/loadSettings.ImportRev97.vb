@@ -34,11 +34,11 @@ Partial Module loadSettings
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
 
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
 
         ' Bounds are inclusive, so the grid holds (NX+1)*(NY+1) points of three lines each. For
@@ -78,7 +78,9 @@ Partial Module loadSettings
             ' A missing or unreadable background image is ignored, but DrawBackGround is still
             ' applied just below.
             Try
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception
@@ -133,11 +135,11 @@ Partial Module loadSettings
                 If aMeshItem.Name.Contains("Mesh") Then
                     For x As Integer = 0 To aMeshItem.NX
                         For y As Integer = 0 To aMeshItem.NY
-                            ' These values are parsed with CDbl, so they use the current culture's
-                            ' decimal separator.
-                            aMeshItem.InP(x, y).X = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(x, y).Y = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(x, y).Z = CDbl(loadfile.ReadLine)
+                            ' These values are parsed with StringToDouble, so they follow the
+                            ' separator flag set from the first line.
+                            aMeshItem.InP(x, y).X = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(x, y).Y = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(x, y).Z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     ' Each vertex takes 8 lines in this order: NotInUse, xoffset, yoffset,
@@ -313,24 +315,24 @@ Partial Module loadSettings
                 Dim aCamItem As New CamItem
                 aCamItem.Name = loadfile.ReadLine
 
-                aCamItem.XPos = CDbl(loadfile.ReadLine)
-                aCamItem.YPos = CDbl(loadfile.ReadLine)
-                aCamItem.ZPos = CDbl(loadfile.ReadLine)
+                aCamItem.XPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.YPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.ZPos = StringToDouble(loadfile.ReadLine)
 
-                aCamItem.LookAtXPos = CDbl(loadfile.ReadLine)
-                aCamItem.LookAtYPos = CDbl(loadfile.ReadLine)
-                aCamItem.LookAtZPos = CDbl(loadfile.ReadLine)
+                aCamItem.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtZPos = StringToDouble(loadfile.ReadLine)
 
-                aCamItem.LensShiftX = CDbl(loadfile.ReadLine)
-                aCamItem.LensShiftY = CDbl(loadfile.ReadLine)
+                aCamItem.LensShiftX = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftY = StringToDouble(loadfile.ReadLine)
 
-                aCamItem.Near = CDbl(loadfile.ReadLine)
-                aCamItem.Far = CDbl(loadfile.ReadLine)
+                aCamItem.Near = StringToDouble(loadfile.ReadLine)
+                aCamItem.Far = StringToDouble(loadfile.ReadLine)
 
-                aCamItem.FOV = CDbl(loadfile.ReadLine)
-                aCamItem.Lens = CDbl(loadfile.ReadLine)
-                aCamItem.Roll = CDbl(loadfile.ReadLine)
-                aCamItem.Aspect = CDbl(loadfile.ReadLine)
+                aCamItem.FOV = StringToDouble(loadfile.ReadLine)
+                aCamItem.Lens = StringToDouble(loadfile.ReadLine)
+                aCamItem.Roll = StringToDouble(loadfile.ReadLine)
+                aCamItem.Aspect = StringToDouble(loadfile.ReadLine)
 
                 aCamItem.PBCamSite = CInt(loadfile.ReadLine)
                 aCamItem.PBCamDevice = CInt(loadfile.ReadLine)
@@ -360,7 +362,7 @@ Partial Module loadSettings
 
             toolbox.cbxSoftSelection.Checked = CBool(loadfile.ReadLine)
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = CDec(loadfile.ReadLine)
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             tmpR = CInt(loadfile.ReadLine)
             tmpG = CInt(loadfile.ReadLine)
@@ -567,14 +569,16 @@ Partial Module loadSettings
 
             ' A missing or unreadable mask is ignored. The image is stretched to the mask canvas
             ' size.
-            Dim mBit As New Bitmap(mFile & "png")
-            Dim MaskBit As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            Dim g As Graphics = Graphics.FromImage(MaskBit)
-            ' Filling with white first means transparent parts of the PNG come out white on the
-            ' mask.
-            g.Clear(Color.White)
-            g.DrawImage(mBit, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            MaskCanvas.ApplyMaskToBG(MaskBit)
+            Using mBit As New Bitmap(mFile & "png")
+                Dim MaskBit As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                Using g As Graphics = Graphics.FromImage(MaskBit)
+                    ' Filling with white first means transparent parts of the PNG come out white
+                    ' on the mask.
+                    g.Clear(Color.White)
+                    g.DrawImage(mBit, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                End Using
+                MaskCanvas.ApplyMaskToBG(MaskBit)
+            End Using
 
         Catch ex As Exception
         End Try
