@@ -35,10 +35,10 @@ Partial Module loadSettings
         If testval = 1.23 Then ReplaceCommaWithDot = False
         My.Forms.TorlaBex.NX = CInt(loadfile.ReadLine)
         My.Forms.TorlaBex.NY = CInt(loadfile.ReadLine)
-        General.toolbox.numResX.Value = My.Forms.TorlaBex.ResolutionX
-        General.toolbox.numResY.Value = My.Forms.TorlaBex.ResolutionY
         My.Forms.TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         My.Forms.TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+        General.toolbox.numResX.Value = My.Forms.TorlaBex.ResolutionX
+        General.toolbox.numResY.Value = My.Forms.TorlaBex.ResolutionY
 
 
         '############################### load Input Grid #########################################
@@ -98,7 +98,9 @@ Partial Module loadSettings
             ' If the background image cannot be loaded, only the bitmap update and repaint are
             ' skipped. The show or hide below still follows DrawBackGround.
             Try
+                Dim oldBackGround = My.Forms.TorlaBex.bitBackGround
                 My.Forms.TorlaBex.bitBackGround = New Bitmap(My.Forms.TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 My.Forms.TorlaBex.UpdateBGTextureFile()
                 My.Forms.TorlaBex.Invalidate()
             Catch ex As Exception
@@ -162,11 +164,9 @@ Partial Module loadSettings
 
                     For j As Integer = 0 To myMeshItem.NX
                         For k As Integer = 0 To myMeshItem.NY
-                            ' These three values are parsed with CDbl under the current culture,
-                            ' not through StringToDouble.
-                            myMeshItem.InP(j, k).x = CDbl(loadfile.ReadLine)
-                            myMeshItem.InP(j, k).y = CDbl(loadfile.ReadLine)
-                            myMeshItem.InP(j, k).z = CDbl(loadfile.ReadLine)
+                            myMeshItem.InP(j, k).x = StringToDouble(loadfile.ReadLine)
+                            myMeshItem.InP(j, k).y = StringToDouble(loadfile.ReadLine)
+                            myMeshItem.InP(j, k).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     ' Each point takes 8 lines here, with NotInUse first. ResolutionX =
@@ -363,22 +363,20 @@ Partial Module loadSettings
             For i As Integer = 1 To num     ' load camlist
                 Dim myItem As New CamItem
                 myItem.Name = loadfile.ReadLine
-                ' Camera values are parsed with CDbl under the current culture, not through
-                ' StringToDouble.
-                myItem.XPos = CDbl(loadfile.ReadLine)
-                myItem.YPos = CDbl(loadfile.ReadLine)
-                myItem.ZPos = CDbl(loadfile.ReadLine)
-                myItem.LookAtXPos = CDbl(loadfile.ReadLine)
-                myItem.LookAtYPos = CDbl(loadfile.ReadLine)
-                myItem.LookAtZPos = CDbl(loadfile.ReadLine)
-                myItem.LensShiftX = CDbl(loadfile.ReadLine)
-                myItem.LensShiftY = CDbl(loadfile.ReadLine)
-                myItem.Near = CDbl(loadfile.ReadLine)
-                myItem.Far = CDbl(loadfile.ReadLine)
-                myItem.FOV = CDbl(loadfile.ReadLine)
-                myItem.Lens = CDbl(loadfile.ReadLine)
-                myItem.Roll = CDbl(loadfile.ReadLine)
-                myItem.Aspect = CDbl(loadfile.ReadLine)
+                myItem.XPos = StringToDouble(loadfile.ReadLine)
+                myItem.YPos = StringToDouble(loadfile.ReadLine)
+                myItem.ZPos = StringToDouble(loadfile.ReadLine)
+                myItem.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                myItem.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                myItem.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                myItem.LensShiftX = StringToDouble(loadfile.ReadLine)
+                myItem.LensShiftY = StringToDouble(loadfile.ReadLine)
+                myItem.Near = StringToDouble(loadfile.ReadLine)
+                myItem.Far = StringToDouble(loadfile.ReadLine)
+                myItem.FOV = StringToDouble(loadfile.ReadLine)
+                myItem.Lens = StringToDouble(loadfile.ReadLine)
+                myItem.Roll = StringToDouble(loadfile.ReadLine)
+                myItem.Aspect = StringToDouble(loadfile.ReadLine)
                 myItem.PBCamSite = CType(loadfile.ReadLine, Integer)
                 myItem.PBCamDevice = CType(loadfile.ReadLine, Integer)
 
@@ -410,7 +408,7 @@ Partial Module loadSettings
 
             General.toolbox.cbxSoftSelection.Checked = CBool(loadfile.ReadLine)
             My.Forms.TorlaBex.UseSoftSelection = General.toolbox.cbxSoftSelection.Checked
-            General.toolbox.numSoftSelectionRange.Value = CDec(loadfile.ReadLine)
+            General.toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
 
             red = CInt(loadfile.ReadLine)
@@ -644,6 +642,8 @@ Partial Module loadSettings
             Dim tempGMMask As Graphics = Graphics.FromImage(tempBMMask2)
             tempGMMask.Clear(Color.White)
             tempGMMask.DrawImage(tempBMMask, 0, 0, CInt(My.Forms.MaskCanvas.ICMask.Width), CInt(My.Forms.MaskCanvas.ICMask.Height))
+            tempGMMask.Dispose()
+            tempBMMask.Dispose()
 
             My.Forms.MaskCanvas.ApplyMaskToBG(tempBMMask2)
         Catch ex As Exception
