@@ -18,10 +18,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine
         TorlaBex.ResolutionY = loadfile.ReadLine
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' The bounds are inclusive, so a grid with NX = NY = 4 holds 5 × 5 points. At three lines
         ' per point that is 75 lines.
@@ -65,7 +65,9 @@ Partial Module loadSettings
             ' If the background image cannot be loaded, the error is ignored. bitBackGround then
             ' keeps whatever bitmap it had before.
             Try
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception
@@ -128,9 +130,9 @@ Partial Module loadSettings
 
                     For i = 0 To aMesh.NX
                         For j = 0 To aMesh.NY
-                            aMesh.InP(i, j).x = loadfile.ReadLine
-                            aMesh.InP(i, j).y = loadfile.ReadLine
-                            aMesh.InP(i, j).z = loadfile.ReadLine
+                            aMesh.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+                            aMesh.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+                            aMesh.InP(i, j).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     ' Each point in a mesh item takes twelve lines, with NotInUse inline. For
@@ -298,20 +300,20 @@ Partial Module loadSettings
                 Dim aCam As New CamItem
                 aCam.Name = loadfile.ReadLine
 
-                aCam.XPos = loadfile.ReadLine
-                aCam.YPos = loadfile.ReadLine
-                aCam.ZPos = loadfile.ReadLine
-                aCam.LookAtXPos = loadfile.ReadLine
-                aCam.LookAtYPos = loadfile.ReadLine
-                aCam.LookAtZPos = loadfile.ReadLine
-                aCam.LensShiftX = loadfile.ReadLine
-                aCam.LensShiftY = loadfile.ReadLine
-                aCam.Near = loadfile.ReadLine
-                aCam.Far = loadfile.ReadLine
-                aCam.FOV = loadfile.ReadLine
-                aCam.Lens = loadfile.ReadLine
-                aCam.Roll = loadfile.ReadLine
-                aCam.Aspect = loadfile.ReadLine
+                aCam.XPos = StringToDouble(loadfile.ReadLine)
+                aCam.YPos = StringToDouble(loadfile.ReadLine)
+                aCam.ZPos = StringToDouble(loadfile.ReadLine)
+                aCam.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                aCam.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                aCam.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                aCam.LensShiftX = StringToDouble(loadfile.ReadLine)
+                aCam.LensShiftY = StringToDouble(loadfile.ReadLine)
+                aCam.Near = StringToDouble(loadfile.ReadLine)
+                aCam.Far = StringToDouble(loadfile.ReadLine)
+                aCam.FOV = StringToDouble(loadfile.ReadLine)
+                aCam.Lens = StringToDouble(loadfile.ReadLine)
+                aCam.Roll = StringToDouble(loadfile.ReadLine)
+                aCam.Aspect = StringToDouble(loadfile.ReadLine)
                 aCam.PBCamSite = loadfile.ReadLine
                 aCam.PBCamDevice = loadfile.ReadLine
                 aCam.PBLightSite = loadfile.ReadLine
@@ -330,7 +332,7 @@ Partial Module loadSettings
             toolbox.numOpacity.Value = loadfile.ReadLine
             toolbox.cbxSoftSelection.Checked = loadfile.ReadLine
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = loadfile.ReadLine
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
             r1 = loadfile.ReadLine
             g1 = loadfile.ReadLine
             b1 = loadfile.ReadLine
@@ -527,15 +529,17 @@ Partial Module loadSettings
         ' characters throws here because this line is outside any Try.
         mfile = mfile.Substring(0, mfile.Length - 3)
         Try
-            Dim maskBitmap As New Bitmap(mfile & "png")
-            ' The mask is scaled onto a canvas-sized bitmap cleared to white, so transparent parts
-            ' of the png end up white. If the png is missing or unreadable, the mask is left
-            ' unchanged.
-            Dim bm As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            Dim g As Graphics = Graphics.FromImage(bm)
-            g.Clear(System.Drawing.Color.White)
-            g.DrawImage(maskBitmap, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
-            MaskCanvas.ApplyMaskToBG(bm)
+            Using maskBitmap As New Bitmap(mfile & "png")
+                ' The mask is scaled onto a canvas-sized bitmap cleared to white, so transparent
+                ' parts of the png end up white. If the png is missing or unreadable, the mask is
+                ' left unchanged.
+                Dim bm As New Bitmap(CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                Using g As Graphics = Graphics.FromImage(bm)
+                    g.Clear(System.Drawing.Color.White)
+                    g.DrawImage(maskBitmap, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                End Using
+                MaskCanvas.ApplyMaskToBG(bm)
+            End Using
         Catch ex As Exception
 
         End Try
