@@ -28,11 +28,11 @@ Partial Module loadSettings
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
 
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
         TorlaBex.ResolutionX = loadfile.ReadLine
         TorlaBex.ResolutionY = loadfile.ReadLine
+
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' Bounds are inclusive, giving (NX+1)*(NY+1) points of three lines each; NX=3, NY=2 reads
         ' 36 lines. Nothing here resizes InP to the new NX and NY.
@@ -71,7 +71,9 @@ Partial Module loadSettings
             ' A missing or unreadable background image is skipped, so the load continues with the
             ' next field.
             Try
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception
@@ -125,9 +127,9 @@ Partial Module loadSettings
                 If mi.Name.Contains("Mesh") Then
                     For i = 0 To mi.NX
                         For ii = 0 To mi.NY
-                            mi.InP(i, ii).x = loadfile.ReadLine
-                            mi.InP(i, ii).y = loadfile.ReadLine
-                            mi.InP(i, ii).z = loadfile.ReadLine
+                            mi.InP(i, ii).x = StringToDouble(loadfile.ReadLine)
+                            mi.InP(i, ii).y = StringToDouble(loadfile.ReadLine)
+                            mi.InP(i, ii).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     ' Each output point here takes eight lines, where the main grid stored three.
@@ -301,20 +303,20 @@ Partial Module loadSettings
             For d = 1 To numberOfCams
                 Dim aCamItem = New CamItem()
                 aCamItem.Name = loadfile.ReadLine
-                aCamItem.XPos = loadfile.ReadLine
-                aCamItem.YPos = loadfile.ReadLine
-                aCamItem.ZPos = loadfile.ReadLine
-                aCamItem.LookAtXPos = loadfile.ReadLine
-                aCamItem.LookAtYPos = loadfile.ReadLine
-                aCamItem.LookAtZPos = loadfile.ReadLine
-                aCamItem.LensShiftX = loadfile.ReadLine
-                aCamItem.LensShiftY = loadfile.ReadLine
-                aCamItem.Near = loadfile.ReadLine
-                aCamItem.Far = loadfile.ReadLine
-                aCamItem.FOV = loadfile.ReadLine
-                aCamItem.Lens = loadfile.ReadLine
-                aCamItem.Roll = loadfile.ReadLine
-                aCamItem.Aspect = loadfile.ReadLine
+                aCamItem.XPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.YPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.ZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftX = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftY = StringToDouble(loadfile.ReadLine)
+                aCamItem.Near = StringToDouble(loadfile.ReadLine)
+                aCamItem.Far = StringToDouble(loadfile.ReadLine)
+                aCamItem.FOV = StringToDouble(loadfile.ReadLine)
+                aCamItem.Lens = StringToDouble(loadfile.ReadLine)
+                aCamItem.Roll = StringToDouble(loadfile.ReadLine)
+                aCamItem.Aspect = StringToDouble(loadfile.ReadLine)
                 aCamItem.PBCamSite = loadfile.ReadLine
                 aCamItem.PBCamDevice = loadfile.ReadLine
                 aCamItem.PBLightSite = loadfile.ReadLine
@@ -342,7 +344,7 @@ Partial Module loadSettings
 
             toolbox.cbxSoftSelection.Checked = loadfile.ReadLine
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = loadfile.ReadLine
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             Dim softsel_rr As Integer = loadfile.ReadLine
             Dim softsel_gg As Integer = loadfile.ReadLine
@@ -552,6 +554,8 @@ Partial Module loadSettings
             g = System.Drawing.Graphics.FromImage(bgmaskbmp)
             g.Clear(System.Drawing.Color.White)
             g.DrawImage(bgmask, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            g.Dispose()
+            bgmask.Dispose()
             ' A missing or unreadable PNG is skipped silently, and the mask stays as it was.
             MaskCanvas.ApplyMaskToBG(bgmaskbmp)
         Catch ex As Exception
