@@ -9,11 +9,11 @@ Partial Module loadSettings
         TorlaBex.NX = CInt(loadfile.ReadLine()) ' Number mesh points in X
         TorlaBex.NY = CInt(loadfile.ReadLine()) ' Number mesh points in Y
 
-        toolbox.numResX.Value = CDec(TorlaBex.ResolutionX)
-        toolbox.numResY.Value = CDec(TorlaBex.ResolutionY)
-
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine()) ' output OutP resolution in X
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine()) ' output OutP resolution in Y
+
+        toolbox.numResX.Value = CDec(TorlaBex.ResolutionX)
+        toolbox.numResY.Value = CDec(TorlaBex.ResolutionY)
 
         ' Bounds are inclusive, so NX=4, NY=3 reads 5×4 points, i.e. 40 lines, y following x and j
         ' varying fastest.
@@ -175,6 +175,8 @@ Partial Module loadSettings
             g.Clear(Color.White)
             ' The image is stretched to the mask size over a white background.
             g.DrawImage(bmpinfile, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            g.Dispose()
+            bmpinfile.Dispose()
 
             MaskCanvas.ApplyMaskToBG(bmp)
         Catch ex As Exception
