@@ -24,13 +24,12 @@ Partial Module loadSettings
     TorlaBex.NX = loadfile.ReadLine()
     TorlaBex.NY = loadfile.ReadLine()
 
-    ' These copy the resolution in effect before the load; the file's values are read only
-    ' afterwards.
-    General.toolbox.numResX.Value = TorlaBex.ResolutionX
-    General.toolbox.numResY.Value = TorlaBex.ResolutionY
-
+    ' The toolbox gets the resolution read from the file.
     TorlaBex.ResolutionX = loadfile.ReadLine()
     TorlaBex.ResolutionY = loadfile.ReadLine()
+
+    General.toolbox.numResX.Value = TorlaBex.ResolutionX
+    General.toolbox.numResY.Value = TorlaBex.ResolutionY
 
 
     ' Bounds are inclusive, so NX=3, NY=2 gives 12 points and 24 lines, with j varying fastest.
@@ -68,7 +67,9 @@ Partial Module loadSettings
       ' A missing or unreadable background image is ignored. Its path line has already been read,
       ' so later fields stay aligned.
       Try
+        Dim oldBackGround = TorlaBex.bitBackGround
         TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
+        If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
         TorlaBex.UpdateBGTextureFile()
         TorlaBex.Invalidate()
         TorlaBex.changesmade = True
@@ -123,8 +124,8 @@ Partial Module loadSettings
         If itMesh.Name.Contains("Mesh") Then
           For i = 0 To itMesh.NX
             For j = 0 To itMesh.NY
-              itMesh.InP(i, j).x = loadfile.ReadLine
-              itMesh.InP(i, j).y = loadfile.ReadLine
+              itMesh.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+              itMesh.InP(i, j).y = StringToDouble(loadfile.ReadLine)
             Next
           Next
 
@@ -333,6 +334,8 @@ Partial Module loadSettings
       Dim Graphic1 As Graphics = Graphics.FromImage(TileBitmap)
       Graphic1.Clear(Color.White)
       Graphic1.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+      Graphic1.Dispose()
+      maskImage.Dispose()
       MaskCanvas.ApplyMaskToBG(TileBitmap)
 
     Catch ex As Exception
