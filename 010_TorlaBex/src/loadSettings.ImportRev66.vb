@@ -27,10 +27,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine
         TorlaBex.ResolutionY = loadfile.ReadLine
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
 
         ' The bounds are inclusive, so the grid holds (NX+1)*(NY+1) points of three lines each.
@@ -75,7 +75,9 @@ Partial Module loadSettings
 
             ' A missing or unreadable background image is ignored, and the previous bitmap stays.
             Try
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception
@@ -133,11 +135,9 @@ Partial Module loadSettings
 
                     For x As Integer = 0 To tmpmesh.NX
                         For y As Integer = 0 To tmpmesh.NY
-                            ' These values are converted under the thread culture set at the top,
-                            ' not by StringToDouble.
-                            tmpmesh.InP(x, y).x = loadfile.ReadLine
-                            tmpmesh.InP(x, y).y = loadfile.ReadLine
-                            tmpmesh.InP(x, y).z = loadfile.ReadLine
+                            tmpmesh.InP(x, y).x = StringToDouble(loadfile.ReadLine)
+                            tmpmesh.InP(x, y).y = StringToDouble(loadfile.ReadLine)
+                            tmpmesh.InP(x, y).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
 
@@ -365,6 +365,8 @@ Partial Module loadSettings
             grTemp.Clear(Color.White)
 
             grTemp.DrawImage(bmp, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            grTemp.Dispose()
+            bmp.Dispose()
             MaskCanvas.ApplyMaskToBG(bmpTemp)
 
         Catch ex As Exception
