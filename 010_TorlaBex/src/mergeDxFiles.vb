@@ -238,7 +238,7 @@ Module mergeDxFiles
             Dim face As String
             Do
                 vert = DxFile.ReadLine
-            Loop Until vert = "Mesh Plane {"
+            Loop Until vert = "Mesh Plane {" Or vert = "Mesh OBJ {"
             vert = DxFile.ReadLine
             Dim words() As String = vert.Split(";")
             TotalVerts += words(0)
@@ -632,15 +632,15 @@ Module mergeDxFiles
                 DxFile.Close()
                 Dim baseName As String
                 Dim exportDir As String
-                ' Any failure while building or registering the PNG is discarded; the .x file is
-                ' still added to content below.
+                ' Any failure while building or registering the PNG is shown to the user; the .x
+                ' file is still added to content below.
                 Try
                     baseName = System.IO.Path.GetFileNameWithoutExtension(My.Forms.TorlaBex.sfile.FileName)
                     exportDir = System.IO.Path.GetDirectoryName(My.Forms.TorlaBex.sfile.FileName)
                     ExtractMorphTarget(TotalVerts, vColl, nColl, uvColl, exportDir & "\" & baseName & ".png")
                     PBAutomation.AutoAddContentFromLocalNodeW(exportDir & "\" & baseName & ".png")
                 Catch ex As Exception
-
+                    Sellaza.Tools.Ui.MsgBox.Show("Morph target PNG could not be created: " & ex.Message, Nothing, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                 End Try
                 System.Threading.Thread.Sleep(10)
                 PBAutomation.AutoAddContentFromLocalNodeW(My.Forms.TorlaBex.sfile.FileName.ToString)
