@@ -1,7 +1,8 @@
 Module saveSettings
     ''' <summary>
-    ''' An empty ifilename means Save As: a dialog asks for the path. Returns False only when that
-    ''' dialog is cancelled. choosenfilename is set only on the dialog path.
+    ''' An empty ifilename means Save As: a dialog asks for the path. Returns False when that
+    ''' dialog is cancelled or the file could not be written. choosenfilename is set only on the
+    ''' dialog path.
     ''' </summary>
     Public Function savesettings(ByVal ifilename As String, ByRef choosenfilename As String) As Boolean
         If ifilename = "" Then
@@ -13,6 +14,7 @@ Module saveSettings
                     My.Settings.LoadLastPath = .sfile.FileName.ToString
                     choosenfilename = .sfile.FileName.ToString
                     saveSettinglfile(.sfile.FileName.ToString)
+                    If Not My.Computer.FileSystem.FileExists(.sfile.FileName.ToString) Then Return False
                     .exitwithsave = False
                 Else
                     Return False
@@ -23,6 +25,7 @@ Module saveSettings
             ' are left unchanged.
             My.Settings.LoadLastPath = ifilename
             saveSettinglfile(ifilename)
+            If Not My.Computer.FileSystem.FileExists(ifilename) Then Return False
             TorlaBex.exitwithsave = False
         End If
         Return True
