@@ -53,10 +53,10 @@ Public Class ExportAviDialog
                 Main.SubFolderStartFileName = txtFile.Text
             Else
                 Dim folderName() As String = Main.SubFolderList(Main.SubFolderListIndex).Split(IO.Path.DirectorySeparatorChar, "\"c)
-                ' Drops the last four characters, which assumes the name ends in ".avi". For
-                ' example, "out\clip.avi" with a folder named "shots" becomes
-                ' "out\clip_shots.avi".
-                Dim subFolderVideoName As String = txtFile.Text.Substring(0, txtFile.Text.Length - 4) & "_" & folderName(folderName.Length - 1) & ".avi"
+                ' Drops the last four characters when there are at least four, which assumes the
+                ' name ends in ".avi". For example, "out\clip.avi" with a folder named "shots"
+                ' becomes "out\clip_shots.avi".
+                Dim subFolderVideoName As String = If(txtFile.Text.Length >= 4, txtFile.Text.Substring(0, txtFile.Text.Length - 4), txtFile.Text) & "_" & folderName(folderName.Length - 1) & ".avi"
 
                 ' Adds "_" before the extension until the name is free, giving "clip_shots_.avi",
                 ' then "clip_shots__.avi".

@@ -66,7 +66,7 @@ Public Class ExportMpegDialog
             ' When the root holds no images, the first sub folder's file gets its folder name.
             If Main.SubFolderFilesInRoot = False Then
                 Dim folderName() As String = Main.SubFolderList(Main.SubFolderListIndex).Split(IO.Path.DirectorySeparatorChar, "\"c)
-                outputFileName = txtFile.Text.Substring(0, txtFile.Text.Length - 4) & "_" & folderName(folderName.Length - 1) & ".mpg"
+                outputFileName = If(txtFile.Text.Length >= 4, txtFile.Text.Substring(0, txtFile.Text.Length - 4), txtFile.Text) & "_" & folderName(folderName.Length - 1) & ".mpg"
                 Do Until IO.File.Exists(outputFileName) = False
                     outputFileName = outputFileName.Substring(0, outputFileName.Length - 4) & "_.mpg"
                 Loop

@@ -163,7 +163,7 @@ Partial Public Class Main
 
 
                         Dim pathParts As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
-                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) & "_" & pathParts(pathParts.Length - 1) & ".avi"
+                        cFile = If(SubFolderStartFileName.Length >= 4, SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4), SubFolderStartFileName) & "_" & pathParts(pathParts.Length - 1) & ".avi"
                         While System.IO.File.Exists(cFile) = True
                             cFile = cFile.Substring(0, cFile.Length - 4) & "_.avi"
                         End While

@@ -41,7 +41,7 @@ Partial Public Class Main
                         Dim pathParts As String() = SubFolderList(SubFolderListIndex).Split(Path.DirectorySeparatorChar, "\"c)
                         ' Cuts a four-character extension and appends the last folder name, e.g.
                         ' "C:\out\clip.mpg" with subfolder "C:\in\A" gives "C:\out\clip_A.mpg".
-                        cFile = SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4) + "_" + pathParts(pathParts.Length - 1) + ".mpg"
+                        cFile = If(SubFolderStartFileName.Length >= 4, SubFolderStartFileName.Substring(0, SubFolderStartFileName.Length - 4), SubFolderStartFileName) + "_" + pathParts(pathParts.Length - 1) + ".mpg"
                         ' Existing files are never overwritten here: "_" is added before the
                         ' extension until the name is free, e.g. clip_A_.mpg, then clip_A__.mpg.
                         While System.IO.File.Exists(cFile)
