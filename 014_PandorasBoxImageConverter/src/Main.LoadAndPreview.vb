@@ -73,11 +73,16 @@ Partial Public Class Main
                             LoadPBbmapFile(m_inputImg, filename)
                         Else
                             Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                            ' The image is copied into a new Bitmap because GDI+ needs the source
-                            ' stream open for the life of an image made by Image.FromStream. The
-                            ' copy lets the stream be closed and the file stays unlocked.
-                            m_inputImg = New System.Drawing.Bitmap(Image.FromStream(fs))
-                            fs.Close()
+                            Try
+                                ' The image is copied into a new Bitmap because GDI+ needs the source
+                                ' stream open for the life of an image made by Image.FromStream. The
+                                ' copy lets the stream be closed and the file stays unlocked.
+                                Using srcImg As Image = Image.FromStream(fs)
+                                    m_inputImg = New System.Drawing.Bitmap(srcImg)
+                                End Using
+                            Finally
+                                fs.Close()
+                            End Try
                             fs = Nothing
                         End If
 
@@ -87,11 +92,23 @@ Partial Public Class Main
 
                         If sext.ToLower = ".gif" Or sext.ToLower = ".jpg" Or sext.ToLower = ".jpeg" Or sext.ToLower = ".tif" Or sext.ToLower = ".tiff" Or sext.ToLower = ".png" Then
                             Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                            m_inputImg = New System.Drawing.Bitmap(Image.FromStream(fs))
-                            fs.Close()
+                            Try
+                                Using srcImg As Image = Image.FromStream(fs)
+                                    m_inputImg = New System.Drawing.Bitmap(srcImg)
+                                End Using
+                            Finally
+                                fs.Close()
+                            End Try
                         Else
                             ' Unlisted extensions leave both image fields Nothing, since they were
                             ' cleared above.
+                            If updateUi = True Then
+                                Me.PanelInput.ResumeLayout()
+                                Me.PanelOutput.ResumeLayout()
+
+                                Me.PanelInput.Invalidate()
+                                Me.PanelOutput.Invalidate()
+                            End If
                             Exit Sub
                         End If
                 End Select
@@ -264,7 +281,7 @@ Partial Public Class Main
         If m_outputImg Is Nothing = False Then
 
             'WINXP
-            If isXP = True And m_inputImg.Width > 8192 And m_inputImg.Height > 8192 Then
+            If isXP = True AndAlso m_inputImg Is Nothing = False AndAlso m_inputImg.Width > 8192 AndAlso m_inputImg.Height > 8192 Then
                 Exit Sub
             End If
 
@@ -314,6 +331,7 @@ Partial Public Class Main
     Private Function GetGrayScalePalette() As Imaging.ColorPalette
         Dim bmp As New Bitmap(1, 1, Imaging.PixelFormat.Format8bppIndexed)
         Dim imgPalette As Imaging.ColorPalette = bmp.Palette
+        bmp.Dispose()
         Dim colors() As Color = imgPalette.Entries
 
         Dim i As Integer
