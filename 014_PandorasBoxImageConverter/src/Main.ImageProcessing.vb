@@ -375,6 +375,7 @@ Private Sub ProcessFileToDDS(FileName As String, TargetFileName As String, resca
     Using myStreamReader As StreamReader = myProcess.StandardOutput
         myStreamReader.ReadToEnd()
     End Using
+    myProcess.Dispose()
 
 
 End Sub
