@@ -226,12 +226,12 @@ Partial Public Class Main
                     LoadDpxFile(StartBmp, filename)
                 Case Else
                     If (Path.GetExtension(filename).ToLower = ".bmp" Or Path.GetExtension(filename).ToLower = ".gif" Or Path.GetExtension(filename).ToLower = ".jpg" Or Path.GetExtension(filename).ToLower = ".jpeg" Or Path.GetExtension(filename).ToLower = ".tif" Or Path.GetExtension(filename).ToLower = ".tiff" Or Path.GetExtension(filename).ToLower = ".png") Then
-                        Dim fs2 As New FileStream(filename, FileMode.Open, FileAccess.Read)
-                        ' Image.FromStream needs its stream for the image's lifetime. Copying into
-                        ' a new Bitmap detaches the pixels, so the file can be closed straight
-                        ' away.
-                        StartBmp = New Bitmap(Image.FromStream(fs2))
-                        fs2.Close()
+                        Using fs2 As New FileStream(filename, FileMode.Open, FileAccess.Read)
+                            ' Image.FromStream needs its stream for the image's lifetime. Copying
+                            ' into a new Bitmap detaches the pixels, so the file can be closed
+                            ' straight away.
+                            StartBmp = New Bitmap(Image.FromStream(fs2))
+                        End Using
 
                     Else
                         Return False
@@ -260,15 +260,9 @@ Partial Public Class Main
             Return False
         End If
 
-        Dim SaveFormat As String = String.Empty
-        ' cmbFormat is a control, so when called off its owning thread the text is read on the UI
-        ' thread through Invoke. This live value picks the pixel format, while the snapshot picks
-        ' the extension and the encoder.
-        If cmbFormat.InvokeRequired Then
-            SaveFormat = cmbFormat.Invoke(New ResultProducer(Of String)(Function() cmbFormat.Text))
-        Else
-            SaveFormat = cmbFormat.Text
-        End If
+        ' The format is taken from the snapshot on either thread, so the pixel format, the
+        ' extension and the encoder always agree.
+        Dim SaveFormat As String = m_SaveFormatText
 
         '***Set Pixel Format
         If SaveFormat.Equals("BMP 24bit", StringComparison.OrdinalIgnoreCase) Or SaveFormat.Equals("PNG 24bit", StringComparison.OrdinalIgnoreCase) Or _
@@ -602,6 +596,8 @@ Partial Public Class Main
             End Using
         End If
 
+        SyncLock m_discLock
+        Try
         Select Case m_SaveFormatText
             Case "BMP 24bit"
                 ' Waits, polling every 10 ms, until no other save is in progress, then holds
@@ -891,10 +887,15 @@ Partial Public Class Main
                 Return False
 
         End Select
+        Finally
+            discbusy = False
+        End Try
+        End SyncLock
 
         ' True means an encoder was called. For DPX, it may have thrown without being reported.
         Return True
     End Function
 
+    Private Shared ReadOnly m_discLock As New Object
 
 End Class
