@@ -19,19 +19,16 @@ Partial Public Class Main
 #Region "Convert To Other Formats"
 
     Private Sub SaveAsDpx(ByVal outImg As Bitmap, ByVal filepath As String, Optional ByVal colorDepth As Integer = 8, Optional ByVal hasAlpha As Boolean = False)
-        Try
-            Using pic As New MagickImage()
-                Dim ms As New MemoryStream()
-                outImg.Save(ms, ImageFormat.Png)
-                ms.Position = 0
-                pic.Read(ms)
-                pic.Format = MagickFormat.Dpx
-                pic.Depth = colorDepth
-                pic.HasAlpha = hasAlpha
-                pic.Write(filepath)
-            End Using
-        Catch ex As Exception
-        End Try
+        Using pic As New MagickImage()
+            Dim ms As New MemoryStream()
+            outImg.Save(ms, ImageFormat.Png)
+            ms.Position = 0
+            pic.Read(ms)
+            pic.Format = MagickFormat.Dpx
+            pic.Depth = colorDepth
+            pic.HasAlpha = hasAlpha
+            pic.Write(filepath)
+        End Using
     End Sub
 
 #End Region
@@ -269,7 +266,10 @@ Partial Public Class Main
                     magickimage.Format = MagickFormat.Png
                     magickimage.Write(ms)
 
-                    inputImage = New Bitmap(System.Drawing.Image.FromStream(ms))
+                    ms.Position = 0
+                    Using decoded As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                        inputImage = New Bitmap(decoded)
+                    End Using
                 End Using
             End Using
         Catch ex As Exception
@@ -310,6 +310,7 @@ Partial Public Class Main
             Dim pngImage As System.Drawing.Image, pngConverter As New ImageConverter()
             pngImage = pngConverter.ConvertFrom(pngOutObject)
             inputImage = New Bitmap(pngImage)
+            pngImage.Dispose()
         End If
     End Sub
 
