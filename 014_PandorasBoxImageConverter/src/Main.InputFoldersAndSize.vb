@@ -127,7 +127,8 @@ Partial Public Class Main
                 ' direct subfolder. The info label is not updated on this path.
                 Dim result As Boolean = Me.FillBatches(fd.SelectedPath)
                 If Not result Then
-                    Me.FillBatches(System.IO.Directory.GetDirectories(fd.SelectedPath)(0))
+                    Dim firstSubDirs() As String = System.IO.Directory.GetDirectories(fd.SelectedPath)
+                    If firstSubDirs.Length > 0 Then Me.FillBatches(firstSubDirs(0))
                 End If
                 txtInputFolder.Text = fd.SelectedPath
             End If
