@@ -41,7 +41,7 @@ Partial Public Class Main
         End If
 
 
-        m_H = m_TimeLeftSec / 3600
+        m_H = Math.Floor(m_TimeLeftSec / 3600)
 
         m_M = (Math.Floor((m_TimeLeftSec / 60)) Mod 60)
         m_S = (m_TimeLeftSec Mod 60)
@@ -640,10 +640,10 @@ checkpause:
 
                 ' If the root gives no files, the first subfolder is loaded instead.
                 ' SubFolderListIndex 0 marks that subfolder as loaded; -1 means the root was
-                ' loaded and all subfolders are still ahead. With no subfolders, the (0) index
-                ' throws IndexOutOfRangeException.
+                ' loaded and all subfolders are still ahead. With no subfolders, nothing is
+                ' loaded.
                 If FillBatches(txtInputFolder.Text, True) = False Then
-                    FillBatches(Directory.GetDirectories(txtInputFolder.Text)(0), True)
+                    If Directory.GetDirectories(txtInputFolder.Text).Length > 0 Then FillBatches(Directory.GetDirectories(txtInputFolder.Text)(0), True)
                     SubFolderListIndex = 0
                 Else
                     SubFolderFilesInRoot = True
@@ -727,7 +727,7 @@ checkpause:
                 SubFolderFilesInRoot = False
 
                 If FillBatches(txtInputFolder.Text, True) = False Then
-                    FillBatches(Directory.GetDirectories(txtInputFolder.Text)(0), True)
+                    If Directory.GetDirectories(txtInputFolder.Text).Length > 0 Then FillBatches(Directory.GetDirectories(txtInputFolder.Text)(0), True)
                     SubFolderListIndex = 0
                 Else
                     SubFolderFilesInRoot = True
