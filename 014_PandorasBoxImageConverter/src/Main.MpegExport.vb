@@ -99,10 +99,13 @@ Partial Public Class Main
         Dim ex As Exception
 
         Try
-            ' If the file cannot be created, the exception is dropped and MpegWriter keeps its
-            ' earlier value, which GenericFilter2_ProcessData then writes to.
+            ' If the file cannot be created, the error is shown, no frame is sent and
+            ' GenericFilter2_ProcessData writes nothing.
             MpegWriter = New FileStream(outputfilename, FileMode.Create, FileAccess.Write)
         Catch ex
+            MpegWriter = Nothing
+            MPEGAbortExport = True
+            MessageBox.Show(ex.Message)
         End Try
 
 
@@ -153,6 +156,9 @@ Partial Public Class Main
                     'Check for oddframes only
                     If cbxOddFramesOnly.Checked AndAlso IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
 
                         Continue For
 
@@ -160,6 +166,9 @@ Partial Public Class Main
 
                     ElseIf cbxEvenFramesOnly.Checked AndAlso Not IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
                         Continue For
 
                     End If
@@ -285,6 +294,9 @@ Partial Public Class Main
                     'Check for odd frames only
                     If cbxOddFramesOnly.Checked AndAlso IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
 
                         Continue For
 
@@ -292,6 +304,9 @@ Partial Public Class Main
 
                     ElseIf cbxEvenFramesOnly.Checked AndAlso Not IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
                         Continue For
 
                     End If
@@ -403,6 +418,9 @@ Partial Public Class Main
                     'Check for odd frames only
                     If cbxOddFramesOnly.Checked AndAlso IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
 
                         Continue For
 
@@ -410,6 +428,9 @@ Partial Public Class Main
 
                     ElseIf cbxEvenFramesOnly.Checked AndAlso Not IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
                         Continue For
 
                     End If
@@ -502,6 +523,9 @@ Partial Public Class Main
                     'Check for odd frames only
                     If cbxOddFramesOnly.Checked AndAlso IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
 
                         Continue For
 
@@ -509,6 +533,9 @@ Partial Public Class Main
 
                     ElseIf cbxEvenFramesOnly.Checked AndAlso Not IsEven(i) Then
                         AviOutFrameIndex += 1
+                        SyncLock m_sync
+                            MpegTotalFrames -= 1
+                        End SyncLock
                         Continue For
 
                     End If
@@ -630,6 +657,7 @@ Partial Public Class Main
 
         Dim cBuffer As Byte() = Args.InBuffer.ToArray()
 
+        If MpegWriter Is Nothing Then Exit Sub
         MpegWriter.Write(cBuffer, 0, cBuffer.Length)
 
 
