@@ -161,6 +161,7 @@ Partial Public Class Main
 
     Private Sub txtFile_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtFile.KeyUp
         If e.KeyCode = Keys.Enter Then
+            lastfilefolder = txtFile.Text
             RefreshInputImage()
         End If
     End Sub

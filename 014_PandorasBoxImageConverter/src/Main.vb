@@ -303,6 +303,7 @@ Partial Public Class Main
         ' reloading.
         If txtFile.Text <> "" Then
             If IO.File.Exists(txtFile.Text) Then
+                lastfilefolder = txtFile.Text
                 RefreshInputImage()
             Else
                 txtFile.Text = ""
@@ -313,8 +314,9 @@ Partial Public Class Main
     Private Sub RefreshInputImage()
         ' Any load error is discarded, so a refresh never raises to the caller.
         Try
-            ' This reloads lastfilefolder, not txtFile.Text, so a path typed into the box is
-            ' ignored. The two match only after a browse through btnFile.
+            ' This reloads lastfilefolder, not txtFile.Text. The two match after a browse through
+            ' btnFile, a press of btnFileRefresh or Enter in the box, which copy the box into
+            ' lastfilefolder.
             LoadFirstImage(lastfilefolder, True)
         Catch ex As Exception
 
