@@ -44,6 +44,11 @@ Public Class MathLibXJobs
         Assert.Equal(2.41421356, Math.Abs(im(1)), 6)
         fourier.ICFFT(re, im, 8)
         Assert.Equal(New Double() {1, 1, 1, 1, 0, 0, 0, 0}, re.Select(Function(d) Math.Round(d, 9)).ToArray())
+        ' The interleaved pair gives the data back too.
+        Dim data() As Double = {1, 0, 2, 0, 3, 0, 4, 0}
+        Assert.Equal(0, fourier.FFT(data, 4))
+        fourier.IFFT(data, 4)
+        Assert.Equal(New Double() {1, 0, 2, 0, 3, 0, 4, 0}, data.Select(Function(d) Math.Round(d, 9)).ToArray())
     End Sub
 
     <Fact>
@@ -63,6 +68,13 @@ Public Class MathLibXJobs
         Dim co(2) As Double, stdev As Double
         Assert.True(fitter.polyfit(4, 3, {0, 1, 2, 3}, {1, 2, 5, 10}, co, stdev) >= 0)
         Assert.Equal(New Double() {1, 0, 1}, co.Select(Function(d) Math.Round(d, 6)).ToArray())
+        Assert.True(fitter.polyfit(4, 3, {0, 1, 2, 3}, {1000001, 1000002, 1000005, 1000010}, co, stdev) >= 0)
+        Assert.Equal(New Double() {1000001, 0, 1}, co.Select(Function(d) Math.Round(d, 6)).ToArray())
+        ' A large coefficient: 2e6 exp(0.7 x) from a start 10% off.
+        Dim x() As Double = {0, 0.5, 1, 1.5, 2, 2.5}, start() As Double = {1800000.0, 0.6}, P(,) As Double, chiSq As Double
+        Assert.True(fitter.FitData(6, 2, x, x.Select(Function(v) 2000000.0 * Math.Exp(0.7 * v)).ToArray(), {1, 1, 1, 1, 1, 1},
+                                   Function(v, c, n) c(0) * Math.Exp(c(1) * v), start, P, chiSq, stdev) >= 0)
+        Assert.Equal(0.7, start(1), 6)
     End Sub
 
     <Fact>
@@ -94,6 +106,14 @@ Public Class MathLibXJobs
         Assert.False(cipher.encrypt("Secrex", wrong, False))
         Assert.True(cipher.encrypt("secret", text, False))
         Assert.Equal("Hello world", text)
+        Dim codes As String = StrDup(6, Chr(255)) & Chr(0)
+        Assert.True(cipher.encrypt("secret", codes, True))
+        Assert.True(cipher.encrypt("secret", codes, False))
+        Assert.Equal(StrDup(6, Chr(255)) & Chr(0), codes)
+        ' Text encrypted by earlier versions still decrypts.
+        Dim stored As String = String.Concat({162, 101, 233, 206, 232, 233, 205, 197, 15, 245, 36, 119, 168, 6, 25, 208, 244}.Select(Function(c) ChrW(c)))
+        Assert.True(cipher.encrypt("secret", stored, False))
+        Assert.Equal("Hello world", stored)
     End Sub
 
     <Fact>
