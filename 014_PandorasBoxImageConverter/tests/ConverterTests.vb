@@ -14,7 +14,6 @@ Public Class ConverterTests
     End Function
 
     Private Shared Sub Open(ByVal m As Main, ByVal file As String)
-        m.lastfilefolder = file
         m.txtFile.Text = file
         m.btnFileRefresh.PerformClick()
     End Sub
@@ -314,6 +313,9 @@ Public Class ConverterTests
 
         Assert.Equal("40,30,bgr24,4", Probe(Path.Combine(output, "clip_A.avi")))
         Assert.Equal("40,30,bgr24,3", Probe(Path.Combine(output, "clip_B.avi")))
+        ' An input folder with no pictures and no sub folders raises nothing.
+        m.txtInputFolder.Text = Folder()
+        m.btnToAVI.PerformClick()
     End Sub
 
     ' MPEG export: forward, reverse and ping-pong, and the alpha modes that add a file or a half.
