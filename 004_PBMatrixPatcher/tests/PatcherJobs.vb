@@ -348,6 +348,11 @@ Public Class PatcherJobs
                    Mouse(ed.pbGrid, "Down", cellX * 20 - 10, 10)
                Next
                ed.btnSave.PerformClick()
+               ' A 2 x 1 fixture turns into 1 x 2; a video tile mirrors.
+               ed.btn90CW.PerformClick()
+               Assert.Equal({1, 2}, {ed.FixtureWidth, ed.FixtureHeight})
+               ed.NewFixture(False, "Test", "Tile", 2, 1, 1, 3, 0, "Art-Net", "8", False)
+               ed.btnMirrHor.PerformClick()
 
                ' New Fixture dialog: KiNet V2 with Sync.
                ed.btnNew.PerformClick()
@@ -476,6 +481,12 @@ Public Class PatcherJobs
                Assert.Equal(New PointF(2, 2), a.Position)
                Key(Keys.Control Or Keys.Y)
                Assert.Equal(New PointF(9, 9), a.Position)
+               ' With a deleted, the arrow key steps to the fixture that is left.
+               Dim b = Place(MakeFixture("Bar", 4, 2, True), 20, 2)
+               M.txtdummy.Focus()
+               Key(Keys.Delete)
+               Key(Keys.Right)
+               Assert.True(b.Selected)
            End Sub)
     End Sub
 
@@ -491,7 +502,14 @@ Public Class PatcherJobs
                SelectOnly(a, b)
                M.CopySelection()
                M.CopyTargetLocation = New Point(10, 10)
+               ' Auto-patch from 465: the next 24 channels fit at 489 (to 512), the ones after in universe 1.
+               M.txtStartAddress.Text = "465"
+               M.txtSubnet.Text = "0"
+               M.txtUniverse.Text = "0"
+               M.cbxAutoPatch.Checked = True
                M.PasteSelection()
+               M.cbxAutoPatch.Checked = False
+               Assert.Equal({"1", "1"}, {M.txtStartAddress.Text, M.txtUniverse.Text})
                Assert.Equal(4, M.DMXPatchList.Count)
                Assert.Equal(New PointF(10, 10), M.DMXPatchList(3).Position)
                Assert.Equal(New PointF(12, 10), M.DMXPatchList(4).Position)
