@@ -348,7 +348,7 @@ Public Class SplitterJobs
         Assert.Equal(0, app.ComboBox1.Items.Count)
     End Sub
 
-    ''' <summary>Regions past the right and bottom edges and before the top-left corner wrap around.</summary>
+    ''' <summary>Regions past the right and bottom edges, before the top-left corner and a whole canvas to the left wrap around.</summary>
     <Theory>
     <InlineData("BMP 24bit", ".bmp", False)>
     <InlineData("BMP 32bit", ".bmp", True)>
@@ -366,6 +366,7 @@ Public Class SplitterJobs
         app.HighPerformanceMode = threads
         AddScreen("Edge", 40, 32, 48, 32)
         AddScreen("Corner", -16, -8, 32, 16)
+        AddScreen("Left", -64, 8, 16, 8)
         Export(format)
         For Each s As OutputScreen In Screens()
             For f As Integer = 0 To 2
