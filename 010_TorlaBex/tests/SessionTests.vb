@@ -176,3 +176,49 @@ Public Class SessionTests
     End Sub
 
 End Class
+
+' A bracketed hex token holding a "d", a NatNet frame cut short in its four corner markers, and
+' a client stopped right after a start or started right after a stop.
+Partial Public Class SessionTests
+
+    <Fact>
+    Public Sub HexTokenWithADigitIsReadAsHex()
+        Assert.Equal(New Byte() {65, 13, 10}, BytesConverter.MessageToBytes("A[h0d d10]"))
+    End Sub
+
+    <Fact>
+    Public Sub ShortFourMarkerFrameLeavesTheCornersAlone()
+        Dim corners As Single() = CType(NatNetPointProcess.m_wx.Clone(), Single())
+        Dim frame As Byte() = NatNetFrame({}, {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 7, 7}, New Single() {8, 8, 8}})
+        NatNet.NatNetNewMessage(frame.Take(frame.Length - 8).ToArray())
+        Assert.Equal(corners, NatNetPointProcess.m_wx)
+    End Sub
+
+    <Fact>
+    Public Sub ClientStopAndStartTakeEffectAtOnce()
+        Global.TorlaBex.My.MySettingsProperty.Settings.LocalIp = "127.0.0.1"
+        Dim server As New TcpSock.TCPServer(Nothing)
+        Dim client As New TcpSock.TCPServer(Nothing)
+        Dim count As Integer = -2
+        AddHandler server.ConnectionCount, Sub(n) count = n
+        server.StartMultiClientServerMode(50013, True)
+        Try
+            Assert.True(WaitFor(Function() count = 0))
+            client.StartClientOnlyMode("127.0.0.1", 50013, True)
+            client.StopClientOnlyMode()
+            Thread.Sleep(500)
+            Assert.Equal(0, count)
+            ' The TCPConnect reply stops the client and starts it again at once.
+            client.StartClientOnlyMode("127.0.0.1", 50013, True)
+            Assert.True(WaitFor(Function() count = 1))
+            client.StopClientOnlyMode()
+            client.StartClientOnlyMode("127.0.0.1", 50013, True)
+            Thread.Sleep(500)
+            Assert.True(WaitFor(Function() count = 1))
+        Finally
+            client.StopClientOnlyMode()
+            server.StopMultiClientServerMode()
+        End Try
+    End Sub
+
+End Class
