@@ -35,11 +35,11 @@ Partial Module loadSettings
 
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
 
         'Read INP Data

@@ -26,12 +26,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
-
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' The bounds are inclusive, so a grid holds (NX+1)*(NY+1) points at three lines each. For
         ' example, NX=3 and NY=2 give 12 points and 36 lines. Every ReadLine consumes exactly one

@@ -12,11 +12,11 @@ Partial Module loadSettings
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
 
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
         ' Both loops are inclusive, so the grid holds (NX+1)*(NY+1) points of two lines each;
         ' NX=3, NY=2 gives 12 points, 24 lines.
         For idx = 0 To TorlaBex.NX

@@ -20,13 +20,13 @@ Partial Module loadSettings
 
         TorlaBex.NY = loadfile.ReadLine()
 
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-
-        toolbox.numResY.Value = TorlaBex.ResolutionY
-
         TorlaBex.ResolutionX = loadfile.ReadLine()
 
         TorlaBex.ResolutionY = loadfile.ReadLine()
+
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' Both bounds are inclusive, so NX = 3 and NY = 3 read 16 control points, 32 lines.
         For i As Integer = 0 To TorlaBex.NX

@@ -35,10 +35,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = loadfile.ReadLine()
         TorlaBex.NY = loadfile.ReadLine()
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine()
         TorlaBex.ResolutionY = loadfile.ReadLine()
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
         ' The bounds are inclusive, so there are (NX+1)*(NY+1) points with two lines each. For
         ' example, NX=3 and NY=2 gives 12 points, or 24 lines.
         For i = 0 To TorlaBex.NX

@@ -34,10 +34,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
-        General.toolbox.numResX.Value = TorlaBex.ResolutionX
-        General.toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+        General.toolbox.numResX.Value = TorlaBex.ResolutionX
+        General.toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' Bounds are inclusive: (NX+1)*(NY+1) points at three lines each. For example, NX=4 and
         ' NY=3 gives 60 lines. This block is outside the Try, so a bad value here propagates to

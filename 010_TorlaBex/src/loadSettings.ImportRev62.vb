@@ -37,10 +37,10 @@ Partial Module loadSettings
         'Regular Warper
         TorlaBex.NX = loadfile.ReadLine()
         TorlaBex.NY = loadfile.ReadLine()
-        General.toolbox.numResX.Value = TorlaBex.ResolutionX
-        General.toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine()
         TorlaBex.ResolutionY = loadfile.ReadLine()
+        General.toolbox.numResX.Value = TorlaBex.ResolutionX
+        General.toolbox.numResY.Value = TorlaBex.ResolutionY
         ' The bounds are inclusive, so there are (NX+1)*(NY+1) points with three lines each. For
         ' example, NX=4 and NY=3 gives 20 points and 60 lines.
         For i = 0 To TorlaBex.NX

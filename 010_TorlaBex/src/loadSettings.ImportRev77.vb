@@ -36,10 +36,10 @@ Partial Module loadSettings
         End If
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine
         TorlaBex.ResolutionY = loadfile.ReadLine
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
         ' Both loops include their upper bound, so the file holds (NX+1)*(NY+1) points of three
         ' lines each. For example, NX=4 and NY=3 give 20 points and 60 lines. InP must already
         ' hold indices up to NX and NY.

@@ -35,11 +35,11 @@ Partial Module loadSettings
         TorlaBex.NX = CType(loadfile.ReadLine(), Integer)
         TorlaBex.NY = CType(loadfile.ReadLine(), Integer)
 
-        General.toolbox.numResX.Value = CInt(TorlaBex.ResolutionX)
-        General.toolbox.numResY.Value = CInt(TorlaBex.ResolutionY)
-
         TorlaBex.ResolutionX = CType(loadfile.ReadLine(), Integer)
         TorlaBex.ResolutionY = CType(loadfile.ReadLine(), Integer)
+
+        General.toolbox.numResX.Value = CInt(TorlaBex.ResolutionX)
+        General.toolbox.numResY.Value = CInt(TorlaBex.ResolutionY)
 
         ' Bounds are inclusive, so the grid holds (NX+1)*(NY+1) points with three lines each. For
         ' example, NX=4 and NY=4 gives 25 points and 75 lines. InP must already be at least that

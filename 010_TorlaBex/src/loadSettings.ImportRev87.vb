@@ -25,10 +25,10 @@ Partial Module loadSettings
 
         TorlaBex.NX = CInt(loadfile.ReadLine())
         TorlaBex.NY = CInt(loadfile.ReadLine())
-        General.toolbox.numResX.Value = TorlaBex.ResolutionX
-        General.toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine())
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine())
+        General.toolbox.numResX.Value = TorlaBex.ResolutionX
+        General.toolbox.numResY.Value = TorlaBex.ResolutionY
 
         ' Bounds are inclusive, so NX = 4 and NY = 3 read 5 × 4 points of 3 lines each (60 lines).
         ' InP must already be sized to at least NX+1 by NY+1.

@@ -28,12 +28,10 @@ Partial Module loadSettings
         TorlaBex.NX = CInt(loadfile.ReadLine)
         TorlaBex.NY = CInt(loadfile.ReadLine)
 
-        ' These controls receive the resolution held before this file is read. The new values come
-        ' from the next two lines.
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = CInt(loadfile.ReadLine)
         TorlaBex.ResolutionY = CInt(loadfile.ReadLine)
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
         ' The bounds are inclusive, so the grid holds (NX+1)*(NY+1) points of three lines each.
         ' For example, NX=4 and NY=3 give 5*4*3 = 60 lines. InP must already be sized to hold
         ' index NX,NY, because nothing here resizes it.

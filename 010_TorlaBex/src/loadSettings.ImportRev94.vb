@@ -19,10 +19,10 @@ Partial Module loadSettings
         'Mesh Start
         TorlaBex.NX = loadfile.ReadLine
         TorlaBex.NY = loadfile.ReadLine
-        toolbox.numResX.Value = TorlaBex.ResolutionX
-        toolbox.numResY.Value = TorlaBex.ResolutionY
         TorlaBex.ResolutionX = loadfile.ReadLine
         TorlaBex.ResolutionY = loadfile.ReadLine
+        toolbox.numResX.Value = TorlaBex.ResolutionX
+        toolbox.numResY.Value = TorlaBex.ResolutionY
 
 
         ' Both bounds are inclusive, so the grid holds (NX+1)*(NY+1) points of three lines each, i
