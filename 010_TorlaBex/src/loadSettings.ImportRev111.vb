@@ -189,9 +189,9 @@ Partial Module loadSettings
                     'ReadINPData
                     For i = 0 To aMeshItem.NX
                         For j = 0 To aMeshItem.NY
-                            aMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(i, j).z = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).z = StringToDouble(loadfile.ReadLine)
                         Next j
 
                     Next i
@@ -435,21 +435,21 @@ Partial Module loadSettings
                 tempcam.Name = loadfile.ReadLine()
 
 
-                tempcam.XPos = CDbl(loadfile.ReadLine)
-                tempcam.YPos = CDbl(loadfile.ReadLine)
-                tempcam.ZPos = CDbl(loadfile.ReadLine)
+                tempcam.XPos = StringToDouble(loadfile.ReadLine)
+                tempcam.YPos = StringToDouble(loadfile.ReadLine)
+                tempcam.ZPos = StringToDouble(loadfile.ReadLine)
 
-                tempcam.LookAtXPos = CDbl(loadfile.ReadLine)
-                tempcam.LookAtYPos = CDbl(loadfile.ReadLine)
-                tempcam.LookAtZPos = CDbl(loadfile.ReadLine)
-                tempcam.LensShiftX = CDbl(loadfile.ReadLine)
-                tempcam.LensShiftY = CDbl(loadfile.ReadLine)
-                tempcam.Near = CDbl(loadfile.ReadLine)
-                tempcam.Far = CDbl(loadfile.ReadLine)
-                tempcam.FOV = CDbl(loadfile.ReadLine)
-                tempcam.Lens = CDbl(loadfile.ReadLine)
-                tempcam.Roll = CDbl(loadfile.ReadLine)
-                tempcam.Aspect = CDbl(loadfile.ReadLine)
+                tempcam.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                tempcam.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                tempcam.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                tempcam.LensShiftX = StringToDouble(loadfile.ReadLine)
+                tempcam.LensShiftY = StringToDouble(loadfile.ReadLine)
+                tempcam.Near = StringToDouble(loadfile.ReadLine)
+                tempcam.Far = StringToDouble(loadfile.ReadLine)
+                tempcam.FOV = StringToDouble(loadfile.ReadLine)
+                tempcam.Lens = StringToDouble(loadfile.ReadLine)
+                tempcam.Roll = StringToDouble(loadfile.ReadLine)
+                tempcam.Aspect = StringToDouble(loadfile.ReadLine)
 
                 tempcam.PBCamSite = CInt(loadfile.ReadLine)
                 tempcam.PBCamDevice = CInt(loadfile.ReadLine)
@@ -494,7 +494,7 @@ Partial Module loadSettings
             toolbox.cbxSoftSelection.Checked = CBool(loadfile.ReadLine)
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
 
-            toolbox.numSoftSelectionRange.Value = CDec(loadfile.ReadLine)
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             red = CInt(loadfile.ReadLine)
             green = CInt(loadfile.ReadLine)

@@ -161,9 +161,9 @@ Partial Module loadSettings
                 If item.Name.Contains("Mesh") Then
                     For j = 0 To item.NX
                         For k = 0 To item.NY
-                            item.InP(j, k).x = CDbl(loadfile.ReadLine())
-                            item.InP(j, k).y = CDbl(loadfile.ReadLine())
-                            item.InP(j, k).z = CDbl(loadfile.ReadLine())
+                            item.InP(j, k).x = StringToDouble(loadfile.ReadLine())
+                            item.InP(j, k).y = StringToDouble(loadfile.ReadLine())
+                            item.InP(j, k).z = StringToDouble(loadfile.ReadLine())
                         Next
                     Next
 
@@ -349,20 +349,20 @@ Partial Module loadSettings
             For cam = 1 To camColZahl
                 Dim item As New CamItem
                 item.Name = loadfile.ReadLine
-                item.XPos = CDbl(loadfile.ReadLine())
-                item.YPos = CDbl(loadfile.ReadLine())
-                item.ZPos = CDbl(loadfile.ReadLine())
-                item.LookAtXPos = CDbl(loadfile.ReadLine())
-                item.LookAtYPos = CDbl(loadfile.ReadLine())
-                item.LookAtZPos = CDbl(loadfile.ReadLine())
-                item.LensShiftX = CDbl(loadfile.ReadLine())
-                item.LensShiftY = CDbl(loadfile.ReadLine())
-                item.Near = CDbl(loadfile.ReadLine())
-                item.Far = CDbl(loadfile.ReadLine())
-                item.FOV = CDbl(loadfile.ReadLine())
-                item.Lens = CDbl(loadfile.ReadLine())
-                item.Roll = CDbl(loadfile.ReadLine())
-                item.Aspect = CDbl(loadfile.ReadLine())
+                item.XPos = StringToDouble(loadfile.ReadLine())
+                item.YPos = StringToDouble(loadfile.ReadLine())
+                item.ZPos = StringToDouble(loadfile.ReadLine())
+                item.LookAtXPos = StringToDouble(loadfile.ReadLine())
+                item.LookAtYPos = StringToDouble(loadfile.ReadLine())
+                item.LookAtZPos = StringToDouble(loadfile.ReadLine())
+                item.LensShiftX = StringToDouble(loadfile.ReadLine())
+                item.LensShiftY = StringToDouble(loadfile.ReadLine())
+                item.Near = StringToDouble(loadfile.ReadLine())
+                item.Far = StringToDouble(loadfile.ReadLine())
+                item.FOV = StringToDouble(loadfile.ReadLine())
+                item.Lens = StringToDouble(loadfile.ReadLine())
+                item.Roll = StringToDouble(loadfile.ReadLine())
+                item.Aspect = StringToDouble(loadfile.ReadLine())
                 item.PBCamSite = CInt(loadfile.ReadLine())
                 item.PBCamDevice = CInt(loadfile.ReadLine())
                 item.PBLightSite = CInt(loadfile.ReadLine())
@@ -396,7 +396,7 @@ Partial Module loadSettings
 
             toolbox.cbxSoftSelection.Checked = CBool(loadfile.ReadLine)
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = CDec(loadfile.ReadLine)
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             br = CInt(loadfile.ReadLine)
             bg = CInt(loadfile.ReadLine)

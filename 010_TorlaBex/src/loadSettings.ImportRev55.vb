@@ -122,8 +122,8 @@ Partial Module loadSettings
                 If aMesh.Name.Contains("Mesh") Then
                     For j = 0 To aMesh.NX
                         For k = 0 To aMesh.NY
-                            aMesh.InP(j, k).x = loadfile.ReadLine()
-                            aMesh.InP(j, k).y = loadfile.ReadLine()
+                            aMesh.InP(j, k).x = StringToDouble(loadfile.ReadLine())
+                            aMesh.InP(j, k).y = StringToDouble(loadfile.ReadLine())
                         Next
                     Next
                     For j = 0 To aMesh.ResolutionX

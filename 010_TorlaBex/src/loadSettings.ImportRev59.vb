@@ -140,9 +140,9 @@ Partial Module loadSettings
                 If MyMeshItem.Name.Contains("Mesh") Then
                     For k = 0 To MyMeshItem.NX
                         For l = 0 To MyMeshItem.NY
-                            MyMeshItem.InP(k, l).x = CDbl(loadfile.ReadLine)
-                            MyMeshItem.InP(k, l).y = CDbl(loadfile.ReadLine)
-                            MyMeshItem.InP(k, l).z = CDbl(loadfile.ReadLine)
+                            MyMeshItem.InP(k, l).x = StringToDouble(loadfile.ReadLine)
+                            MyMeshItem.InP(k, l).y = StringToDouble(loadfile.ReadLine)
+                            MyMeshItem.InP(k, l).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
 

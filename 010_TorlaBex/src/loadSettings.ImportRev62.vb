@@ -131,9 +131,9 @@ Partial Module loadSettings
 
                     For xc = 0 To newWarpItem.NX
                         For yc = 0 To newWarpItem.NY
-                            newWarpItem.InP(xc, yc).x = (loadfile.ReadLine())
-                            newWarpItem.InP(xc, yc).y = (loadfile.ReadLine())
-                            newWarpItem.InP(xc, yc).z = (loadfile.ReadLine())
+                            newWarpItem.InP(xc, yc).x = (StringToDouble(loadfile.ReadLine()))
+                            newWarpItem.InP(xc, yc).y = (StringToDouble(loadfile.ReadLine()))
+                            newWarpItem.InP(xc, yc).z = (StringToDouble(loadfile.ReadLine()))
                         Next
                     Next
                     ' Each output point holds eight lines in this fixed order: NotInUse, x/y/z

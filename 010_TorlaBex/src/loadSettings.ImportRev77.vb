@@ -135,9 +135,9 @@ Partial Module loadSettings
                 If aMeshItem.Name.Contains("Mesh") Then
                     For ix As Integer = 0 To aMeshItem.NX
                         For iy As Integer = 0 To aMeshItem.NY
-                            aMeshItem.InP(ix, iy).x = loadfile.ReadLine
-                            aMeshItem.InP(ix, iy).y = loadfile.ReadLine
-                            aMeshItem.InP(ix, iy).z = loadfile.ReadLine
+                            aMeshItem.InP(ix, iy).x = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(ix, iy).y = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(ix, iy).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     For ix As Integer = 0 To aMeshItem.ResolutionX
@@ -318,20 +318,20 @@ Partial Module loadSettings
             For L As Integer = 1 To lastix
                 Dim aCamItem As CamItem = New CamItem
                 aCamItem.Name = loadfile.ReadLine
-                aCamItem.XPos = loadfile.ReadLine
-                aCamItem.YPos = loadfile.ReadLine
-                aCamItem.ZPos = loadfile.ReadLine
-                aCamItem.LookAtXPos = loadfile.ReadLine
-                aCamItem.LookAtYPos = loadfile.ReadLine
-                aCamItem.LookAtZPos = loadfile.ReadLine
-                aCamItem.LensShiftX = loadfile.ReadLine
-                aCamItem.LensShiftY = loadfile.ReadLine
-                aCamItem.Near = loadfile.ReadLine
-                aCamItem.Far = loadfile.ReadLine
-                aCamItem.FOV = loadfile.ReadLine
-                aCamItem.Lens = loadfile.ReadLine
-                aCamItem.Roll = loadfile.ReadLine
-                aCamItem.Aspect = loadfile.ReadLine
+                aCamItem.XPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.YPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.ZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftX = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftY = StringToDouble(loadfile.ReadLine)
+                aCamItem.Near = StringToDouble(loadfile.ReadLine)
+                aCamItem.Far = StringToDouble(loadfile.ReadLine)
+                aCamItem.FOV = StringToDouble(loadfile.ReadLine)
+                aCamItem.Lens = StringToDouble(loadfile.ReadLine)
+                aCamItem.Roll = StringToDouble(loadfile.ReadLine)
+                aCamItem.Aspect = StringToDouble(loadfile.ReadLine)
 
                 aCamItem.PBCamSite = loadfile.ReadLine
                 aCamItem.PBCamDevice = loadfile.ReadLine

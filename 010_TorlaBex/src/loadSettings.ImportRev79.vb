@@ -157,11 +157,9 @@ Partial Module loadSettings
                     ' containing neither reads nothing more and is not added.
                     For i = 0 To NewWarpItem.NX
                         For j = 0 To NewWarpItem.NY
-                            ' These values are parsed with the current thread culture, not through
-                            ' StringToDouble.
-                            NewWarpItem.InP(i, j).x = CType(loadfile.ReadLine(), Double)
-                            NewWarpItem.InP(i, j).y = CType(loadfile.ReadLine(), Double)
-                            NewWarpItem.InP(i, j).z = CType(loadfile.ReadLine(), Double)
+                            NewWarpItem.InP(i, j).x = StringToDouble(loadfile.ReadLine())
+                            NewWarpItem.InP(i, j).y = StringToDouble(loadfile.ReadLine())
+                            NewWarpItem.InP(i, j).z = StringToDouble(loadfile.ReadLine())
                         Next j
                     Next i
 
@@ -333,21 +331,20 @@ Partial Module loadSettings
 
                 Dim NewCamItem As New CamItem
                 NewCamItem.Name = loadfile.ReadLine()
-                ' The camera values are also parsed with the current thread culture.
-                NewCamItem.XPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.YPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.ZPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.LookAtXPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.LookAtYPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.LookAtZPos = CType(loadfile.ReadLine(), Double)
-                NewCamItem.LensShiftX = CType(loadfile.ReadLine(), Double)
-                NewCamItem.LensShiftY = CType(loadfile.ReadLine(), Double)
-                NewCamItem.Near = CType(loadfile.ReadLine(), Double)
-                NewCamItem.Far = CType(loadfile.ReadLine(), Double)
-                NewCamItem.FOV = CType(loadfile.ReadLine(), Double)
-                NewCamItem.Lens = CType(loadfile.ReadLine(), Double)
-                NewCamItem.Roll = CType(loadfile.ReadLine(), Double)
-                NewCamItem.Aspect = CType(loadfile.ReadLine(), Double)
+                NewCamItem.XPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.YPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.ZPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.LookAtXPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.LookAtYPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.LookAtZPos = StringToDouble(loadfile.ReadLine())
+                NewCamItem.LensShiftX = StringToDouble(loadfile.ReadLine())
+                NewCamItem.LensShiftY = StringToDouble(loadfile.ReadLine())
+                NewCamItem.Near = StringToDouble(loadfile.ReadLine())
+                NewCamItem.Far = StringToDouble(loadfile.ReadLine())
+                NewCamItem.FOV = StringToDouble(loadfile.ReadLine())
+                NewCamItem.Lens = StringToDouble(loadfile.ReadLine())
+                NewCamItem.Roll = StringToDouble(loadfile.ReadLine())
+                NewCamItem.Aspect = StringToDouble(loadfile.ReadLine())
                 NewCamItem.PBCamSite = CType(loadfile.ReadLine(), Integer)
                 NewCamItem.PBCamDevice = CType(loadfile.ReadLine(), Integer)
 

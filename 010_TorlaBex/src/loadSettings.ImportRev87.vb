@@ -128,9 +128,9 @@ Partial Module loadSettings
 
                     For dummy3 = 0 To m.NX
                         For dummy4 = 0 To m.NY
-                            m.InP(dummy3, dummy4).x = CDbl(loadfile.ReadLine())
-                            m.InP(dummy3, dummy4).y = CDbl(loadfile.ReadLine())
-                            m.InP(dummy3, dummy4).z = CDbl(loadfile.ReadLine())
+                            m.InP(dummy3, dummy4).x = StringToDouble(loadfile.ReadLine())
+                            m.InP(dummy3, dummy4).y = StringToDouble(loadfile.ReadLine())
+                            m.InP(dummy3, dummy4).z = StringToDouble(loadfile.ReadLine())
                         Next dummy4
                     Next dummy3
 
@@ -316,20 +316,20 @@ Partial Module loadSettings
             For dummy2 = 1 To CamItems
                 Dim cam As New CamItem
                 cam.Name = loadfile.ReadLine()
-                cam.XPos = CDbl(loadfile.ReadLine())
-                cam.YPos = CDbl(loadfile.ReadLine())
-                cam.ZPos = CDbl(loadfile.ReadLine())
-                cam.LookAtXPos = CDbl(loadfile.ReadLine())
-                cam.LookAtYPos = CDbl(loadfile.ReadLine())
-                cam.LookAtZPos = CDbl(loadfile.ReadLine())
-                cam.LensShiftX = CDbl(loadfile.ReadLine())
-                cam.LensShiftY = CDbl(loadfile.ReadLine())
-                cam.Near = CDbl(loadfile.ReadLine())
-                cam.Far = CDbl(loadfile.ReadLine())
-                cam.FOV = CDbl(loadfile.ReadLine())
-                cam.Lens = CDbl(loadfile.ReadLine())
-                cam.Roll = CDbl(loadfile.ReadLine())
-                cam.Aspect = CDbl(loadfile.ReadLine())
+                cam.XPos = StringToDouble(loadfile.ReadLine())
+                cam.YPos = StringToDouble(loadfile.ReadLine())
+                cam.ZPos = StringToDouble(loadfile.ReadLine())
+                cam.LookAtXPos = StringToDouble(loadfile.ReadLine())
+                cam.LookAtYPos = StringToDouble(loadfile.ReadLine())
+                cam.LookAtZPos = StringToDouble(loadfile.ReadLine())
+                cam.LensShiftX = StringToDouble(loadfile.ReadLine())
+                cam.LensShiftY = StringToDouble(loadfile.ReadLine())
+                cam.Near = StringToDouble(loadfile.ReadLine())
+                cam.Far = StringToDouble(loadfile.ReadLine())
+                cam.FOV = StringToDouble(loadfile.ReadLine())
+                cam.Lens = StringToDouble(loadfile.ReadLine())
+                cam.Roll = StringToDouble(loadfile.ReadLine())
+                cam.Aspect = StringToDouble(loadfile.ReadLine())
                 cam.PBCamSite = CInt(loadfile.ReadLine())
                 cam.PBCamDevice = CInt(loadfile.ReadLine())
 

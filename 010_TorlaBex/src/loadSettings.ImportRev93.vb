@@ -134,11 +134,9 @@ Partial Module loadSettings
                 If aMeshItem.Name.Contains("Mesh") Then  ' traditional mesh 
                     For i = 0 To aMeshItem.NX
                         For j = 0 To aMeshItem.NY
-                            ' These three values use CDbl under the current culture, not
-                            ' StringToDouble, so ReplaceCommaWithDot does not apply to them.
-                            aMeshItem.InP(i, j).x = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(i, j).y = CDbl(loadfile.ReadLine)
-                            aMeshItem.InP(i, j).z = CDbl(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+                            aMeshItem.InP(i, j).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
                     For i = 0 To aMeshItem.ResolutionX
@@ -304,25 +302,24 @@ Partial Module loadSettings
             TorlaBex.CamCol.Clear()
             TorlaBex.CamIndex = CInt(loadfile.ReadLine)
             Dim CamHistCount As Integer = CInt(loadfile.ReadLine)
-            ' Each camera preset takes 17 lines, and its numeric values are parsed with CDbl under
-            ' the current culture.
+            ' Each camera preset takes 17 lines.
             For i = 1 To CamHistCount
                 Dim aCamItem As New CamItem
                 aCamItem.Name = loadfile.ReadLine
-                aCamItem.XPos = CDbl(loadfile.ReadLine)
-                aCamItem.YPos = CDbl(loadfile.ReadLine)
-                aCamItem.ZPos = CDbl(loadfile.ReadLine)
-                aCamItem.LookAtXPos = CDbl(loadfile.ReadLine)
-                aCamItem.LookAtYPos = CDbl(loadfile.ReadLine)
-                aCamItem.LookAtZPos = CDbl(loadfile.ReadLine)
-                aCamItem.LensShiftX = CDbl(loadfile.ReadLine)
-                aCamItem.LensShiftY = CDbl(loadfile.ReadLine)
-                aCamItem.Near = CDbl(loadfile.ReadLine)
-                aCamItem.Far = CDbl(loadfile.ReadLine)
-                aCamItem.FOV = CDbl(loadfile.ReadLine)
-                aCamItem.Lens = CDbl(loadfile.ReadLine)
-                aCamItem.Roll = CDbl(loadfile.ReadLine)
-                aCamItem.Aspect = CDbl(loadfile.ReadLine)
+                aCamItem.XPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.YPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.ZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LookAtZPos = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftX = StringToDouble(loadfile.ReadLine)
+                aCamItem.LensShiftY = StringToDouble(loadfile.ReadLine)
+                aCamItem.Near = StringToDouble(loadfile.ReadLine)
+                aCamItem.Far = StringToDouble(loadfile.ReadLine)
+                aCamItem.FOV = StringToDouble(loadfile.ReadLine)
+                aCamItem.Lens = StringToDouble(loadfile.ReadLine)
+                aCamItem.Roll = StringToDouble(loadfile.ReadLine)
+                aCamItem.Aspect = StringToDouble(loadfile.ReadLine)
                 aCamItem.PBCamSite = CInt(loadfile.ReadLine)
                 aCamItem.PBCamDevice = CInt(loadfile.ReadLine)
                 TorlaBex.CamCol.Add(aCamItem, aCamItem.Name)
@@ -349,7 +346,7 @@ Partial Module loadSettings
             toolbox.numOpacity.Value = CDec(loadfile.ReadLine)
             toolbox.cbxSoftSelection.Checked = CBool(loadfile.ReadLine)
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = CDec(loadfile.ReadLine)
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             red = CInt(loadfile.ReadLine)
             green = CInt(loadfile.ReadLine)

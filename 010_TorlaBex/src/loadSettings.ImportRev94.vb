@@ -126,9 +126,9 @@ Partial Module loadSettings
 
                     For i = 0 To m.NX
                         For j = 0 To m.NY
-                            m.InP(i, j).x = loadfile.ReadLine
-                            m.InP(i, j).y = loadfile.ReadLine
-                            m.InP(i, j).z = loadfile.ReadLine
+                            m.InP(i, j).x = StringToDouble(loadfile.ReadLine)
+                            m.InP(i, j).y = StringToDouble(loadfile.ReadLine)
+                            m.InP(i, j).z = StringToDouble(loadfile.ReadLine)
                         Next
                     Next
 
@@ -328,21 +328,21 @@ Partial Module loadSettings
             For k = 1 To CInt(loadfile.ReadLine)
                 Dim c As New CamItem
                 c.Name = loadfile.ReadLine
-                c.XPos = loadfile.ReadLine
-                c.YPos = loadfile.ReadLine
-                c.ZPos = loadfile.ReadLine
-                c.LookAtXPos = loadfile.ReadLine
-                c.LookAtYPos = loadfile.ReadLine
-                c.LookAtZPos = loadfile.ReadLine
+                c.XPos = StringToDouble(loadfile.ReadLine)
+                c.YPos = StringToDouble(loadfile.ReadLine)
+                c.ZPos = StringToDouble(loadfile.ReadLine)
+                c.LookAtXPos = StringToDouble(loadfile.ReadLine)
+                c.LookAtYPos = StringToDouble(loadfile.ReadLine)
+                c.LookAtZPos = StringToDouble(loadfile.ReadLine)
 
-                c.LensShiftX = loadfile.ReadLine
-                c.LensShiftY = loadfile.ReadLine
-                c.Near = loadfile.ReadLine
-                c.Far = loadfile.ReadLine
-                c.FOV = loadfile.ReadLine
-                c.Lens = loadfile.ReadLine
-                c.Roll = loadfile.ReadLine
-                c.Aspect = loadfile.ReadLine
+                c.LensShiftX = StringToDouble(loadfile.ReadLine)
+                c.LensShiftY = StringToDouble(loadfile.ReadLine)
+                c.Near = StringToDouble(loadfile.ReadLine)
+                c.Far = StringToDouble(loadfile.ReadLine)
+                c.FOV = StringToDouble(loadfile.ReadLine)
+                c.Lens = StringToDouble(loadfile.ReadLine)
+                c.Roll = StringToDouble(loadfile.ReadLine)
+                c.Aspect = StringToDouble(loadfile.ReadLine)
                 c.PBCamSite = loadfile.ReadLine
                 c.PBCamDevice = loadfile.ReadLine
 
@@ -371,7 +371,7 @@ Partial Module loadSettings
             toolbox.numOpacity.Value = loadfile.ReadLine
             toolbox.cbxSoftSelection.Checked = loadfile.ReadLine
             TorlaBex.UseSoftSelection = toolbox.cbxSoftSelection.Checked
-            toolbox.numSoftSelectionRange.Value = loadfile.ReadLine
+            toolbox.numSoftSelectionRange.Value = CDec(StringToDouble(loadfile.ReadLine))
 
             GrR = loadfile.ReadLine
             GrG = loadfile.ReadLine
