@@ -89,7 +89,9 @@ Partial Module loadSettings
             ' A missing or unreadable background image is ignored, but the DrawBackGround flag is
             ' still applied.
             Try
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

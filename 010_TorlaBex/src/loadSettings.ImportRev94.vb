@@ -66,7 +66,9 @@ Partial Module loadSettings
             Try
 
 
+                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.BGTextureFile)
+                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
 
