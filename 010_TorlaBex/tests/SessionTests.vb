@@ -173,25 +173,17 @@ Public Class SessionTests
         Assert.Equal(New Single() {6, 6, 6}, {Parsed("m_fx"), Parsed("m_fy"), Parsed("m_fz")})
         NatNet.NatNetNewMessage(New Byte() {7})
         Assert.Equal(6.0F, Parsed("m_fx"))
+
+        ' A frame of four markers cut short leaves the grid corners as they were.
+        Dim corners As Single() = CType(NatNetPointProcess.m_wx.Clone(), Single())
+        frame = NatNetFrame({}, {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 7, 7}, New Single() {8, 8, 8}})
+        NatNet.NatNetNewMessage(frame.Take(frame.Length - 8).ToArray())
+        Assert.Equal(corners, NatNetPointProcess.m_wx)
     End Sub
-
-End Class
-
-' A bracketed hex token holding a "d", a NatNet frame cut short in its four corner markers, and
-' a client stopped right after a start or started right after a stop.
-Partial Public Class SessionTests
 
     <Fact>
     Public Sub HexTokenWithADigitIsReadAsHex()
         Assert.Equal(New Byte() {65, 13, 10}, BytesConverter.MessageToBytes("A[h0d d10]"))
-    End Sub
-
-    <Fact>
-    Public Sub ShortFourMarkerFrameLeavesTheCornersAlone()
-        Dim corners As Single() = CType(NatNetPointProcess.m_wx.Clone(), Single())
-        Dim frame As Byte() = NatNetFrame({}, {New Single() {5, 5, 5}, New Single() {6, 6, 6}, New Single() {7, 7, 7}, New Single() {8, 8, 8}})
-        NatNet.NatNetNewMessage(frame.Take(frame.Length - 8).ToArray())
-        Assert.Equal(corners, NatNetPointProcess.m_wx)
     End Sub
 
     <Fact>

@@ -156,6 +156,12 @@ Public Class XFileTests
             Assert.Contains("3;6,10,7;;", m)
             Assert.Contains("1.000000;0.000000;;", m)
             Assert.Equal(12, m.Count(Function(l) l.StartsWith("0.000000;0.000000;-1.000000;")))
+
+            ' A mesh named OBJ, which the part's other .x readers accept, is merged like a Plane one.
+            File.WriteAllText(b, File.ReadAllText(b).Replace("Mesh Plane {", "Mesh OBJ {"))
+            Dim merge As Tasks.Task = Tasks.Task.Run(Sub() TorlaBex.mergeDxFiles.ExportMergeAllDx(merged, New String() {a, b}, False))
+            Assert.True(merge.Wait(10000), "the merge did not end")
+            Assert.Equal(m, File.ReadAllLines(merged))
         Finally
             Directory.Delete(dir, True)
         End Try
@@ -176,32 +182,6 @@ Public Class XFileTests
             Assert.DoesNotContain("0.000000;0.000000;1.000000;,", lines)
         Finally
             IO.File.Delete(file)
-        End Try
-    End Sub
-
-End Class
-
-Public Class MergeInputTests
-
-    ' A mesh named OBJ, which the part's other .x readers accept, is merged like a Plane one.
-    <Fact>
-    Public Sub ObjNamedMeshes_AreMerged()
-        Dim points(2) As TB.XYZVector, faces(0) As TB.TriangleFaceList, uvs(2) As TB.UVList
-        points(1).x = 1 : points(2).y = 1
-        faces(0).a = 0 : faces(0).b = 1 : faces(0).c = 2
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "torlabex-obj-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Try
-            Dim a As String = Path.Combine(dir, "a.x"), merged As String = Path.Combine(dir, "m.x")
-            TorlaBex.dxFilewrite.WriteDXFile(a, points, faces, Nothing, Nothing, uvs, False, False)
-            File.WriteAllText(a, File.ReadAllText(a).Replace("Mesh Plane {", "Mesh OBJ {"))
-            Dim merge As Tasks.Task = Tasks.Task.Run(Sub() TorlaBex.mergeDxFiles.ExportMergeAllDx(merged, New String() {a, a}, False))
-            Assert.True(merge.Wait(10000), "the merge did not end")
-            Dim m() As String = File.ReadAllLines(merged)
-            Assert.Contains("6; // Amount of vertices, followed by vertex list", m)
-            Assert.Contains("3;3,4,5;;", m)
-        Finally
-            Directory.Delete(dir, True)
         End Try
     End Sub
 
