@@ -54,9 +54,9 @@ Module Flood
         ' give 2*400 + 3*4 = 812.
         Dim bitIndex = y * bm_bytes.RowSizeBytes + x * 4
 
-        Dim red As Byte = bm_bytes.ImageBytes(bitIndex)
+        Dim blue As Byte = bm_bytes.ImageBytes(bitIndex)
         Dim green As Byte = bm_bytes.ImageBytes(bitIndex + 1)
-        Dim blue As Byte = bm_bytes.ImageBytes(bitIndex + 2)
+        Dim red As Byte = bm_bytes.ImageBytes(bitIndex + 2)
 
         ' A pixel joins the fill only when all three of its first bytes are nonzero.
         If blue <> 0 AndAlso green <> 0 AndAlso red <> 0 Then
