@@ -112,16 +112,10 @@ Imports System.IO
             m_PixelList.Clear()
         End If
 
-        Dim ms As New MemoryStream
-        Dim bf As New BinaryFormatter
-        bf.Serialize(ms, Me)
-
-        ms.Position = 0
-        Dim obj As Object = bf.Deserialize(ms)
-        ms.Close()
-        Return obj
+        Return Snapshot()
     End Function
 
+    ' The BinaryFormatter copy that Clone returns, without Clone's clearing of pixels and images.
     Private Function Snapshot() As DMXFixture
         Dim ms As New MemoryStream
         Dim bf As New BinaryFormatter

@@ -182,7 +182,7 @@ Module LoadPatchFile
         End If
     End Sub
 
-    Private Function ReadImage(ByVal path As String) As Bitmap
+    Friend Function ReadImage(ByVal path As String) As Bitmap
         Dim fs As New FileStream(path, FileMode.Open, FileAccess.Read)
         Dim img As Bitmap
         Using loadedImage As Image = Image.FromStream(fs)

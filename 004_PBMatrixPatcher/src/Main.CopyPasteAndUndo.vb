@@ -156,21 +156,13 @@ Partial Public Class Main
                     Dim pixelImage As Image
                     ' Each image is read once per fixture name. A missing file leaves no entry.
                     If Not FixturePixelImageList.ContainsKey(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_px.png") Then
-                        Dim pixelStream As New FileStream(imagePath & newFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
-                        Using loadedImage As Image = Image.FromStream(pixelStream)
-                            pixelImage = New Bitmap(loadedImage)
-                        End Using
-                        pixelStream.Close()
+                        pixelImage = ReadImage(imagePath & newFixture.Name & "_px.png")
                         FixturePixelImageList.Add(newFixture.Name, CType(pixelImage, Bitmap))
                     End If
 
                     Dim pixelSelectedImage As Image
                     If Not FixturePixelSelectedImageList.ContainsKey(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_pxSel.png") Then
-                        Dim pixelSelectedStream As New FileStream(imagePath & newFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
-                        Using loadedImage As Image = Image.FromStream(pixelSelectedStream)
-                            pixelSelectedImage = New Bitmap(loadedImage)
-                        End Using
-                        pixelSelectedStream.Close()
+                        pixelSelectedImage = ReadImage(imagePath & newFixture.Name & "_pxSel.png")
                         FixturePixelSelectedImageList.Add(newFixture.Name, CType(pixelSelectedImage, Bitmap))
                     End If
 
@@ -178,21 +170,13 @@ Partial Public Class Main
                     ' These caches are VB Collections: Contains checks the key, and Add takes the
                     ' item before the key.
                     If Not FixtureMapImageList.Contains(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_map.png") Then
-                        Dim mapStream As New FileStream(imagePath & newFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
-                        Using loadedImage As Image = Image.FromStream(mapStream)
-                            mapImage = New Bitmap(loadedImage)
-                        End Using
-                        mapStream.Close()
+                        mapImage = ReadImage(imagePath & newFixture.Name & "_map.png")
                         FixtureMapImageList.Add(mapImage, newFixture.Name)
                     End If
 
                     Dim mapSelectedImage As Image
                     If Not FixtureMapSelectedImageList.Contains(newFixture.Name) AndAlso File.Exists(imagePath & newFixture.Name & "_mapSel.png") Then
-                        Dim mapSelectedStream As New FileStream(imagePath & newFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
-                        Using loadedImage As Image = Image.FromStream(mapSelectedStream)
-                            mapSelectedImage = New Bitmap(loadedImage)
-                        End Using
-                        mapSelectedStream.Close()
+                        mapSelectedImage = ReadImage(imagePath & newFixture.Name & "_mapSel.png")
                         FixtureMapSelectedImageList.Add(mapSelectedImage, newFixture.Name)
                     End If
 

@@ -114,7 +114,6 @@ Partial Public Class Main
             Dim sfimg As Image
             Dim mimg As Image
             Dim smimg As Image
-            Dim fms As FileStream
 
             ' check if the DMXFixturelist collection includes the
             ' user selected Fixture type
@@ -174,40 +173,24 @@ Partial Public Class Main
                     ' under the startup folder. A type is loaded the first time it is placed;
                     ' a missing file leaves no cache entry and is looked for again on the next
                     ' placement.
-                    fms = New FileStream(imagePath & myFixture.Name & "_px.png", FileMode.Open, FileAccess.Read)
-                    Using loadedImage As Image = Image.FromStream(fms)
-                        fimg = New Bitmap(loadedImage)
-                    End Using
-                    fms.Close()
+                    fimg = ReadImage(imagePath & myFixture.Name & "_px.png")
                     FixturePixelImageList.Add(myFixture.Name, CType(fimg, Bitmap))
                 End If
 
                 If (Not FixturePixelSelectedImageList.ContainsKey(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_pxSel.png")) Then
-                    fms = New FileStream(imagePath & myFixture.Name & "_pxSel.png", FileMode.Open, FileAccess.Read)
-                    Using loadedImage As Image = Image.FromStream(fms)
-                        sfimg = New Bitmap(loadedImage)
-                    End Using
-                    fms.Close()
+                    sfimg = ReadImage(imagePath & myFixture.Name & "_pxSel.png")
                     FixturePixelSelectedImageList.Add(myFixture.Name, CType(sfimg, Bitmap))
                 End If
                 'Loads normal and selected matrix image for map view
                 If (Not FixtureMapImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_map.png")) Then
-                    fms = New FileStream(imagePath & myFixture.Name & "_map.png", FileMode.Open, FileAccess.Read)
-                    Using loadedImage As Image = Image.FromStream(fms)
-                        mimg = New Bitmap(loadedImage)
-                    End Using
-                    fms.Close()
+                    mimg = ReadImage(imagePath & myFixture.Name & "_map.png")
                     ' The two map lists are checked with Contains and take the image first and
                     ' the name second, the reverse of the Add order on the pixel lists above.
                     FixtureMapImageList.Add(mimg, myFixture.Name)
                 End If
 
                 If (Not FixtureMapSelectedImageList.Contains(myFixture.Name)) AndAlso (File.Exists(imagePath & myFixture.Name & "_mapSel.png")) Then
-                    fms = New FileStream(imagePath & myFixture.Name & "_mapSel.png", FileMode.Open, FileAccess.Read)
-                    Using loadedImage As Image = Image.FromStream(fms)
-                        smimg = New Bitmap(loadedImage)
-                    End Using
-                    fms.Close()
+                    smimg = ReadImage(imagePath & myFixture.Name & "_mapSel.png")
                     FixtureMapSelectedImageList.Add(smimg, myFixture.Name)
                 End If
 

@@ -403,24 +403,14 @@ Public Class WindowNewFixtureArray
                 ' stays unloaded.
                 If Not .FixturePixelImageList.ContainsKey(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_px.png") Then
-                        Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_px.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim PxOff As Image
-                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
-                            PxOff = New Bitmap(srcimg)
-                        End Using
-                        filestream.Close()
+                        Dim PxOff As Image = ReadImage(picpath & tempfixture.Name & "_px.png")
                         .FixturePixelImageList.Add(tempfixture.Name, PxOff)
                     End If
                 End If
 
                 If Not .FixturePixelSelectedImageList.ContainsKey(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_pxSel.png") Then
-                        Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_pxSel.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim PxSel As Image
-                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
-                            PxSel = New Bitmap(srcimg)
-                        End Using
-                        filestream.Close()
+                        Dim PxSel As Image = ReadImage(picpath & tempfixture.Name & "_pxSel.png")
                         .FixturePixelSelectedImageList.Add(tempfixture.Name, PxSel)
                     End If
                 End If
@@ -429,24 +419,14 @@ Public Class WindowNewFixtureArray
                 ' name as key, in Add. This differs from the pixel image dictionaries above.
                 If Not .FixtureMapImageList.Contains(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_map.png") Then
-                        Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_map.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim MpOff As Image
-                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
-                            MpOff = New Bitmap(srcimg)
-                        End Using
-                        filestream.Close()
+                        Dim MpOff As Image = ReadImage(picpath & tempfixture.Name & "_map.png")
                         .FixtureMapImageList.Add(MpOff, tempfixture.Name)
                     End If
                 End If
 
                 If Not .FixtureMapSelectedImageList.Contains(tempfixture.Name) Then
                     If System.IO.File.Exists(picpath & tempfixture.Name & "_mapSel.png") Then
-                        Dim filestream As New System.IO.FileStream(picpath & tempfixture.Name & "_mapSel.png", System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                        Dim MpSel As Image
-                        Using srcimg As Image = Drawing.Image.FromStream(filestream)
-                            MpSel = New Bitmap(srcimg)
-                        End Using
-                        filestream.Close()
+                        Dim MpSel As Image = ReadImage(picpath & tempfixture.Name & "_mapSel.png")
                         .FixtureMapSelectedImageList.Add(MpSel, tempfixture.Name)
                     End If
                 End If
