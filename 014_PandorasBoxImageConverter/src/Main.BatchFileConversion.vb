@@ -596,300 +596,185 @@ Partial Public Class Main
             End Using
         End If
 
+        ' One save at a time: the workers' writes go to disc one after another.
         SyncLock m_discLock
-        Try
-        Select Case m_SaveFormatText
-            Case "BMP 24bit"
-                ' Waits, polling every 10 ms, until no other save is in progress, then holds
-                ' discbusy for the duration of the write.
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                ' Whenever a split mode is on, OutputBmp now holds only the mask, so the combined
-                ' OutputBmpSplit is saved instead.
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    OutputBmp.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-                Else
-                    OutputBmpSplit.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-                End If
-                discbusy = False
-
-            Case "BMP 32bit"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmp, m_dirTarg & ".bmp")
-                Else
-                    ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmpSplit, m_dirTarg & ".bmp")
-                End If
-                discbusy = False
-            Case "PNG 32bit"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                Else
-                    OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                End If
-                discbusy = False
-            Case "PNG 24bit"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                Else
-                    OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                End If
-                discbusy = False
-            Case "JPEG(HQ)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsJpeg(OutputBmp, m_dirTarg & ".jpg", 100)
-
-                Else
-                    ImageCodec.SaveAsJpeg(OutputBmpSplit, m_dirTarg & ".jpg", 100)
-                End If
-                discbusy = False
-            Case "TIFF 24bit"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                Else
-                    ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                End If
-                discbusy = False
-            Case "TIFF 32bit"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                Else
-                    ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                End If
-                discbusy = False
-            Case "TIFF(LZW)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
-                Else
-                    ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
-                End If
-                discbusy = False
-            Case "DDS (RGB)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsDDS_RGB(OutputBmp, m_dirTarg & ".dds")
-                Else
-                    ImageCodec.SaveAsDDS_RGB(OutputBmpSplit, m_dirTarg & ".dds")
-                End If
-                discbusy = False
-            Case "DDS (RGBA)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsDDS_RGBA(OutputBmp, m_dirTarg & ".dds")
-                Else
-                    ImageCodec.SaveAsDDS_RGBA(OutputBmpSplit, m_dirTarg & ".dds")
-                End If
-                discbusy = False
-            Case "DDS (YCoCg)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmp, m_dirTarg & ".yds")
-                Else
-                    ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmpSplit, m_dirTarg & ".yds")
-                End If
-                discbusy = False
-            Case "DDS (RGB).snp"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
-                Else
-                    SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                End If
-                discbusy = False
-            Case "DDS (RGBA).snp"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                Else
-                    SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                End If
-                discbusy = False
-            Case "DDS (YCoCg).snp"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                Else
-                    SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                End If
-                discbusy = False
-            Case "BMP (RGB).snp"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
-                Else
-                    SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                End If
-                discbusy = False
-            Case "BMP (RGBA).snp"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                    SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                Else
-                    SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                End If
-                discbusy = False
-            Case "DPX 8bit (RGB)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                ' DPX write errors are swallowed, so the call still returns True after a failed
-                ' DPX save.
-                Try
+            Select Case m_SaveFormatText
+                Case "BMP 24bit"
+                    ' Whenever a split mode is on, OutputBmp now holds only the mask, so the combined
+                    ' OutputBmpSplit is saved instead.
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, False)
+                        OutputBmp.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
                     Else
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, False)
+                        OutputBmpSplit.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
                     End If
 
-                Catch ex As Exception
-
-                End Try
-                discbusy = False
-            Case "DPX 10bit (RGB)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                Try
+                Case "BMP 32bit"
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, False)
+                        ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmp, m_dirTarg & ".bmp")
                     Else
-
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, False)
+                        ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmpSplit, m_dirTarg & ".bmp")
                     End If
-
-                Catch ex As Exception
-
-                End Try
-                discbusy = False
-            Case "DPX 12bit (RGB)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                Try
+                Case "PNG 32bit"
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, False)
+                        OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                     Else
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, False)
+                        OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                     End If
-
-                Catch ex As Exception
-
-                End Try
-                discbusy = False
-            Case "DPX 8bit (RGBA)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                Try
+                Case "PNG 24bit"
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, True)
+                        OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                     Else
-
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, True)
+                        OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                     End If
-
-                Catch ex As Exception
-
-                End Try
-                discbusy = False
-            Case "DPX 10bit (RGBA)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                Try
+                Case "JPEG(HQ)"
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, True)
+                        ImageCodec.SaveAsJpeg(OutputBmp, m_dirTarg & ".jpg", 100)
+
                     Else
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, True)
+                        ImageCodec.SaveAsJpeg(OutputBmpSplit, m_dirTarg & ".jpg", 100)
                     End If
-
-                Catch ex As Exception
-
-                End Try
-                discbusy = False
-            Case "DPX 12bit (RGBA)"
-                While discbusy
-                    System.Threading.Thread.Sleep(10)
-                End While
-                discbusy = True
-                Try
+                Case "TIFF 24bit"
                     If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, True)
+                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
                     Else
-
-                        SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, True)
+                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
                     End If
+                Case "TIFF 32bit"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
+                    Else
+                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
+                    End If
+                Case "TIFF(LZW)"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
+                    Else
+                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
+                    End If
+                Case "DDS (RGB)"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        ImageCodec.SaveAsDDS_RGB(OutputBmp, m_dirTarg & ".dds")
+                    Else
+                        ImageCodec.SaveAsDDS_RGB(OutputBmpSplit, m_dirTarg & ".dds")
+                    End If
+                Case "DDS (RGBA)"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        ImageCodec.SaveAsDDS_RGBA(OutputBmp, m_dirTarg & ".dds")
+                    Else
+                        ImageCodec.SaveAsDDS_RGBA(OutputBmpSplit, m_dirTarg & ".dds")
+                    End If
+                Case "DDS (YCoCg)"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmp, m_dirTarg & ".yds")
+                    Else
+                        ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmpSplit, m_dirTarg & ".yds")
+                    End If
+                Case "DDS (RGB).snp"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
+                    Else
+                        SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                    End If
+                Case "DDS (RGBA).snp"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                    Else
+                        SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                    End If
+                Case "DDS (YCoCg).snp"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                    Else
+                        SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                    End If
+                Case "BMP (RGB).snp"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
+                    Else
+                        SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                    End If
+                Case "BMP (RGBA).snp"
+                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                        SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                    Else
+                        SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                    End If
+                Case "DPX 8bit (RGB)"
+                    ' DPX write errors are swallowed, so the call still returns True after a failed
+                    ' DPX save.
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, False)
+                        Else
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, False)
+                        End If
 
-                Catch ex As Exception
+                    Catch ex As Exception
 
-                End Try
-                discbusy = False
-            Case Else
-                Return False
+                    End Try
+                Case "DPX 10bit (RGB)"
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
 
-        End Select
-        Finally
-            discbusy = False
-        End Try
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, False)
+                        Else
+
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, False)
+                        End If
+
+                    Catch ex As Exception
+
+                    End Try
+                Case "DPX 12bit (RGB)"
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, False)
+                        Else
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, False)
+                        End If
+
+                    Catch ex As Exception
+
+                    End Try
+                Case "DPX 8bit (RGBA)"
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, True)
+                        Else
+
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, True)
+                        End If
+
+                    Catch ex As Exception
+
+                    End Try
+                Case "DPX 10bit (RGBA)"
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, True)
+                        Else
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, True)
+                        End If
+
+                    Catch ex As Exception
+
+                    End Try
+                Case "DPX 12bit (RGBA)"
+                    Try
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, True)
+                        Else
+
+                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, True)
+                        End If
+
+                    Catch ex As Exception
+
+                    End Try
+                Case Else
+                    Return False
+
+            End Select
         End SyncLock
 
         ' True means an encoder was called. For DPX, it may have thrown without being reported.

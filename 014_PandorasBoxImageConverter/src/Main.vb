@@ -59,7 +59,6 @@ Partial Public Class Main
 
     Dim FrameIndex As Integer = 0
 
-    Dim discbusy As Boolean
     Public t_btnBGBackColor As System.Drawing.Color
     Public lastsourceFolder As String = ""
     Public lasttargetFolder As String = ""
