@@ -246,7 +246,7 @@ Partial Public Class TorlaBex
                                 _x2 = (_ptB.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptB.Y / 2 + 0.5) * WarpHeight
                                 ' draw triangle A to B
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
+                                If WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
 
@@ -254,7 +254,7 @@ Partial Public Class TorlaBex
                                 _y1 = (-_ptB.Y / 2 + 0.5) * WarpHeight
                                 _x2 = (_ptC.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptC.Y / 2 + 0.5) * WarpHeight
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
+                                If WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
                                 'draw triangle C to A
@@ -262,7 +262,7 @@ Partial Public Class TorlaBex
                                 _y1 = (-_ptC.Y / 2 + 0.5) * WarpHeight
                                 _x2 = (_ptA.X / 2 + 0.5) * WarpWidth
                                 _y2 = (-_ptA.Y / 2 + 0.5) * WarpHeight
-                                If Single.IsNaN(_x1) = False And Single.IsInfinity(_x1) = False And Single.IsNaN(_y1) = False And Single.IsInfinity(_y1) = False And Single.IsNaN(_x2) = False And Single.IsInfinity(_x2) = False And Single.IsNaN(_y2) = False And Single.IsInfinity(_y2) = False And WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
+                                If WireCoordFits(_x1) And WireCoordFits(_y1) And WireCoordFits(_x2) And WireCoordFits(_y2) Then
                                     DrawWireLine(CInt(_x1), CInt(_y1), CInt(_x2), CInt(_y2), 255, 255, 255) 'draw triangle        
                                 End If
                             End If
@@ -424,6 +424,7 @@ Partial Public Class TorlaBex
 
     Private Function WireCoordFits(value As Single) As Boolean
         ' Keeps a coordinate, and the span between two of them, inside the Integer range.
+        ' NaN and the infinities fail the comparison too.
         Return Math.Abs(value) < Integer.MaxValue / 2
     End Function
 
