@@ -132,9 +132,7 @@ Partial Public Class ToolboxDialog
 
                 TorlaBex.BGTextureFile = TorlaBex.lfile.FileName
 
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.lfile.FileName)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
 
                 TorlaBex.UpdateBGTextureFile()
 

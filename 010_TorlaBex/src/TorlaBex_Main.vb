@@ -188,7 +188,17 @@ Partial Public Class TorlaBex
 
     'display settings
     Public DrawBackGround As Boolean = False
-    Public bitBackGround As Bitmap
+    Private m_bitBackGround As Bitmap
+    ' Setting a new background disposes the one before, which holds its file open.
+    Public Property bitBackGround As Bitmap
+        Get
+            Return m_bitBackGround
+        End Get
+        Set(value As Bitmap)
+            If m_bitBackGround IsNot Nothing Then m_bitBackGround.Dispose()
+            m_bitBackGround = value
+        End Set
+    End Property
     Public LocalIpString As String = "None"
     Public LocalIpIDString As String = "None"
     Public ShowIP As Boolean = False

@@ -98,9 +98,7 @@ Partial Module loadSettings
             ' If the background image cannot be loaded, only the bitmap update and repaint are
             ' skipped. The show or hide below still follows DrawBackGround.
             Try
-                Dim oldBackGround = My.Forms.TorlaBex.bitBackGround
                 My.Forms.TorlaBex.bitBackGround = New Bitmap(My.Forms.TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 My.Forms.TorlaBex.UpdateBGTextureFile()
                 My.Forms.TorlaBex.Invalidate()
             Catch ex As Exception

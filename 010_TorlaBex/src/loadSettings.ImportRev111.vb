@@ -99,9 +99,7 @@ Partial Module loadSettings
             ' A missing or unreadable background image is ignored, and loading continues with the
             ' remaining settings.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
 
                 TorlaBex.UpdateBGTextureFile()
 

@@ -71,9 +71,7 @@ Partial Module loadSettings
             ' A missing or unreadable background image is skipped, so the load continues with the
             ' next field.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

@@ -65,9 +65,7 @@ Partial Module loadSettings
             ' If the background image cannot be loaded, the error is ignored. bitBackGround then
             ' keeps whatever bitmap it had before.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

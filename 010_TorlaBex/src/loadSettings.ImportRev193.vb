@@ -78,9 +78,7 @@ Partial Module loadSettings
             ' If the background image cannot be loaded, it is ignored. The DrawBackGround flag is
             ' still applied below.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

@@ -70,9 +70,7 @@ Partial Module loadSettings
             ' A background image that cannot be opened is ignored, and show or hide is then not
             ' reapplied.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
                 TorlaBex.changesmade = True

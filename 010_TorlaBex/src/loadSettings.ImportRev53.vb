@@ -67,9 +67,7 @@ Partial Module loadSettings
       ' A missing or unreadable background image is ignored. Its path line has already been read,
       ' so later fields stay aligned.
       Try
-        Dim oldBackGround = TorlaBex.bitBackGround
         TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
-        If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
         TorlaBex.UpdateBGTextureFile()
         TorlaBex.Invalidate()
         TorlaBex.changesmade = True

@@ -70,9 +70,7 @@ Partial Module loadSettings
             ' A missing or unreadable background image is ignored. Its path line is already
             ' consumed, so the reads after it stay aligned.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
                 TorlaBex.changesmade = True

@@ -77,9 +77,7 @@ Partial Module loadSettings
             ' The background path line is already consumed, so a missing or unreadable image does
             ' not misalign the following reads.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
                 TorlaBex.changesmade = True

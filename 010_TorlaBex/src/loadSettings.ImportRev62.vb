@@ -76,9 +76,7 @@ Partial Module loadSettings
             ' A missing or unreadable background image does not end the load; reading goes on with
             ' the next value.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

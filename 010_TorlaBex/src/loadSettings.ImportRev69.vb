@@ -80,9 +80,7 @@ Partial Module loadSettings
       ' between ShowBG and HideBG.
       Try
 
-        Dim oldBackGround = TorlaBex.bitBackGround
         TorlaBex.bitBackGround = New Bitmap(TorlaBex.BGTextureFile)
-        If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
         TorlaBex.UpdateBGTextureFile()
 
         TorlaBex.Invalidate()

@@ -89,9 +89,7 @@ Partial Module loadSettings
             ' A missing or unreadable background image is ignored, but the DrawBackGround flag is
             ' still applied.
             Try
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New Drawing.Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
             Catch ex As Exception

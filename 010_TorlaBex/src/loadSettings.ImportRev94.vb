@@ -66,9 +66,7 @@ Partial Module loadSettings
             Try
 
 
-                Dim oldBackGround = TorlaBex.bitBackGround
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.BGTextureFile)
-                If oldBackGround IsNot Nothing Then oldBackGround.Dispose()
                 TorlaBex.UpdateBGTextureFile()
                 TorlaBex.Invalidate()
 
