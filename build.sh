@@ -15,9 +15,11 @@ display=100
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do
   # Each test project starts Xvfb on a display number of its own (xvfb-run -a goes up from it while one is taken):
   # reusing the number of a server that is still going down can leave the next run without a display.
+  # -noreset: Xvfb resets when its first client leaves, and a program that connects during that reset (seen on a
+  # busy machine) gets no display.
   display=$((display + 1))
   # A test folder holding libSerialLines.so (stubs/SerialLines) runs with it preloaded, for its pseudo-terminals.
-  out=$(cd "$(dirname "$dll")" && LD_PRELOAD=$(ls "$PWD/libSerialLines.so" 2>/dev/null) xvfb-run -a -n $display mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
+  out=$(cd "$(dirname "$dll")" && LD_PRELOAD=$(ls "$PWD/libSerialLines.so" 2>/dev/null) xvfb-run -a -n $display -s "-screen 0 1280x1024x24 -noreset" mono "$runner" "$(basename "$dll")" -noappdomain 2>&1)
   echo "$out"
   summary=$(echo "$out" | grep -E "^ +$(basename "$dll" .dll) +Total:")
   if [ -z "$summary" ]; then failed=$((failed + 1)); continue; fi
