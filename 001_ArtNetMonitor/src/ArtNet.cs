@@ -76,8 +76,15 @@ namespace ArtNetMonitor
                         }
                     }
                 }
-                catch (Exception)
+                catch (Exception e)
                 {
+                    // A failure without cancellation, such as the port held by another program, is
+                    // written out, and the next try waits a second (less if cancelled), not at once.
+                    if (!ct.IsCancellationRequested)
+                    {
+                        Console.WriteLine(e.Message);
+                        ct.WaitHandle.WaitOne(1000);
+                    }
                 }
             }
         }

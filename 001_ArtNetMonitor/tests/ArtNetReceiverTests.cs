@@ -1,6 +1,9 @@
+using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using Xunit;
 using static ArtNetMonitor.Tests.ArtNet;
@@ -59,6 +62,44 @@ namespace ArtNetMonitor.Tests
             Assert.Equal(2, message.Subnet);
             Assert.Equal(3, message.Universe);
             Assert.Equal(channels.Take(258), message.Channels);
+        }
+
+        [Fact]
+        public void ReportsAPortHeldByAnotherProgramWithoutSpinningAndTakesPacketsOnceItIsFree()
+        {
+            var output = new StringWriter();
+            var synchronizedOutput = TextWriter.Synchronized(output);
+            var console = Console.Out;
+            var arrived = new ManualResetEventSlim();
+            var receiver = new ArtNetReceiver();
+            receiver.NewMessage += (s, m) => arrived.Set();
+            var holder = new Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp);
+            holder.ExclusiveAddressUse = true;
+            holder.Bind(new IPEndPoint(IPAddress.Loopback, 6454));
+            Console.SetOut(synchronizedOutput);
+            try
+            {
+                // For 1.5 s another socket holds the port: each failed bind is written out, a second apart.
+                receiver.Start(IPAddress.Loopback);
+                Thread.Sleep(1500);
+                holder.Close();
+                int reports;
+                lock (synchronizedOutput)
+                    reports = output.ToString().Split(new[] { '\n' }, StringSplitOptions.RemoveEmptyEntries).Length;
+                Assert.InRange(reports, 1, 3);
+                for (var i = 0; i < 50 && !arrived.IsSet; i++)
+                {
+                    Send(Dmx(0x00, new byte[1]));
+                    arrived.Wait(100);
+                }
+                Assert.True(arrived.IsSet, "The receiver took no packet.");
+            }
+            finally
+            {
+                holder.Close();
+                receiver.Stop();
+                Console.SetOut(console);
+            }
         }
 
         [Theory]
