@@ -331,12 +331,19 @@ Partial Public Class Main
 
             bmpdata_screen.UnlockImage()
 
-            ' Spin until discbusy is cleared, then set it, so that callers take turns at resizing
-            ' and saving a piece; every exit path below clears it again.
-            Do While discbusy
+            ' Wait until discbusy is cleared, then set it, tested and set under the lock as the AVI
+            ' steps do, so that callers take turns at resizing and saving a piece; every exit path
+            ' below clears it again.
+            Do
+                SyncLock Me
+                    If discbusy = False Then
+                        discbusy = True
+                        Exit Do
+                    End If
+                End SyncLock
+                System.Threading.Thread.Sleep(1)
             Loop
 
-            discbusy = True
             Dim newbitmapresized As Bitmap = Nothing
 
             ' When resizing, the cropped piece is drawn scaled into a ReSize-sized bitmap.
