@@ -102,14 +102,15 @@ Partial Public Class Main
 
         If My.Application.CommandLineArgs.Count > 0 Then
 
-            ' Only this exact argument starts a batch. Without the last project file, the sub
-            ' returns without exporting.
+            ' Only this exact argument starts a batch. Without the last project file, the batch
+            ' closes without exporting.
             If My.Application.CommandLineArgs.Contains("STARTBATCH_WITH_LASTPROJECT_AND_CONTENT") Then
 
                 If File.Exists(LastOpenedSavedFileName) Then
                     LoadProject(LastOpenedSavedFileName, False)
                     LoadImgSeq(SourceImgSeqFolder)
                 Else
+                    Me.Close()
                     Exit Sub
                 End If
 

@@ -498,6 +498,11 @@ Public Class SplitterJobs
             Using batch As Process = Process.Start(info)
                 Assert.True(batch.WaitForExit(120000))
             End Using
+            ' Without its last project the batch has nothing to export and ends all the same.
+            File.Move(Path.Combine(dir, "batch.vsp"), Path.Combine(dir, "moved.vsp"))
+            Using batch As Process = Process.Start(info)
+                Assert.True(batch.WaitForExit(120000))
+            End Using
         Finally
             File.Delete(Path.Combine(home, "SplitterSettings.dat"))
             Environment.CurrentDirectory = cwd
