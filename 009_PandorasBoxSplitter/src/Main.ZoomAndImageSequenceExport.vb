@@ -228,8 +228,9 @@ Partial Public Class Main
 
             End If
 
-            If Not Me.ImageFilePath Is Nothing Then
-                FillBatches(Me.ImageFilePath)
+            ' With no path, or no image in it, no batch runs to give the window back, so it is
+            ' given back here; a batch run closes, as after its last image.
+            If Not Me.ImageFilePath Is Nothing AndAlso FillBatches(Me.ImageFilePath) Then
 
                 SortBatches()
                 ' The shared file index and the stop flag are reset before any worker thread
@@ -263,6 +264,10 @@ Partial Public Class Main
                     t_batch1 = New Threading.Thread(AddressOf Me.Batch1)
                     t_batch1.Start()
                 End If
+            Else
+                UnFreezeUI()
+                Me.PanelExport.Visible = False
+                If CloseAfterImageSeqExport Then Me.Close()
             End If
         End If
 

@@ -406,6 +406,13 @@ Public Class SplitterJobs
         Export("PNG 24bit")
         Assert.Equal({"Output_frame_4.png", "Output_frame_5.png", "Output_frame_6.png"},
                      Directory.GetFiles(Path.Combine(out, "A")).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        ' A folder without images has nothing to export, and the window comes back.
+        Dim empty As String = Path.Combine(dir, "empty")
+        Directory.CreateDirectory(empty)
+        Run("LoadImgSeq", empty)
+        app.StartImageIndex = 0
+        Export("PNG 24bit")
+        Assert.False(app.PanelExport.Visible)
     End Sub
 
     <Fact>
