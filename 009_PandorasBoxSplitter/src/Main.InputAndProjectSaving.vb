@@ -372,12 +372,14 @@ Partial Public Class Main
             projectWriter.Write(VideoFilePath & vbLf)
             projectWriter.Write(OutputMode.ToString & vbLf)
             projectWriter.Close()
-            ' This and the flag are set only when every write succeeds. Any exception is
-            ' swallowed, so a failed save shows no message and leaves both unchanged.
+            ' This and the flag are set only when every write succeeds. A failed save leaves
+            ' both unchanged and says so, with the GUI on.
             LastOpenedSavedFileName = sfile
             m_ProjectLoadedOrSaved = True
         Catch ex As Exception
-
+            If ShowGui Then
+                Sellaza.Tools.Ui.MsgBox.Show("Error - Could not save file.")
+            End If
         End Try
     End Sub
     Private Sub ToolStripButton1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click

@@ -541,6 +541,16 @@ Public Class SplitterJobs
             If rev.Key.StartsWith("Rev 2") Then Assert.Equal("3", app.VFrames)
             If rev.Key = "Rev 28" Then Assert.Equal(New Size(32, 16), r.ReSize)
         Next
+        ' A save that can't be written (here onto a folder) says so.
+        Dim told As Boolean = False
+        Answer(Of Form)(Sub(d)
+                            told = True
+                            d.Close()
+                        End Sub)
+        app.ShowGui = True
+        app.SaveProject(dir)
+        app.ShowGui = False
+        Assert.True(told)
         app.cmbFormat.Text = "DDS (RGBA)"
         app.SaveProject(Path.Combine(dir, "saved.vsp"))
         Assert.Equal("Rev 41", File.ReadAllLines(Path.Combine(dir, "saved.vsp"), Text.Encoding.Unicode)(0))
