@@ -434,6 +434,11 @@ Partial Public Class Main
                 ' ###
             Catch ex As System.Exception
                 discbusy = False
+                ' The input is unlocked and this screen's bitmaps let go, as after a save that
+                ' works.
+                bmpdata_input.UnlockImage()
+                newbitmap.Dispose()
+                newbitmapresized.Dispose()
                 Return False
             End Try
 

@@ -211,6 +211,11 @@ Partial Public Class Main
 
             Catch ex As Exception
                 discbusy = False
+                ' The source is unlocked and this screen's bitmaps let go, as after a save that
+                ' works.
+                origin_fastbmp.UnlockImage()
+                export_bmp.Dispose()
+                resized_bmp.Dispose()
                 Return False
             End Try
             discbusy = False

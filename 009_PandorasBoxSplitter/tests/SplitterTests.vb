@@ -482,6 +482,11 @@ Public Class SplitterJobs
         For f As Integer = 0 To 2
             AssertCrop(New Bitmap(Path.Combine(out, "A", "00000" & f & ".png")), 40, 32, f)
         Next
+        ' A frame that can't be saved (its region's folder is gone) is given back unlocked.
+        Directory.Delete(Path.Combine(out, "A"), True)
+        Assert.False(CBool(Run("ProcessBitmapBatchFromVideoToImageSeq")))
+        Dim frame As Bitmap = DirectCast([Get]("SourceImg"), Bitmap)
+        frame.UnlockBits(frame.LockBits(New Rectangle(0, 0, 1, 1), Imaging.ImageLockMode.ReadOnly, frame.PixelFormat))
         [Set]("m_TrargetOutputFolderVideo", out)
         app.StartLoggingFromVideo(400000, "RGB24bit")
         Pump(Function() Not CBool([Get]("ExportingToVideo")))
