@@ -224,7 +224,7 @@ Public Class OpenSaveFileDialog
         End If
     End Sub
     Private m_LastTN As TreeNode 'Last opened treenode in the filesystem
-    Private m_LastPath As String 'last opened path in the filesystem
+    Private m_LastPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Desktop) 'last opened path in the filesystem; the Desktop the tree starts on until a folder is opened
     Private Sub GetFilesAndFolder(ByRef tn As TreeNode, ByVal Path As String, Optional ByVal addtoTree As Boolean = True)
         Try
 
@@ -370,7 +370,7 @@ Public Class OpenSaveFileDialog
 
         End Try
 
-        ' The name is always resolved against the last listed folder.
+        ' The name is always resolved against the last listed folder, or the Desktop before one is.
         m_Filename = m_LastPath & "\" & Files
         If Not m_isOpenFileDialog Then
             ' Save mode: Yes accepts, No hides with Cancel, and Cancel returns to the dialog

@@ -3,8 +3,8 @@ Imports System.Threading
 Imports TB = TorlaBex.TorlaBex
 
 ' The parts of the warper that run without WPF: the .wrp number reading, the morph index packing,
-' the binary canvas command fields, the FFD blend weights, the mask fill and the .x writer as the
-' merger reads it.
+' the binary canvas command fields, the FFD blend weights, the mask fill, the .x writer as the
+' merger reads it and the save dialog's file name.
 ' The culture is changed by one test, so the tests of this assembly do not run in parallel.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -183,6 +183,18 @@ Public Class XFileTests
         Finally
             IO.File.Delete(file)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveDialog_PutsATypedNameInTheDesktopItShows()
+        ' Shown, the dialog shows the Desktop path before any folder is clicked.
+        Using dialog As New TorlaBex.OpenSaveFileDialog(False)
+            dialog.Show()
+            Windows.Forms.Application.DoEvents()
+            dialog.cmbFile.Text = "plan.x"
+            dialog.btnOK.PerformClick()
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\plan.x", dialog.Filename)
+        End Using
     End Sub
 
 End Class
