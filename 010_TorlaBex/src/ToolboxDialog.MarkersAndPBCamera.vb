@@ -51,7 +51,7 @@ Partial Public Class ToolboxDialog
 
 			If tscmbMeshlist.Text.Contains("Mesh") Then
 				X_ToolStripButton.Checked = False
-				TorlaBex.Ypressed = False
+				TorlaBex.Xpressed = False
 				Y_ToolStripButton.Checked = False
 				TorlaBex.Ypressed = False
 				Z_ToolStripButton.Checked = True
