@@ -52,6 +52,8 @@ Partial Public Class TorlaBex
         ' command runs mid-export. Each exit path re-enables them.
         ExportingCamLookup = True
         changesmade = True
+        ' A stop asked for before this export, such as Escape to deselect, is not this export's.
+        StopExporting = False
 
         General.toolbox.TabControl1.Enabled = False
         General.toolbox.MenuStrip1.Enabled = False
