@@ -54,8 +54,8 @@ Partial Public Class TorlaBex
             ' possibility of drag and drop load settings
             Dim lfilefound As Boolean = False
             If My.Application.CommandLineArgs.Count > 0 Then
-                ' Only the first argument is checked. A failed load is ignored, and the last-used
-                ' file is tried instead when LoadLastSetting is on.
+                ' Only the first argument is checked. LoadSettinglfile does not throw (a reader shows
+                ' its own error), so the last-used file is not tried in its place.
                 If My.Application.CommandLineArgs.Item(0).Contains(".wrp") Then
                     Try
                         loadSettings.LoadSettinglfile(My.Application.CommandLineArgs.Item(0), False)

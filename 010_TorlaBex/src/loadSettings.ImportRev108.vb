@@ -73,8 +73,8 @@ Partial Module loadSettings
         Next
         ' ####################################################### Load Render settings ####################################################
         My.Forms.TorlaBex.changesmade = True
-        ' A failure anywhere from here on stops reading silently. The UI sync after Close still
-        ' runs with whatever values were set before the failure.
+        ' A failure anywhere from here on stops reading and is shown in a message box. The UI
+        ' sync after Close still runs with whatever values were set before the failure.
         Try
             My.Forms.TorlaBex.ScreenID = CInt(loadfile.ReadLine)
 
@@ -519,6 +519,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
 

@@ -70,7 +70,7 @@ Partial Module loadSettings
         ' This is set before the Try, so a partial load is still flagged as changed.
         TorlaBex.changesmade = True
 
-        ' If any line from here on fails to parse, reading stops silently. Fields already read
+        ' If any line from here on fails to parse, reading stops with a message. Fields already read
         ' keep their new values, the rest keep their old ones, and the control refresh after the
         ' Try still runs. A failure in the grid reads above this Try propagates to the caller
         ' instead.
@@ -621,7 +621,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' The reader is closed here whether parsing finished or stopped early. The caller must not

@@ -447,7 +447,7 @@ Partial Module loadSettings
             TorlaBex.CalibrationMode = loadfile.ReadLine
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
         ' The reader is closed here whether or not the Try finished, so the caller cannot read
         ' further from it.

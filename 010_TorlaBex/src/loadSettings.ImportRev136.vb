@@ -420,7 +420,7 @@ Partial Module loadSettings
             TorlaBex.CalibrationMode = loadfile.ReadLine
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' The stream is closed here even though it was passed ByRef, so the caller must not read

@@ -513,7 +513,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' Everything below runs whether or not the block above completed.

@@ -34,9 +34,9 @@ Partial Module loadSettings
 
         TorlaBex.changesmade = True
 
-        ' If the file ends early or a value fails to parse, reading stops silently. Fields already
-        ' read keep their new values, the rest keep their previous ones, and loading continues
-        ' with the toolbox update.
+        ' If the file ends early or a value fails to parse, reading stops with a message. Fields
+        ' already read keep their new values, the rest keep their previous ones, and loading
+        ' continues with the toolbox update.
         Try
             TorlaBex.ScreenID = CInt(loadfile.ReadLine()) ' currently applied warping mesh
             TorlaBex.ShowScreenID = CBool(loadfile.ReadLine())
@@ -109,6 +109,7 @@ Partial Module loadSettings
             TorlaBex.PBIP = loadfile.ReadLine() 'Playbackcomputer ip
             TorlaBex.PBDomain = CInt(loadfile.ReadLine()) 'Playbackcomputer ip domain
         Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' Closes the caller's reader, so it cannot be read after this call.

@@ -34,8 +34,8 @@ Partial Module loadSettings
             Next
         Next
         TorlaBex.changesmade = True
-        ' Everything from here on is optional: a short file or a bad value stops reading silently,
-        ' keeps earlier values, and the panel below is still refreshed.
+        ' A short file or a bad value from here on stops reading with a message, keeps earlier
+        ' values, and the panel below is still refreshed.
         Try
             TorlaBex.ScreenID = CInt(loadfile.ReadLine)
             TorlaBex.ShowScreenID = CBool(loadfile.ReadLine)
@@ -124,7 +124,7 @@ Partial Module loadSettings
             SolvoToEnabled = CBool(loadfile.ReadLine)
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
         loadfile.Close()
         toolbox.numID.Value = TorlaBex.ScreenID

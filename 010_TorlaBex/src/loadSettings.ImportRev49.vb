@@ -181,7 +181,7 @@ Partial Module loadSettings
             SolvoToDeviceID = loadfile.ReadLine
             SolvoToEnabled = loadfile.ReadLine
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' Closed even after a failed read, so the stream cannot be used after this call.

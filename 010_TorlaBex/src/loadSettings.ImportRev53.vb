@@ -52,8 +52,9 @@ Partial Module loadSettings
     TorlaBex.changesmade = True
 
 
-    ' Any failed read or conversion from here on silently ends this block. Fields set so far keep
-    ' their new values and the rest keep their old ones. The toolbox is still updated below.
+    ' Any failed read or conversion from here on ends this block with a message. Fields set so
+    ' far keep their new values and the rest keep their old ones. The toolbox is still updated
+    ' below.
     Try
       TorlaBex.ScreenID = loadfile.ReadLine()
       TorlaBex.ShowScreenID = loadfile.ReadLine()
@@ -236,7 +237,7 @@ Partial Module loadSettings
 
 
     Catch ex As Exception
-
+      Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
     End Try
 
     ' This closes the caller's reader even when the Try block stopped early.

@@ -212,6 +212,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
         ' Reached whether or not the optional block finished.
         loadfile.Close()

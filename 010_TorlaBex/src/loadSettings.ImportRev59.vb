@@ -240,7 +240,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         loadfile.Close()

@@ -266,7 +266,7 @@ Partial Module loadSettings
             End If
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
 

@@ -57,9 +57,9 @@ Partial Module loadSettings
         TorlaBex.changesmade = True
 
 
-        ' Only the reads from here on are guarded. A failure stops loading silently. Fields read
-        ' so far keep their new values, the rest keep their old ones, and the panel below is still
-        ' refreshed.
+        ' Only the reads from here on are guarded. A failure stops loading with a message. Fields
+        ' read so far keep their new values, the rest keep their old ones, and the panel below is
+        ' still refreshed.
         Try
 
 
@@ -269,6 +269,7 @@ Partial Module loadSettings
             ' While a background image is shown, the WPF background colour is left unchanged.
             If Not TorlaBex.DrawBackGround Then TorlaBex.SetWPFBGColor(Color.FromArgb(r2, g2, b2))
         Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
 

@@ -59,7 +59,7 @@ Partial Module loadSettings
 
     TorlaBex.changesmade = True
 
-    ' From here on, one parse failure ends reading silently; fields not yet reached keep their
+    ' From here on, one parse failure ends reading with a message; fields not yet reached keep their
     ' previous values, and the code after End Try still runs.
     Try
       TorlaBex.ScreenID = CInt(loadfile.ReadLine)
@@ -318,6 +318,7 @@ Partial Module loadSettings
       End If
 
     Catch e As Exception
+      Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & e.Message, "File Open Error")
     End Try
 
     'close file

@@ -62,7 +62,7 @@ Partial Module loadSettings
         Next
 
         TorlaBex.changesmade = True
-        ' Any failure from here on stops reading but is swallowed. The stream is still closed, and
+        ' Any failure from here on stops reading and is shown. The stream is still closed, and
         ' the panel below is filled from whatever was read. Fields not reached keep their previous
         ' values.
         Try
@@ -343,7 +343,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
 

@@ -66,7 +66,7 @@ Partial Module loadSettings
 
         TorlaBex.changesmade = True
 
-        ' From here on, any failed read or conversion skips the rest of this block silently.
+        ' From here on, any failed read or conversion skips the rest of this block with a message.
         ' Values set before the failure are kept, and the panel update after the block still runs.
         ' A failure above this point leaves the method, so the file is not closed and the culture
         ' is not reset.
@@ -358,7 +358,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         loadfile.Close()

@@ -342,6 +342,7 @@ Partial Module loadSettings
             TorlaBex.SwitchToSelectedCam(TorlaBex.CurrentCamName)
 
         Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         loadfile.Close()

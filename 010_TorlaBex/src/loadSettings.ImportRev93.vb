@@ -51,7 +51,7 @@ Partial Module loadSettings
         Next
 
         TorlaBex.changesmade = True
-        ' Any conversion or read error inside this block abandons the rest of the file with no
+        ' Any conversion or read error inside this block abandons the rest of the file with a
         ' message. Fields set so far stay set, and the control updates below still run with
         ' whatever values TorlaBex then holds.
         Try
@@ -444,7 +444,7 @@ Partial Module loadSettings
             TorlaBex.ConnectPB()
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' The reader is closed here whether or not reading succeeded, so the caller must not use

@@ -46,10 +46,10 @@ Partial Module loadSettings
 
         TorlaBex.changesmade = True
 
-        ' Every read from here to the end of the settings block shares one Try with an empty
-        ' Catch. The first bad line stops reading, and later settings keep their previous values.
-        ' The toolbox refresh after the Close still runs on whatever was loaded. Reads above this
-        ' point are outside the Try and pass their exception to the caller.
+        ' Every read from here to the end of the settings block shares one Try, whose Catch shows
+        ' the error. The first bad line stops reading, and later settings keep their previous
+        ' values. The toolbox refresh after the Close still runs on whatever was loaded. Reads
+        ' above this point are outside the Try and pass their exception to the caller.
         Try
 
             '        Screen ID
@@ -475,7 +475,7 @@ Partial Module loadSettings
 
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
 

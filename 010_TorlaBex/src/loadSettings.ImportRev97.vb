@@ -62,7 +62,7 @@ Partial Module loadSettings
 
         TorlaBex.changesmade = True
         ' Everything from here to the end of the block is read under one Try. The first exception
-        ' skips all remaining reads and is swallowed. Values already applied are kept, and loading
+        ' skips all remaining reads and is shown. Values already applied are kept, and loading
         ' continues with the stream close and the toolbox sync below.
         Try
             TorlaBex.ScreenID = CInt(loadfile.ReadLine)
@@ -471,7 +471,7 @@ Partial Module loadSettings
             TorlaBex.PositEPS = CSng(StringToDouble(loadfile.ReadLine))
 
         Catch ex As Exception
-
+            Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
         End Try
 
         ' Reached whether or not the block above completed, so the stream is closed after a

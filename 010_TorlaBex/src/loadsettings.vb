@@ -26,8 +26,9 @@ Partial Module loadSettings
         Return LoadedName
     End Function
     ''' <summary>
-    ''' An empty path does nothing. Any exception is swallowed, so a file that breaks partway
-    ''' keeps the values already read, and every field not yet reached keeps its earlier value.
+    ''' An empty path does nothing. A file that breaks partway keeps the values already read, and
+    ''' every field not yet reached keeps its earlier value. The readers show their own errors;
+    ''' any other exception is swallowed.
     ''' </summary>
     Public Sub LoadSettinglfile(ByVal lfile As String, Optional ByVal ignoreDisplayMode As Boolean = False)
         If Not lfile = "" Then
