@@ -125,14 +125,14 @@ Partial Public Class ToolboxDialog
         TorlaBex.lfile.FileName = ""
         TorlaBex.lfile.Filter = "All Files(*.*)|*.*"
         If (TorlaBex.lfile.ShowDialog = Windows.Forms.DialogResult.OK) Then
-            ' Any failure in this block is caught and ignored, and the steps already run stay
-            ' applied. BGTextureFile is set before the bitmap is read.
+            ' Any failure in this block is shown in a message box, and the steps already run stay
+            ' applied. BGTextureFile is set only once the bitmap is read.
             Try
 
 
-                TorlaBex.BGTextureFile = TorlaBex.lfile.FileName
-
                 TorlaBex.bitBackGround = New System.Drawing.Bitmap(TorlaBex.lfile.FileName)
+
+                TorlaBex.BGTextureFile = TorlaBex.lfile.FileName
 
                 TorlaBex.UpdateBGTextureFile()
 
@@ -146,7 +146,7 @@ Partial Public Class ToolboxDialog
                 cbxBG.Checked = True
 
             Catch ex As Exception
-
+                MsgBox.Show("Could not open file!", "", MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             End Try
 
 
