@@ -97,6 +97,7 @@ Public Class cFolderBrowserDialog
         Dim desktopNode As New TreeNode("Desktop")
         desktopNode.Text = "Desktop"
         desktopNode.Tag = DesktopPath ' Store its full path in the .Tag-Property
+        desktopNode.Name = DesktopPath ' and as its key, which SelectedPath finds
         desktopNode.ImageIndex = GetIconOfFile_Folder(DesktopPath)
         desktopNode.SelectedImageIndex = desktopNode.ImageIndex
         trvFileSystem.Nodes.Add(desktopNode)
@@ -109,6 +110,7 @@ Public Class cFolderBrowserDialog
             nod.Text = d.Name
             ' Store its full path (like d.Name) in the .Tag-Property
             nod.Tag = d.Name
+            nod.Name = d.Name
             nod.ImageIndex = GetIconOfFile_Folder(d.Name)
             nod.SelectedImageIndex = nod.ImageIndex
 
@@ -148,6 +150,7 @@ Public Class cFolderBrowserDialog
             For Each subDI In parentDI.GetDirectories
                 ' Add node without subnodes
                 Dim newNode As New TreeNode(subDI.Name)
+                newNode.Name = subDI.FullName
                 dirNode.Nodes.Add(newNode)
                 ' Add a child node (A dummy) so the TreeViewEvent "BeforeExpand" fires (It fires only if a Node has expandable Children)
                 newNode.Nodes.Add("*")
@@ -207,6 +210,7 @@ Public Class cFolderBrowserDialog
                     ' Expansion reads the folder path from Tag, so it must hold the full path, not
                     ' the display name.
                     dirNode.Tag = dir
+                    dirNode.Name = dir
                     dirNode.Text = (New DirectoryInfo(dir)).Name
                     dirNode.ImageIndex = GetIconOfFile_Folder(dir)
                     dirNode.SelectedImageIndex = dirNode.ImageIndex
