@@ -306,7 +306,7 @@ Partial Public Class TorlaBex 'UI_GUI
                     exitwithsave = True
                 End If
 
-                ' Unlike undo, redo steps past a camera entry even when NextCam no longer exists
+                ' Like undo, redo steps past a camera entry even when NextCam no longer exists
                 ' in CamCol.
                 UndoRedoBufferIndex += 1
                 Me.Invalidate()
