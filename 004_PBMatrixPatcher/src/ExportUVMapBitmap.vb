@@ -282,7 +282,7 @@ Module ExportUVMapBitmap
                     If Offset_G < 0 Then Offset_G = 0
 
                     'Draw to bmp
-                    If patchX < 0 Or patchY < 0 Or patchX > Main.PatchWidth - 1 Or patchY > Main.PatchHeight - 1 Then
+                    If patchX < 0 Or patchY < 0 Or patchX > OutputSize.Width - 1 Or patchY > OutputSize.Height - 1 Then
                         OutsidePatch = True
                     Else
                         pic.SetPixel(patchX, patchY, System.Drawing.Color.FromArgb(Offset_G, b, Offset_B, g))

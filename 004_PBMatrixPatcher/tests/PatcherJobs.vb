@@ -185,6 +185,28 @@ Public Class PatcherJobs
                    Assert.Equal(Color.FromArgb(2, 1, 45, 0).ToArgb(), map.GetPixel(0, 0).ToArgb())
                    Assert.Equal(Color.FromArgb(0, 0, 1, 0).ToArgb(), map.GetPixel(9, 4).ToArgb())
                End Using
+
+               ' A remap of another size than the patch is bounded by its own size: a wider one
+               ' codes a row past the patch, a narrower one refuses a row past itself.
+               Dim wideCsv = TempFile(".csv"), wide = TempFile(".png")
+               IO.File.WriteAllText(wideCsv, "Size;20;8" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "15;6;1;0" & vbCrLf)
+               Answer(wideCsv, wide)
+               ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
+               ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
+               EndAnswers()
+               Using map As New Bitmap(wide)
+                   Assert.Equal(New Size(20, 8), map.Size)
+                   Assert.Equal(Color.FromArgb(0, 0, 1, 0).ToArgb(), map.GetPixel(15, 6).ToArgb())
+               End Using
+               Dim narrowCsv = TempFile(".csv"), narrow = TempFile(".png")
+               IO.File.WriteAllText(narrowCsv, "Size;4;3" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "5;0;1;0" & vbCrLf)
+               Answer(narrowCsv, narrow)
+               ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
+               ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
+               EndAnswers()
+               Assert.False(IO.File.Exists(narrow))
+               Assert.Equal({"Export Map Error"}, Answered.Skip(2))
+               Assert.True(M.Enabled)
            End Sub)
 
         ' From the menu: started plainly, the map goes nowhere; started by the media server
