@@ -87,9 +87,9 @@ Partial Public Class Main
         End If
 
         'Selection of map items
-        If cmbViewText = "Map" Then
-            ' In the map view the rubber band is shifted left by Panel1's X position before
-            ' testing, because map fixtures are drawn inside that panel.
+        If cmbViewText = "Map" And cmbView.Text <> "Map" Then
+            ' On Panel1 the rubber band is shifted left by Panel1's X position before testing,
+            ' because map fixtures are drawn inside that panel.
             Dim rec = New Rectangle((selectionArea.Rectangle.X) - Panel1.Location.X, selectionArea.Rectangle.Y, selectionArea.Rectangle.Width, selectionArea.Rectangle.Height)
 
             For Each item As Collections.Generic.KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
@@ -102,8 +102,8 @@ Partial Public Class Main
             Next
         End If
 
-        ' In the single Map view the combo text also reads "Map". Here the unshifted rectangle is
-        ' tested as well, and the guard keeps these hits from being added twice.
+        ' In the single Map view the combo text also reads "Map". Here the rectangle is tested
+        ' unshifted, as it was drawn on the form.
         If cmbViewText = "Map" And cmbView.Text = "Map" Then
             For Each item As Collections.Generic.KeyValuePair(Of Integer, DMXFixture) In DMXPatchList
                 If PointsInRectangle(item.Value.Map_ImagePointsSelectionCheck(m_GridSpace), selectionArea.Rectangle) Then

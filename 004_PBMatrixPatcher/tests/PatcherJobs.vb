@@ -439,6 +439,22 @@ Public Class PatcherJobs
                Assert.Equal(New PointF(7, 6), added.MapPosition)
                Assert.Equal(New PointF(4, 4), added.Position)
                Assert.Equal("X: 9", M.XStripStatusLabel.Text)
+
+               ' Select mode in the single Map view (Panel1 hidden): a band over the empty map a
+               ' panel offset right of the fixture selects nothing, a band over it selects it.
+               M.cmbView.SelectedIndex = 2
+               M.InputMode = Main.Inputmodes.selectItem
+               SelectOnly()
+               Dim offset = M.Panel1.Location.X
+               Mouse(M, "Down", 60 + offset, 55)
+               Mouse(M, "Move", 120 + offset, 85)
+               Mouse(M, "Up", 120 + offset, 85)
+               Assert.False(added.Selected)
+               Assert.Equal(0, M.selectionCollection.Count)
+               Mouse(M, "Down", 60, 55)
+               Mouse(M, "Move", 120, 85)
+               Mouse(M, "Up", 120, 85)
+               Assert.True(added.Selected)
            End Sub)
     End Sub
 
