@@ -800,11 +800,11 @@ Partial Public Class Main
 
                 ' start rubber band for this point
                 If (cmbViewText = "Map") And (cmbView.Text <> "Map") Then
-                    ' Unlike the other modes, the point used for the hit test gets the same
-                    ' Panel1 shift as the rubber band.
+                    ' As in the other modes, only the rubber band gets the Panel1 shift; the hit
+                    ' test takes the press on the panel, where the map outline lies.
                     selectionArea.Start(x + Panel1.Location.X, y)
                     ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
-                    hitX = x + Panel1.Location.X
+                    hitX = x
                     hitY = y
                 Else
                     selectionArea.Start(x, y)
@@ -826,7 +826,7 @@ Partial Public Class Main
                         Dim s1 As New Size(kvp.Value.MapDrawingSize.Width, kvp.Value.MapDrawingSize.Height)
                     End If
 
-                    If (Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), hitX, hitY)) Then
+                    If ((cmbViewText = "Patch") AndAlso (Pointinpolygon(kvp.Value.ImagePointsSelectionCheck(m_GridSpace), hitX, hitY))) OrElse ((cmbViewText = "Map") AndAlso (Pointinpolygon(kvp.Value.Map_ImagePointsSelectionCheck(m_GridSpace), hitX, hitY))) Then
 
                         ' Address, subnet and universe are always overwritten. IP and adapter
                         ' are overwritten only when the quick-patch values are non-empty, so

@@ -479,6 +479,23 @@ Public Class PatcherJobs
                ' 500 + 24 channels passes 512, so the second fixture starts the next universe.
                Assert.Equal({500, 4}, {a.StartAddress, a.ArtnetDMXUniverse})
                Assert.Equal({1, 5}, {b.StartAddress, b.ArtnetDMXUniverse})
+
+               ' In the Map view a fixture is hit at its map place, not at its patch place; on the
+               ' map panel of Patch|Map likewise.
+               Dim c = Place(MakeFixture("Bar", 4, 2, True), 20, 10)
+               c.MapPosition = New PointF(30, 2)
+               Dim before = {c.StartAddress, c.ArtnetDMXUniverse}
+               Mouse(M, "Down", 210, 105)
+               Mouse(M, "Up", 210, 105)
+               Assert.Equal(before, {c.StartAddress, c.ArtnetDMXUniverse})
+               Mouse(M, "Down", 310, 25)
+               Mouse(M, "Up", 310, 25)
+               Assert.Equal({25, 5}, {c.StartAddress, c.ArtnetDMXUniverse})
+               M.cmbView.SelectedIndex = 1
+               c.MapPosition = New PointF(2, 12)
+               Mouse(M.Panel1, "Down", 25, 125)
+               Mouse(M.Panel1, "Up", 25, 125)
+               Assert.Equal({49, 5}, {c.StartAddress, c.ArtnetDMXUniverse})
            End Sub)
     End Sub
 
