@@ -795,22 +795,17 @@ Partial Public Class Main
                 ' Save mouse down point
                 mousedeltastart = New Point(x, y)
 
-                Dim hitX As Integer
-                Dim hitY As Integer
+                ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
+                Dim hitX As Integer = x
+                Dim hitY As Integer = y
 
                 ' start rubber band for this point
                 If (cmbViewText = "Map") And (cmbView.Text <> "Map") Then
                     ' As in the other modes, only the rubber band gets the Panel1 shift; the hit
                     ' test takes the press on the panel, where the map outline lies.
                     selectionArea.Start(x + Panel1.Location.X, y)
-                    ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
-                    hitX = x
-                    hitY = y
                 Else
                     selectionArea.Start(x, y)
-                    ' save initial point for testing both cases in the Pointinpolygon function in Tools_Selection_Classes.vb
-                    hitX = x
-                    hitY = y
                 End If
 
                 ' search for intersection with
