@@ -171,39 +171,33 @@ Public Class PatcherJobs
     Public Sub ConvertCsvToMapCodesEachRow()
         Ui(Sub()
                NewPatchOf(10, 5)
-               Dim csv = TempFile(".csv")
-               IO.File.WriteAllText(csv, "Size;10;5" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "0;0;300;2" & vbCrLf & "9;4;1;0" & vbCrLf)
-               Dim png = TempFile(".png")
-               Answer(csv, png)
                Dim size As Size
                Dim source As Point() = Nothing, target As Point() = Nothing
-               ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
-               ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
-               EndAnswers()
+               ' Converts a remap CSV of these lines, each in a file of its own, and gives the PNG
+               ' path it was saved to.
+               Dim Convert = Function(lines As String) As String
+                                 Dim csv = TempFile(".csv"), png = TempFile(".png")
+                                 IO.File.WriteAllText(csv, lines)
+                                 Answer(csv, png)
+                                 ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
+                                 ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
+                                 EndAnswers()
+                                 Return png
+                             End Function
+               Dim coded = Convert("Size;10;5" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "0;0;300;2" & vbCrLf & "9;4;1;0" & vbCrLf)
                Assert.Equal(New Size(10, 5), size)
-               Using map As New Bitmap(png)
+               Using map As New Bitmap(coded)
                    Assert.Equal(Color.FromArgb(2, 1, 45, 0).ToArgb(), map.GetPixel(0, 0).ToArgb())
                    Assert.Equal(Color.FromArgb(0, 0, 1, 0).ToArgb(), map.GetPixel(9, 4).ToArgb())
                End Using
 
                ' A remap of another size than the patch is bounded by its own size: a wider one
                ' codes a row past the patch, a narrower one refuses a row past itself.
-               Dim wideCsv = TempFile(".csv"), wide = TempFile(".png")
-               IO.File.WriteAllText(wideCsv, "Size;20;8" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "15;6;1;0" & vbCrLf)
-               Answer(wideCsv, wide)
-               ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
-               ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
-               EndAnswers()
-               Using map As New Bitmap(wide)
+               Using map As New Bitmap(Convert("Size;20;8" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "15;6;1;0" & vbCrLf))
                    Assert.Equal(New Size(20, 8), map.Size)
                    Assert.Equal(Color.FromArgb(0, 0, 1, 0).ToArgb(), map.GetPixel(15, 6).ToArgb())
                End Using
-               Dim narrowCsv = TempFile(".csv"), narrow = TempFile(".png")
-               IO.File.WriteAllText(narrowCsv, "Size;4;3" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "5;0;1;0" & vbCrLf)
-               Answer(narrowCsv, narrow)
-               ExportUVMapBitmap.LoadCSVRemapFile(size, source, target)
-               ExportUVMapBitmap.ConvertCSVToMap(size, source, target)
-               EndAnswers()
+               Dim narrow = Convert("Size;4;3" & vbCrLf & "PatchX;PatchY;MapX;MapY" & vbCrLf & "5;0;1;0" & vbCrLf)
                Assert.False(IO.File.Exists(narrow))
                Assert.Equal({"Export Map Error"}, Answered.Skip(2))
                Assert.True(M.Enabled)
