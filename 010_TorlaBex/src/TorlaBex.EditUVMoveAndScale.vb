@@ -64,27 +64,29 @@ Partial Public Class TorlaBex
             If (mv.softSelected) Then
                 changesmade = True
                 exitwithsave = True
-                u = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
-                v = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
-                ' Soft falloff runs from 1 at distance 0 down to 0 at the edge of the range. With
-                ' SoftSelectionRange = 10: d = 0 gives sin(pi/2) = 1, d = 5 gives sin(pi/4) ≈
-                ' 0.707, and d = 10 gives 0. A range of 0 makes the Double division give NaN or
-                ' infinity, not an exception.
-                Dim softPercentage As Double = Math.Sin(((SoftSelectionRange - mv.softSelectedDistance) / SoftSelectionRange) * 0.5 * Math.PI)
-                If ((Not ((Xpressed)) And Not ((Ypressed)) And Not ((Zpressed)))) Then
-                    u -= softPercentage * DeltaX / 10000
-                    v -= softPercentage * DeltaY / 10000
-                End If
+                If (mv.Vertex3dsID < CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates.Count) Then
+                    u = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).X
+                    v = CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID).Y
+                    ' Soft falloff runs from 1 at distance 0 down to 0 at the edge of the range. With
+                    ' SoftSelectionRange = 10: d = 0 gives sin(pi/2) = 1, d = 5 gives sin(pi/4) ≈
+                    ' 0.707, and d = 10 gives 0. A range of 0 makes the Double division give NaN or
+                    ' infinity, not an exception.
+                    Dim softPercentage As Double = Math.Sin(((SoftSelectionRange - mv.softSelectedDistance) / SoftSelectionRange) * 0.5 * Math.PI)
+                    If ((Not ((Xpressed)) And Not ((Ypressed)) And Not ((Zpressed)))) Then
+                        u -= softPercentage * DeltaX / 10000
+                        v -= softPercentage * DeltaY / 10000
+                    End If
 
-                If ((Xpressed)) Then
-                    u -= softPercentage * DeltaX / 10000
-                End If
+                    If ((Xpressed)) Then
+                        u -= softPercentage * DeltaX / 10000
+                    End If
 
-                If ((Ypressed)) Then
-                    v -= softPercentage * DeltaY / 10000
-                End If
+                    If ((Ypressed)) Then
+                        v -= softPercentage * DeltaY / 10000
+                    End If
 
-                CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(u, v)
+                    CType(MeshCol(CurrentMeshName), MeshItem).Out3dsGeometry3D.TextureCoordinates(mv.Vertex3dsID) = New System.Windows.Point(u, v)
+                End If
 
                 meshdirty = True
                 doUpdateMorph = True
