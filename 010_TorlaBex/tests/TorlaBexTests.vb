@@ -22,6 +22,12 @@ Public Class WrpNumberTests
             flag.SetValue(Nothing, True)
             Assert.Equal(1.5, TorlaBex.loadSettings.StringToDouble("1,5"))
             Assert.ThrowsAny(Of Exception)(Function() TorlaBex.loadSettings.StringToDouble("Revision"))
+            ' A file written with decimal dots, read where the comma is the decimal mark: its probe
+            ' 1.23 reads as 123 there too, and its numbers must keep their dots.
+            Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("de-DE")
+            Assert.Equal(123.0, CDbl("1.23"))
+            Assert.Equal(1.5, TorlaBex.loadSettings.StringToDouble("1.5"))
+            Assert.Equal(-0.000025, TorlaBex.loadSettings.StringToDouble("-2.5E-05"))
         Finally
             flag.SetValue(Nothing, False)
             Thread.CurrentThread.CurrentCulture = culture
