@@ -28,7 +28,8 @@ Partial Module loadSettings
     ''' <summary>
     ''' An empty path does nothing. A file that breaks partway keeps the values already read, and
     ''' every field not yet reached keeps its earlier value. The readers show their own errors;
-    ''' any other exception is swallowed.
+    ''' any other failure (a bad value outside a reader's Try, a file that cannot be opened) is
+    ''' shown here in the same message, except a file that is not there.
     ''' </summary>
     Public Sub LoadSettinglfile(ByVal lfile As String, Optional ByVal ignoreDisplayMode As Boolean = False)
         If Not lfile = "" Then
@@ -223,8 +224,10 @@ Partial Module loadSettings
                 End Try
 
 
+            Catch ex As IO.FileNotFoundException
+                ' A file that is gone (a last-used or recent project since deleted) loads nothing.
             Catch ex As Exception
-
+                Sellaza.Tools.Ui.MsgBox.Show("The settings file could not be read completely." & vbCrLf & ex.Message, "File Open Error")
             End Try
         End If
 
