@@ -40,9 +40,10 @@ Module saveSettings
 
         Dim fileWriter As IO.StreamWriter
         Try
-            ' ASCII encoding turns any non-ASCII character in names or paths into '?'. If opening
+            ' UTF-8 without a byte order mark keeps non-ASCII characters in names and paths, writes
+            ' ASCII text byte for byte as before, and is what the loader reads by default. If opening
             ' fails, the method returns without writing the file or storing the mask.
-            fileWriter = My.Computer.FileSystem.OpenTextFileWriter(lfile, True, System.Text.ASCIIEncoding.ASCII)
+            fileWriter = My.Computer.FileSystem.OpenTextFileWriter(lfile, True, New System.Text.UTF8Encoding(False))
         Catch e As Exception
             Exit Sub
         End Try
