@@ -759,6 +759,7 @@ Partial Module loadSettings
             Dim g As Graphics = Graphics.FromImage(scaledMask)
             g.Clear(System.Drawing.Color.White)
             g.DrawImage(mask, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            mask.Dispose()
 
             MaskCanvas.ApplyMaskToBG(scaledMask)
         Catch ex As Exception

@@ -620,6 +620,7 @@ Partial Module loadSettings
             Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(MaskBmp)
             g.Clear(Drawing.Color.White)
             g.DrawImage(tmpBmp, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            tmpBmp.Dispose()
             MaskCanvas.ApplyMaskToBG(MaskBmp)
         Catch ex As Exception
 

@@ -201,6 +201,7 @@ Partial Module loadSettings
             ' A white base, then the image stretched to the mask canvas size.
             oGraphicsMask.Clear(Color.White)
             oGraphicsMask.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            maskImage.Dispose()
             MaskCanvas.ApplyMaskToBG(oBitmapMask)
         Catch ex As Exception
         End Try

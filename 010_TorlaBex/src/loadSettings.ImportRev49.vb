@@ -265,6 +265,7 @@ Partial Module loadSettings
             ' Transparent parts of the mask end up white, because it is drawn over a white fill.
             gr.Clear(Color.White)
             gr.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            maskImage.Dispose()
             'calling ApplyMask with New BG Mask
             MaskCanvas.ApplyMaskToBG(NewMask)
         Catch ex As Exception

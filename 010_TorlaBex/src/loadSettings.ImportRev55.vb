@@ -297,6 +297,7 @@ Partial Module loadSettings
             ' and the image is scaled to the mask size.
             newgraph.Clear(Color.White)
             newgraph.DrawImage(bit, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            bit.Dispose()
             MaskCanvas.ApplyMaskToBG(savebit)
         Catch ex As Exception
 

@@ -335,6 +335,7 @@ Partial Module loadSettings
             gfx.Clear(Color.White)
 
             gfx.DrawImage(bm, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            bm.Dispose()
             MaskCanvas.ApplyMaskToBG(bmc)
         Catch ex As Exception
 

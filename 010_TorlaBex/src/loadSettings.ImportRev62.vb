@@ -349,6 +349,7 @@ Partial Module loadSettings
             Dim g2 As Graphics = Graphics.FromImage(targetbitmap)
             g2.Clear(System.Drawing.Color.White)
             g2.DrawImage(_maskBitmap, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            _maskBitmap.Dispose()
             MaskCanvas.ApplyMaskToBG(targetbitmap)
 
         Catch ex As Exception

@@ -438,6 +438,7 @@ Partial Module loadSettings
             ' image is then stretched to the ICMask size.
             g.Clear(System.Drawing.Color.White)
             g.DrawImage(mmask, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            mmask.Dispose()
             MaskCanvas.ApplyMaskToBG(mask2)
 
         Catch ex As Exception

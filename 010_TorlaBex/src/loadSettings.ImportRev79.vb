@@ -461,6 +461,7 @@ Partial Module loadSettings
 
             graphicsTarget.Clear(Color.White)
             graphicsTarget.DrawImage(bmpSource, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            bmpSource.Dispose()
             MaskCanvas.ApplyMaskToBG(bmpTarget)
 
         Catch ex As Exception

@@ -427,6 +427,7 @@ Partial Module loadSettings
             Dim msk As Graphics = Graphics.FromImage(scaledMask)
             msk.Clear(Color.White)
             msk.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            maskImage.Dispose()
             MaskCanvas.ApplyMaskToBG(scaledMask)
         Catch ex As Exception
 

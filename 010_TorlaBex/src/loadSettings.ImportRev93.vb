@@ -551,6 +551,7 @@ Partial Module loadSettings
             ' The mask is scaled to the ICMask size over white, so transparent areas of the file
             ' end up white.
             gr.DrawImage(maskimage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            maskimage.Dispose()
             MaskCanvas.ApplyMaskToBG(IMGMask)
         Catch ex As Exception
 

@@ -563,6 +563,7 @@ Partial Module loadSettings
             Dim g As Graphics = Graphics.FromImage(scaledMask)
             g.Clear(Color.White)
             g.DrawImage(maskImage, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+            maskImage.Dispose()
             MaskCanvas.ApplyMaskToBG(scaledMask)
 
         Catch ex As Exception

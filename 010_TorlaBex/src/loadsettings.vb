@@ -217,6 +217,7 @@ Partial Module loadSettings
                     g.Clear(Color.White)
 
                     g.DrawImage(img, 0, 0, CInt(MaskCanvas.ICMask.Width), CInt(MaskCanvas.ICMask.Height))
+                    img.Dispose()
 
                     MaskCanvas.ApplyMaskToBG(newimage)
                 Catch ex As Exception
