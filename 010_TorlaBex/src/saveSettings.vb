@@ -337,7 +337,7 @@ Module saveSettings
         ' Drops the last three characters, so "show.wrp" gives "show." and then "show.png". This
         ' assumes a three-character extension. A path shorter than three characters throws here.
         fname = fname.Substring(0, fname.Length - 3)
-        General.toolbox.StoreMask(fname & "png")
+        If Not General.toolbox.StoreMask(fname & "png") Then Sellaza.Tools.Ui.MsgBox.Show("The mask could not be saved to " & fname & "png")
 
     End Sub
 End Module
