@@ -211,13 +211,12 @@ Partial Public Class TorlaBex
                                             .Height = maskHeight
                                         End With
 
-                                        ReDim ServerMaskBytes(ServerMaskSize.Width * ServerMaskSize.Height * 4) ' pixels * Bits per Pixel/ 8. 
+                                        ReDim ServerMaskBytes(ServerMaskSize.Width * ServerMaskSize.Height * 4 - 1) ' pixels * Bits per Pixel/ 8. 
                                         ServerReceiveMode = ReceiveMode.MaskBytes
-                                        ' The lead byte stays 0, as when the header arrives alone, and this packet's
-                                        ' pixel bytes follow it. The reader then takes each grey pixel's B, G, R as
-                                        ' its R, G, B and the alpha byte before them as A.
-                                        Dim remainingBytes(Rbytes.Length - (b + 1)) As Byte
-                                        Dim C = 1
+                                        ' This packet's bytes after the header are the first pixel bytes, taken as
+                                        ' they are; a header that arrives alone leaves the array empty.
+                                        Dim remainingBytes(Rbytes.Length - (b + 2)) As Byte
+                                        Dim C = 0
                                         For A = (b + 1) To Rbytes.Length - 1
                                             remainingBytes(C) = Rbytes(A)
                                             C += 1

@@ -417,7 +417,7 @@ Partial Public Class TorlaBex
 
         ' Pbgra32 uses 4 bytes per pixel. A 1024x768 mask gives a stride of 4096 and about 3.1 MB
         ' of data. A VB array declared with upper bound n holds n + 1 elements.
-        Dim ByteArray((MaskCanvas.ICMask.Height * MaskCanvas.ICMask.Width * 4)) As Byte
+        Dim ByteArray((MaskCanvas.ICMask.Height * MaskCanvas.ICMask.Width * 4) - 1) As Byte
         Dim stride As Integer = MaskCanvas.ICMask.Width * 4
         tbm.CopyPixels(ByteArray, stride, 0)
 
@@ -476,10 +476,10 @@ Partial Public Class TorlaBex
                 fb.LockImage()
                 For y As Integer = 0 To ServerMaskSize.Height - 1
                     For x As Integer = 0 To ServerMaskSize.Width - 1
-                        ' Each pixel takes four bytes in A, R, G, B order, row by row from the top
-                        ' left. ind advances by 4, so the last pixel reads indices Length - 4 to
-                        ' Length - 1.
-                        fb.SetPixel(x, y, Color.FromArgb(ServerMaskBytes(ind), ServerMaskBytes(ind + 1), ServerMaskBytes(ind + 2), ServerMaskBytes(ind + 3)))
+                        ' Each pixel takes four bytes in B, G, R, A order, as the sender's Pbgra32
+                        ' copy holds them, row by row from the top left. ind advances by 4, so the
+                        ' last pixel reads indices Length - 4 to Length - 1.
+                        fb.SetPixel(x, y, Color.FromArgb(ServerMaskBytes(ind + 3), ServerMaskBytes(ind + 2), ServerMaskBytes(ind + 1), ServerMaskBytes(ind)))
                         ind += 4
                     Next
                 Next
