@@ -352,13 +352,13 @@ Public Class OpenSaveFileDialog
 
         Try
 
-            ' With a specific filter the typed name is cut at its first dot and the filter
-            ' extension appended: "report.old.doc" under ".txt" becomes "report.txt".
+            ' With a specific filter the name loses only its last extension and gets the filter's:
+            ' "report.old.doc" under ".txt" becomes "report.old.txt", and "scan.2024.txt" stays whole.
             ' Multi-extension filters, "All Files" and a missing selection keep the text as typed.
             If Not m_FilterExtensions(cmbFilter.SelectedIndex) = "*.*" And Not m_FilterExtensions(cmbFilter.SelectedIndex) = "" Then
                 Dim splitt() As String = Files.Split(".")
                 If splitt.Length > 0 Then
-                    Files = splitt(0)
+                    Files = IO.Path.ChangeExtension(Files, Nothing)
                 End If
                 If Not m_FilterExtensions(cmbFilter.SelectedIndex).Contains(";") Then
                     Files = Files + m_FilterExtensions(cmbFilter.SelectedIndex)

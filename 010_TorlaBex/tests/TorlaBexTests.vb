@@ -4,7 +4,7 @@ Imports TB = TorlaBex.TorlaBex
 
 ' The parts of the warper that run without WPF: the .wrp number reading, the morph index packing,
 ' the binary canvas command fields, the FFD blend weights, the mask fill, the .x writer as the
-' merger reads it and the save dialog's file name.
+' merger reads it and the open/save dialog's file name.
 ' The culture is changed by one test, so the tests of this assembly do not run in parallel.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -201,6 +201,30 @@ Public Class XFileTests
             dialog.btnOK.PerformClick()
             Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\plan.x", dialog.Filename)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenDialog_OpensThePickedFileWhoseNameHasSeveralDots()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "torlabex-open-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            File.WriteAllText(Path.Combine(dir, "scan.txt"), "")
+            File.WriteAllText(Path.Combine(dir, "scan.2024.txt"), "")
+            Using dialog As New TorlaBex.OpenSaveFileDialog(True)
+                dialog.Filter = "Text (*.txt)|*.txt"
+                dialog.Show()
+                Windows.Forms.Application.DoEvents()
+                ' The folder is typed into the path box and Enter pressed.
+                dialog.txtPath.Text = dir
+                GetType(TorlaBex.OpenSaveFileDialog).GetMethod("txtPath_KeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {dialog.txtPath, New Windows.Forms.KeyEventArgs(Windows.Forms.Keys.Enter)})
+                dialog.cmbFile.Text = "scan.2024.txt"
+                dialog.btnOK.PerformClick()
+                Assert.Equal(Windows.Forms.DialogResult.OK, dialog.DialogResult)
+                Assert.Equal(dir & "\scan.2024.txt", dialog.Filename)
+            End Using
+        Finally
+            Directory.Delete(dir, True)
+        End Try
     End Sub
 
 End Class
