@@ -269,9 +269,9 @@ Public Class cFolderBrowserDialog
     End Sub
 
     Private Sub OK()
-        ' m_LastPath is the Tag of the node last clicked or expanded, which need not be the
-        ' selected node; FolderName is appended with no separator.
-        m_FolderName = m_LastPath & FolderName
+        ' FolderName is the path of the selected node, however it was selected, each time OK is
+        ' pressed.
+        m_FolderName = SelectedPath
         Me.DialogResult = DialogResult.OK
         ' The form is hidden rather than closed, so the caller can still read FolderName and
         ' SelectedPath after ShowDialog returns.

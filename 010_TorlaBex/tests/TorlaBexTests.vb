@@ -4,7 +4,7 @@ Imports TB = TorlaBex.TorlaBex
 
 ' The parts of the warper that run without WPF: the .wrp number reading, the morph index packing,
 ' the binary canvas command fields, the FFD blend weights, the mask fill, the .x writer as the
-' merger reads it and the open/save dialog's file name.
+' merger reads it, the open/save dialog's file name and the folder dialog's folder.
 ' The culture is changed by one test, so the tests of this assembly do not run in parallel.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -225,6 +225,30 @@ Public Class XFileTests
         Finally
             Directory.Delete(dir, True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub FolderDialog_GivesTheSelectedFolderEachTimeOkIsPressed()
+        Using dialog As New TorlaBex.cFolderBrowserDialog
+            dialog.Show()
+            Windows.Forms.Application.DoEvents()
+            ' A drive and its first folders as the dialog lists them (its tree needs the Windows
+            ' shell's icons, which are not here).
+            Dim drive As New Windows.Forms.TreeNode("C:\") With {.Name = "C:\", .Tag = "C:\"}
+            Dim users As New Windows.Forms.TreeNode("Users") With {.Name = "C:\Users"}
+            Dim temp As New Windows.Forms.TreeNode("Temp") With {.Name = "C:\Temp"}
+            dialog.trvFileSystem.Nodes.Add(drive)
+            drive.Nodes.Add(users)
+            drive.Nodes.Add(temp)
+            dialog.trvFileSystem.SelectedNode = users
+            dialog.btnOK.PerformClick()
+            Assert.Equal("C:\Users", dialog.FolderName)
+            ' Shown again, the next folder is chosen.
+            dialog.Show()
+            dialog.trvFileSystem.SelectedNode = temp
+            dialog.btnOK.PerformClick()
+            Assert.Equal("C:\Temp", dialog.FolderName)
+        End Using
     End Sub
 
 End Class
