@@ -272,11 +272,12 @@ Public Class OpenSaveFileDialog
                 Dim matchesFilter As Boolean
                 matchesFilter = False
                 Try
-                    ' This is a substring test, so ".jpg;.png" matches both extensions. A file
-                    ' with no extension gives "" and always passes. With no filter item selected
-                    ' the index is -1, the lookup throws, and only the "All Files" texts below let
-                    ' files through.
-                    If m_FilterExtensions(cmbFilter.SelectedIndex).ToLower.Contains(ext.ToLower) Then
+                    ' This is a substring test, so ".jpg;.png" matches both extensions; a "*.*"
+                    ' pattern, whatever its description, matches every file. A file with no
+                    ' extension gives "" and always passes. With no filter item selected the index
+                    ' is -1, the lookup throws, and only the "All Files" texts below let files
+                    ' through.
+                    If m_FilterExtensions(cmbFilter.SelectedIndex) = "*.*" OrElse m_FilterExtensions(cmbFilter.SelectedIndex).ToLower.Contains(ext.ToLower) Then
                         matchesFilter = True
                     End If
                 Catch ex As Exception
