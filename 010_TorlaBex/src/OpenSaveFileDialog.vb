@@ -169,12 +169,13 @@ Public Class OpenSaveFileDialog
 
     Private Sub addSourceChildNodes(ByVal dirNode As TreeNode)
         ' Drive nodes are roots, so FullPath is the drive name such as "C:\". Children made here
-        ' carry only Text.
+        ' carry their full path in Tag, which selecting, clicking and expanding read.
         Dim dirInfo As DirectoryInfo = New DirectoryInfo(dirNode.FullPath)
         Try
             For Each folder As DirectoryInfo In dirInfo.GetDirectories()
                 Dim folderNode As TreeNode
                 folderNode = New TreeNode(folder.Name)
+                folderNode.Tag = folder.FullName
                 dirNode.Nodes.Add(folderNode)
                 folderNode.Nodes.Add("*")
             Next

@@ -150,6 +150,7 @@ Public Class cFolderBrowserDialog
             For Each subDI In parentDI.GetDirectories
                 ' Add node without subnodes
                 Dim newNode As New TreeNode(subDI.Name)
+                newNode.Tag = subDI.FullName
                 newNode.Name = subDI.FullName
                 dirNode.Nodes.Add(newNode)
                 ' Add a child node (A dummy) so the TreeViewEvent "BeforeExpand" fires (It fires only if a Node has expandable Children)

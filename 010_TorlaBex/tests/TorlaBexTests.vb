@@ -204,6 +204,29 @@ Public Class XFileTests
     End Sub
 
     <Fact>
+    Public Sub SaveDialog_PutsATypedNameInAFolderOpenedBelowADrive()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "torlabex-drive-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "plans"))
+        Try
+            Using dialog As New TorlaBex.OpenSaveFileDialog(False)
+                dialog.Show()
+                Windows.Forms.Application.DoEvents()
+                ' A drive node with its first folders, as the tree lists a drive (its icons need
+                ' the Windows shell, which is not here).
+                Dim drive As New Windows.Forms.TreeNode(dir) With {.Tag = dir}
+                dialog.trvFileSystem.Nodes.Add(drive)
+                GetType(TorlaBex.OpenSaveFileDialog).GetMethod("addSourceChildNodes", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {drive})
+                drive.Nodes(0).Expand()
+                dialog.cmbFile.Text = "plan.x"
+                dialog.btnOK.PerformClick()
+                Assert.Equal(Path.Combine(dir, "plans") & "\plan.x", dialog.Filename)
+            End Using
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OpenDialog_OpensThePickedFileWhoseNameHasSeveralDots()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "torlabex-open-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
