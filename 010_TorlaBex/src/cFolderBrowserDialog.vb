@@ -65,8 +65,8 @@ Public Class cFolderBrowserDialog
                 ' Get the full path of the Desktop
                 Dim DesktopPath As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Desktop)
 
-                ' Replace "Desktop" from the Treeview-Path with the full Desktop path
-                m_SelectedPath = m_SelectedPath.Replace("Desktop", DesktopPath)
+                ' Replace the leading "Desktop" of the Treeview-Path with the full Desktop path
+                m_SelectedPath = DesktopPath & m_SelectedPath.Substring("Desktop".Length)
             End If
             Return m_SelectedPath
         End Get

@@ -271,6 +271,15 @@ Public Class XFileTests
             dialog.trvFileSystem.SelectedNode = temp
             dialog.btnOK.PerformClick()
             Assert.Equal("C:\Temp", dialog.FolderName)
+            ' A folder on the Desktop keeps its own name, even one with "Desktop" in it.
+            Dim desktop As New Windows.Forms.TreeNode("Desktop")
+            Dim copies As New Windows.Forms.TreeNode("Desktop copies")
+            dialog.trvFileSystem.Nodes.Add(desktop)
+            desktop.Nodes.Add(copies)
+            dialog.Show()
+            dialog.trvFileSystem.SelectedNode = copies
+            dialog.btnOK.PerformClick()
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\Desktop copies", dialog.FolderName)
         End Using
     End Sub
 
