@@ -129,9 +129,12 @@ Public Class KalmanFtX
 
         'Invert residual Covariance Matrix
         error_flag = Invert_Matrix(temp3, Nz)
+        ' A singular H*P*H'+R has no inverse: K is left zero, so the measurement is not used.
+        If error_flag <> 0 Then Return error_flag
 
         'Calculate Gain = P*H'*Inv[H*P*H' + r]
         error_flag = Multiply_Matrix(temp1, temp3, k, Np, Nz, Nz, False, False)
+        Return 0
     End Function
     ''' <summary>
     ''' Copies through a fixed 20 x 20 buffer, so M above 20 throws IndexOutOfRangeException.
@@ -161,6 +164,7 @@ Public Class KalmanFtX
                 A(i, j) = x(i, j)
             Next j
         Next i
+        Return error_flag
 
     End Function
     ''' <summary>
@@ -289,7 +293,9 @@ Public Class KalmanFtX
     ''' x and P are updated in place for the next call; Z, r, H, Q and Phi are only read.
     ''' Derive_Gain must run after Propagate_Covariance and before Update_Covariance, since P holds
     ''' P(-) only between those calls. Update_States does not read P, so running it after
-    ''' Update_Covariance does not change the result. Always returns 1.
+    ''' Update_Covariance does not change the result. Returns 1, or the negative code of the
+    ''' inversion (-1 or -2) when H*P*H'+R cannot be inverted; the measurement is then not used, so
+    ''' x and P hold the propagated x(-) and P(-).
     ''' </summary>
     Public Function Kalman(ByRef Z() As Double, ByRef r(,) As Double, ByRef x() As Double, ByRef P(,) As Double, ByRef H(,) As Double, ByRef Q(,) As Double, ByRef Phi(,) As Double, ByVal Num_states As Long, ByVal Num_measurements As Long) As Long
         '-----------------------------------------------------------------------
@@ -347,7 +353,7 @@ Public Class KalmanFtX
         '-------------------------------------------------
         'Step 4. DERIVE KALMAN GAIN (Kalman Filter Subroutine 6.1)
         'K(k) = P(-) * H transpose * [H * P(-) * H transpose + R]^-1
-        Derive_Gain(P, H, r, Num_states, Num_measurements, K)
+        error_flag = Derive_Gain(P, H, r, Num_states, Num_measurements, K)
         '-------------------------------------------------
         'Step 5. UPDATE COVARIANCE (Kalman Filter Subroutine 6.3) Note updated before state!
         'P(+) = [I - K(k) * H] * P(-)
@@ -361,6 +367,7 @@ Public Class KalmanFtX
             x(i) = XHat(i, 0)
         Next i
 
+        If error_flag <> 0 Then Return error_flag
         Return 1
     End Function
 

@@ -60,6 +60,15 @@ Public Class MathLibXJobs
         Next
         Assert.Equal(5.0, x(0), 1)
         Assert.True(P(0, 0) < 1)
+        ' With no covariance and no measurement noise H*P*H'+R cannot be inverted: the failure is
+        ' returned and the measurement is not used.
+        x = {3} : P = {{0}}
+        Assert.Equal(-2, filter.Kalman({5.0}, {{0}}, x, P, {{1}}, {{0}}, {{1}}, 1, 1))
+        Assert.Equal(3.0, x(0))
+        Dim x2() As Double = {0, 0}, P2(,) As Double = {{1, 1}, {1, 1}}
+        Assert.Equal(-2, filter.Kalman({1.0, 2.0}, {{0, 0}, {0, 0}}, x2, P2, {{1, 0}, {0, 1}}, {{0, 0}, {0, 0}}, {{1, 0}, {0, 1}}, 2, 2))
+        Assert.Equal(New Double() {0, 0}, x2)
+        Assert.Equal(New Double(,) {{1, 1}, {1, 1}}, P2)
     End Sub
 
     <Fact>
