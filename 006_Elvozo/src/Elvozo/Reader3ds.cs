@@ -3226,11 +3226,8 @@ namespace Elvozo
 
             if (_lights.Count > 0)
             {
-                List<Light> lights;
-                if (frameNo == 0)
-                    lights = _lights;
-                else
-                    lights = ProcessLightsForFrame(_lights, frameNo);
+                // Frame 0 is evaluated too, as meshes and cameras are: a later frame moved the lights in place.
+                List<Light> lights = ProcessLightsForFrame(_lights, frameNo);
 
                 model = new Model3DGroup();
                 foreach (Light light in lights)
