@@ -421,7 +421,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub ToolStripTextBoxXpos_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxXpos.Validated
-        If (IsNumeric(Me.ToolStripTextBoxXpos.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.ToolStripTextBoxXpos.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             ' The selected combo entry maps to collection item SelectedIndex + 1. CInt rounds, so
             ' "10.5" becomes 10 and "11.5" becomes 12.
             With CType(ScreenCollection(Me.ComboBox1.SelectedIndex + 1), OutputScreen)
@@ -434,7 +434,7 @@ Partial Public Class Main
     Private Sub ToolStripTextBoxXpos_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBoxXpos.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.ToolStripTextBoxXpos.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.ToolStripTextBoxXpos.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 With CType(ScreenCollection(Me.ComboBox1.SelectedIndex + 1), OutputScreen)
                     .Location = New Point(CInt(Me.ToolStripTextBoxXpos.Text), .Location.Y)
                     Me.Invalidate()
@@ -444,7 +444,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub ToolStripTextBoxYpos_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxYpos.Validated
-        If (IsNumeric(Me.ToolStripTextBoxYpos.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.ToolStripTextBoxYpos.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             With CType(ScreenCollection(Me.ComboBox1.SelectedIndex + 1), OutputScreen)
                 .Location = New Point(.Location.X, CInt(Me.ToolStripTextBoxYpos.Text))
                 Me.Invalidate()
@@ -455,7 +455,7 @@ Partial Public Class Main
     Private Sub ToolStripTextBoxYpos_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBoxYpos.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.ToolStripTextBoxYpos.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.ToolStripTextBoxYpos.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 With CType(ScreenCollection(Me.ComboBox1.SelectedIndex + 1), OutputScreen)
                     .Location = New Point(.Location.X, CInt(Me.ToolStripTextBoxYpos.Text))
                     Me.Invalidate()
@@ -465,7 +465,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub RszToolStripTextBoxWidth_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RszWidthToolStripTextBox.Validated
-        If (IsNumeric(Me.RszWidthToolStripTextBox.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.RszWidthToolStripTextBox.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             If overrideMpegSize = False Then
                 ' Unless overrideMpegSize is set, the resize width is floored to a multiple of 16.
                 ' For example, 1000 becomes 992, anything below 16 becomes 0, and -5 becomes -16.
@@ -488,7 +488,7 @@ Partial Public Class Main
     Private Sub RszToolStripTextBoxWidth_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RszWidthToolStripTextBox.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.RszWidthToolStripTextBox.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.RszWidthToolStripTextBox.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 If overrideMpegSize = False Then
                     Dim devider As Integer = Math.Floor(CDbl(RszWidthToolStripTextBox.Text) / 16)
                     Me.RszWidthToolStripTextBox.Text = 16 * devider
@@ -504,7 +504,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub RszToolStripTextBoxHeight_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RszHeightToolStripTextBox.Validated
-        If (IsNumeric(Me.RszHeightToolStripTextBox.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.RszHeightToolStripTextBox.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             If overrideMpegSize = False Then
                 ' Resize height snaps to 16 (1080 becomes 1072), unlike region height, which snaps
                 ' to 8.
@@ -522,7 +522,7 @@ Partial Public Class Main
     Private Sub RszToolStripTextBoxHeight_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RszHeightToolStripTextBox.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.RszHeightToolStripTextBox.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.RszHeightToolStripTextBox.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 If overrideMpegSize = False Then
                     Dim devider As Integer = Math.Floor(CDbl(RszHeightToolStripTextBox.Text) / 16)
                     Me.RszHeightToolStripTextBox.Text = 16 * devider
@@ -537,7 +537,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub ToolStripTextBoxWidth_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxWidth.Validated
-        If (IsNumeric(Me.ToolStripTextBoxWidth.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.ToolStripTextBoxWidth.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             If overrideMpegSize = False Then
                 ' Region width snaps to a multiple of 16 unless overrideMpegSize is set. For
                 ' example, 1930 becomes 1920.
@@ -555,7 +555,7 @@ Partial Public Class Main
     Private Sub ToolStripTextBoxWidth_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBoxWidth.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.ToolStripTextBoxWidth.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.ToolStripTextBoxWidth.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 If overrideMpegSize = False Then
                     Dim devider As Integer = Math.Floor(CDbl(ToolStripTextBoxWidth.Text) / 16)
                     Me.ToolStripTextBoxWidth.Text = 16 * devider
@@ -570,7 +570,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub ToolStripTextBoxHeight_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBoxHeight.Validated
-        If (IsNumeric(Me.ToolStripTextBoxHeight.Text) And Me.ComboBox1.Items.Count > 0) Then
+        If (IsNumeric(Me.ToolStripTextBoxHeight.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
             If overrideMpegSize = False Then
                 ' Region height snaps to a multiple of 8, not 16. For example, 1085 becomes 1080
                 ' and 1080 stays 1080.
@@ -588,7 +588,7 @@ Partial Public Class Main
     Private Sub ToolStripTextBoxHeight_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBoxHeight.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.SuppressKeyPress = True
-            If (IsNumeric(Me.ToolStripTextBoxHeight.Text) And Me.ComboBox1.Items.Count > 0) Then
+            If (IsNumeric(Me.ToolStripTextBoxHeight.Text) And Me.ComboBox1.SelectedIndex >= 0) Then
                 If overrideMpegSize = False Then
                     Dim devider As Integer = Math.Floor(CDbl(ToolStripTextBoxHeight.Text) / 8)
                     Me.ToolStripTextBoxHeight.Text = 8 * devider

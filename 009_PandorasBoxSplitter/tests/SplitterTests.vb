@@ -296,6 +296,18 @@ Public Class SplitterJobs
         Assert.True(b.Selected)
         Assert.False(a.Selected)
         Assert.Equal("B", app.ToolStripTextBoxName.Text)
+        ' With no region picked in the list the fields change none, by Enter or by leaving the box.
+        app.ComboBox1.SelectedIndex = -1
+        Dim resized() As Size = {a.ReSize, b.ReSize}
+        For Each edit In {(app.ToolStripTextBoxXpos, "ToolStripTextBoxXpos"), (app.ToolStripTextBoxYpos, "ToolStripTextBoxYpos"), (app.ToolStripTextBoxWidth, "ToolStripTextBoxWidth"),
+                          (app.ToolStripTextBoxHeight, "ToolStripTextBoxHeight"), (app.RszWidthToolStripTextBox, "RszToolStripTextBoxWidth"), (app.RszHeightToolStripTextBox, "RszToolStripTextBoxHeight")}
+            edit.Item1.Text = "96"
+            Run(edit.Item2 & "_KeyDown", app, enter)
+            Run(edit.Item2 & "_Validated", app, EventArgs.Empty)
+        Next
+        Assert.Equal(New Rectangle(-30, 12, 64, 40), New Rectangle(a.Location, a.Size))
+        Assert.Equal(New Rectangle(0, 0, 16, 8), New Rectangle(b.Location, b.Size))
+        Assert.Equal(resized, {a.ReSize, b.ReSize})
     End Sub
 
     <Fact>
