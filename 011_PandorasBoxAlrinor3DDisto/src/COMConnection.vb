@@ -87,12 +87,18 @@ Public Class COMConnection
     Else
       ' Marshall the event invocation to the main thread
       If NewMessageEvent IsNot Nothing Then
-        Dim args() As Object = New Object() {Bytes}
         Try
-          ' Invoke is synchronous, so the reading thread waits until the UI handler has finished.
-          m_sync.Invoke(NewMessageEvent, args)
+          ' BeginInvoke does not wait for the UI thread, which may itself be waiting for this one
+          ' (SerialPort.Close waits for its event thread); messages still arrive in order.
+          m_sync.BeginInvoke(New Action(Sub()
+                                          Try
+                                            RaiseEvent NewMessage(Bytes)
+                                          Catch ex As Exception
+                                            ' Just absorb any exceptions from the called method
+                                          End Try
+                                        End Sub), Nothing)
         Catch ex As Exception
-          ' Just absorb any exceptions from the called method
+          ' The UI thread's window is gone: the message is dropped
         End Try
       End If
     End If

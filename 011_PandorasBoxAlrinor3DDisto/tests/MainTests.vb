@@ -38,6 +38,30 @@ Public Class MainTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A connection made for the window hands what arrives on to the window's thread without waiting for it, so a
+    ''' window thread that waits for the serial side (as SerialPort.Close waits for its event thread) does not hang.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectionHandsMessagesOnWithoutWaitingForTheWindow()
+        Using instrument As New Instrument()
+            Dim connection As New COMConnection(f)
+            Dim received As New List(Of Byte())
+            AddHandler connection.NewMessage, Sub(bytes) received.Add(bytes)
+            connection.StartConnection(instrument.Port, "115200", "None", "8", "1", "None")
+            Try
+                Assert.Equal("Started", connection.State)
+                Dim serialSide As New Thread(Sub() connection.InjectMessage(New Byte() {65, 13, 10}))
+                serialSide.Start()
+                Assert.True(serialSide.Join(3000), "the serial side waited for the window's thread")
+                Assert.True(Wait(Function() received.Count = 1))
+                Assert.Equal(New Byte() {65, 13, 10}, received(0))
+            Finally
+                connection.StopConnection()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub GsiLaserAndCompensatorSwitchTheInstrument()
         Using instrument As New Instrument()
