@@ -4,7 +4,8 @@ Imports System.IO
 ''' <summary>
 ''' The DDS and bitmap-container savers share one pattern. PBA first reports the output size for the
 ''' dimensions. The bitmap is locked in a fixed pixel format and its pixels are copied to a managed
-''' array. PBA then fills the output array, which is written to the file.
+''' array. PBA then fills the output array, which is written to the file; a write that fails
+''' throws to the caller.
 ''' </summary>
 Module ImageCodec
 
@@ -32,7 +33,7 @@ Module ImageCodec
         Try
             IO.File.WriteAllBytes(FileName, CompressedImage)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -59,7 +60,7 @@ Module ImageCodec
         Try
             IO.File.WriteAllBytes(FileName, CompressedImage)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -85,7 +86,7 @@ Module ImageCodec
         Try
             IO.File.WriteAllBytes(FileName, CompressedImage)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -111,7 +112,7 @@ Module ImageCodec
         Try
             IO.File.WriteAllBytes(FileName, CompressedImage)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub

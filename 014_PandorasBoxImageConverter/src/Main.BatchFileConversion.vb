@@ -6,8 +6,8 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Converts one source file and saves it under the target folder, mirroring its path below
-    ''' subpath. Returns False when the file is skipped or cannot be converted, and True once a save
-    ''' has run.
+    ''' subpath. Returns False when the file is skipped, cannot be converted or cannot be saved, and
+    ''' True once it is saved.
     ''' </summary>
     Public Function ProcessBitmapBatch(ByVal filename As String, Optional ByVal subpath As String = "") As Boolean
 
@@ -598,186 +598,192 @@ Partial Public Class Main
 
         ' One save at a time: the workers' writes go to disc one after another.
         SyncLock m_discLock
-            Select Case m_SaveFormatText
-                Case "BMP 24bit"
-                    ' Whenever a split mode is on, OutputBmp now holds only the mask, so the combined
-                    ' OutputBmpSplit is saved instead.
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        OutputBmp.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-                    Else
-                        OutputBmpSplit.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
-                    End If
-
-                Case "BMP 32bit"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmp, m_dirTarg & ".bmp")
-                    Else
-                        ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmpSplit, m_dirTarg & ".bmp")
-                    End If
-                Case "PNG 32bit"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    Else
-                        OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    End If
-                Case "PNG 24bit"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    Else
-                        OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
-                    End If
-                Case "JPEG(HQ)"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsJpeg(OutputBmp, m_dirTarg & ".jpg", 100)
-
-                    Else
-                        ImageCodec.SaveAsJpeg(OutputBmpSplit, m_dirTarg & ".jpg", 100)
-                    End If
-                Case "TIFF 24bit"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                    Else
-                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                    End If
-                Case "TIFF 32bit"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                    Else
-                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
-                    End If
-                Case "TIFF(LZW)"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
-                    Else
-                        ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
-                    End If
-                Case "DDS (RGB)"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsDDS_RGB(OutputBmp, m_dirTarg & ".dds")
-                    Else
-                        ImageCodec.SaveAsDDS_RGB(OutputBmpSplit, m_dirTarg & ".dds")
-                    End If
-                Case "DDS (RGBA)"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsDDS_RGBA(OutputBmp, m_dirTarg & ".dds")
-                    Else
-                        ImageCodec.SaveAsDDS_RGBA(OutputBmpSplit, m_dirTarg & ".dds")
-                    End If
-                Case "DDS (YCoCg)"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmp, m_dirTarg & ".yds")
-                    Else
-                        ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmpSplit, m_dirTarg & ".yds")
-                    End If
-                Case "DDS (RGB).snp"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
-                    Else
-                        SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                    End If
-                Case "DDS (RGBA).snp"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                    Else
-                        SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                    End If
-                Case "DDS (YCoCg).snp"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                    Else
-                        SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                    End If
-                Case "BMP (RGB).snp"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
-                    Else
-                        SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                    End If
-                Case "BMP (RGBA).snp"
-                    If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                        SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
-                    Else
-                        SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
-                    End If
-                Case "DPX 8bit (RGB)"
-                    ' DPX write errors are swallowed, so the call still returns True after a failed
-                    ' DPX save.
-                    Try
+            Try
+                Select Case m_SaveFormatText
+                    Case "BMP 24bit"
+                        ' Whenever a split mode is on, OutputBmp now holds only the mask, so the combined
+                        ' OutputBmpSplit is saved instead.
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, False)
+                            OutputBmp.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
                         Else
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, False)
+                            OutputBmpSplit.Save(m_dirTarg & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
                         End If
 
-                    Catch ex As Exception
-
-                    End Try
-                Case "DPX 10bit (RGB)"
-                    Try
+                    Case "BMP 32bit"
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, False)
+                            ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmp, m_dirTarg & ".bmp")
                         Else
-
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, False)
+                            ImageCodec.SaveAsPB_BMP32_RGBA(OutputBmpSplit, m_dirTarg & ".bmp")
                         End If
-
-                    Catch ex As Exception
-
-                    End Try
-                Case "DPX 12bit (RGB)"
-                    Try
+                    Case "PNG 32bit"
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, False)
+                            OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                         Else
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, False)
+                            OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                         End If
-
-                    Catch ex As Exception
-
-                    End Try
-                Case "DPX 8bit (RGBA)"
-                    Try
+                    Case "PNG 24bit"
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, True)
+                            OutputBmp.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                         Else
-
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, True)
+                            OutputBmpSplit.Save(m_dirTarg & ".png", System.Drawing.Imaging.ImageFormat.Png)
                         End If
-
-                    Catch ex As Exception
-
-                    End Try
-                Case "DPX 10bit (RGBA)"
-                    Try
+                    Case "JPEG(HQ)"
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, True)
+                            ImageCodec.SaveAsJpeg(OutputBmp, m_dirTarg & ".jpg", 100)
+
                         Else
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, True)
+                            ImageCodec.SaveAsJpeg(OutputBmpSplit, m_dirTarg & ".jpg", 100)
                         End If
-
-                    Catch ex As Exception
-
-                    End Try
-                Case "DPX 12bit (RGBA)"
-                    Try
+                    Case "TIFF 24bit"
                         If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
-                            SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, True)
+                            ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
                         Else
-
-                            SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, True)
+                            ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
                         End If
+                    Case "TIFF 32bit"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
+                        Else
+                            ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionNone)
+                        End If
+                    Case "TIFF(LZW)"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            ImageCodec.SaveAsTiff(OutputBmp, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
+                        Else
+                            ImageCodec.SaveAsTiff(OutputBmpSplit, m_dirTarg & ".tif", System.Drawing.Imaging.EncoderValue.CompressionLZW)
+                        End If
+                    Case "DDS (RGB)"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            ImageCodec.SaveAsDDS_RGB(OutputBmp, m_dirTarg & ".dds")
+                        Else
+                            ImageCodec.SaveAsDDS_RGB(OutputBmpSplit, m_dirTarg & ".dds")
+                        End If
+                    Case "DDS (RGBA)"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            ImageCodec.SaveAsDDS_RGBA(OutputBmp, m_dirTarg & ".dds")
+                        Else
+                            ImageCodec.SaveAsDDS_RGBA(OutputBmpSplit, m_dirTarg & ".dds")
+                        End If
+                    Case "DDS (YCoCg)"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmp, m_dirTarg & ".yds")
+                        Else
+                            ImageCodec.SaveAsYCoCgDDS_RGBA(OutputBmpSplit, m_dirTarg & ".yds")
+                        End If
+                    Case "DDS (RGB).snp"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
+                        Else
+                            SnappyCodec.SaveAsDDS_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                        End If
+                    Case "DDS (RGBA).snp"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                        Else
+                            SnappyCodec.SaveAsDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                        End If
+                    Case "DDS (YCoCg).snp"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                        Else
+                            SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                        End If
+                    Case "BMP (RGB).snp"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmp, m_dirTarg & ".snp")
+                        Else
+                            SnappyCodec.SaveAsBMP_RGB_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                        End If
+                    Case "BMP (RGBA).snp"
+                        If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                            SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmp, m_dirTarg & ".snp")
+                        Else
+                            SnappyCodec.SaveAsBMP_RGBA_SNP(OutputBmpSplit, m_dirTarg & ".snp")
+                        End If
+                    Case "DPX 8bit (RGB)"
+                        ' A DPX write that fails counts the file as not converted, as for the other
+                        ' formats.
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, False)
+                            Else
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, False)
+                            End If
 
-                    Catch ex As Exception
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case "DPX 10bit (RGB)"
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
 
-                    End Try
-                Case Else
-                    Return False
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, False)
+                            Else
 
-            End Select
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, False)
+                            End If
+
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case "DPX 12bit (RGB)"
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, False)
+                            Else
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, False)
+                            End If
+
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case "DPX 8bit (RGBA)"
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 8, True)
+                            Else
+
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 8, True)
+                            End If
+
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case "DPX 10bit (RGBA)"
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 10, True)
+                            Else
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 10, True)
+                            End If
+
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case "DPX 12bit (RGBA)"
+                        Try
+                            If splitAlphaLeftRight = False And splitAlphaTopBottom = False Then
+                                SaveAsDpx(OutputBmp, m_dirTarg & ".dpx", 12, True)
+                            Else
+
+                                SaveAsDpx(OutputBmpSplit, m_dirTarg & ".dpx", 12, True)
+                            End If
+
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                    Case Else
+                        Return False
+
+                End Select
+            Catch ex As Exception
+                ' A save that fails (the target cannot be written, the disc is full) counts the file as
+                ' not converted.
+                Return False
+            End Try
         End SyncLock
 
-        ' True means an encoder was called. For DPX, it may have thrown without being reported.
+        ' True means the file was saved.
         Return True
     End Function
 

@@ -111,139 +111,145 @@ Partial Public Class Main
 
         Dim sfd As New SaveFileDialog
 
-        Select Case cmbFormat.Text
-            Case "DPX 8bit (RGB)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 8, False)
-                End If
+        Try
+            Select Case cmbFormat.Text
+                Case "DPX 8bit (RGB)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 8, False)
+                    End If
 
-            Case "DPX 8bit (RGBA)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 8, True)
-                End If
+                Case "DPX 8bit (RGBA)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 8, True)
+                    End If
 
-            Case "DPX 10bit (RGB)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 10, False)
-                End If
+                Case "DPX 10bit (RGB)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 10, False)
+                    End If
 
-            Case "DPX 10bit (RGBA)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 10, True)
-                End If
+                Case "DPX 10bit (RGBA)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 10, True)
+                    End If
 
-            Case "DPX 12bit (RGB)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 12, False)
-                End If
+                Case "DPX 12bit (RGB)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 12, False)
+                    End If
 
-            Case "DPX 12bit (RGBA)"
-                sfd.Filter = "DPX (*.dpx)|*.dpx"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SaveAsDpx(m_outputImg, sfd.FileName, 12, True)
-                End If
+                Case "DPX 12bit (RGBA)"
+                    sfd.Filter = "DPX (*.dpx)|*.dpx"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SaveAsDpx(m_outputImg, sfd.FileName, 12, True)
+                    End If
 
-            Case "BMP 24bit"
-                sfd.Filter = "Bitmap (*.bmp)|*.bmp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    m_outputImg.Save(sfd.FileName, ImageFormat.Bmp)
-                End If
+                Case "BMP 24bit"
+                    sfd.Filter = "Bitmap (*.bmp)|*.bmp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        m_outputImg.Save(sfd.FileName, ImageFormat.Bmp)
+                    End If
 
-            Case "BMP 32bit"
-                sfd.Filter = "Bitmap (*.bmp)|*.bmp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsPB_BMP32_RGBA(m_outputImg, sfd.FileName)
-                End If
+                Case "BMP 32bit"
+                    sfd.Filter = "Bitmap (*.bmp)|*.bmp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsPB_BMP32_RGBA(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "PNG 32bit"
-                sfd.Filter = "PNG (*.png)|*.png"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    m_outputImg.Save(sfd.FileName, ImageFormat.Png)
-                End If
+                Case "PNG 32bit"
+                    sfd.Filter = "PNG (*.png)|*.png"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        m_outputImg.Save(sfd.FileName, ImageFormat.Png)
+                    End If
 
-            Case "PNG 24bit"
-                sfd.Filter = "PNG (*.png)|*.png"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    m_outputImg.Save(sfd.FileName, ImageFormat.Png)
-                End If
+                Case "PNG 24bit"
+                    sfd.Filter = "PNG (*.png)|*.png"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        m_outputImg.Save(sfd.FileName, ImageFormat.Png)
+                    End If
 
-            Case "JPEG(HQ)"
-                sfd.Filter = "JPEG (*.jpg)|*.jpg"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsJpeg(m_outputImg, sfd.FileName, 100L)
-                End If
+                Case "JPEG(HQ)"
+                    sfd.Filter = "JPEG (*.jpg)|*.jpg"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsJpeg(m_outputImg, sfd.FileName, 100L)
+                    End If
 
-            Case "TIFF 24bit"
-                sfd.Filter = "TIFF (*.tif)|*.tif"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionNone)
-                End If
+                Case "TIFF 24bit"
+                    sfd.Filter = "TIFF (*.tif)|*.tif"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionNone)
+                    End If
 
-            Case "TIFF 32bit"
-                sfd.Filter = "TIFF (*.tif)|*.tif"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionNone)
-                End If
+                Case "TIFF 32bit"
+                    sfd.Filter = "TIFF (*.tif)|*.tif"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionNone)
+                    End If
 
-            Case "TIFF(LZW)"
-                sfd.Filter = "TIFF (*.tif)|*.tif"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionLZW)
-                End If
+                Case "TIFF(LZW)"
+                    sfd.Filter = "TIFF (*.tif)|*.tif"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsTiff(m_outputImg, sfd.FileName, EncoderValue.CompressionLZW)
+                    End If
 
-            Case "DDS (RGBA)"
-                sfd.Filter = "DDS (*.dds)|*.dds"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsDDS_RGBA(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (RGBA)"
+                    sfd.Filter = "DDS (*.dds)|*.dds"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsDDS_RGBA(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "DDS (RGB)"
-                sfd.Filter = "DDS (*.dds)|*.dds"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsDDS_RGB(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (RGB)"
+                    sfd.Filter = "DDS (*.dds)|*.dds"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsDDS_RGB(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "DDS (YCoCg)"
-                sfd.Filter = "DDS (*.yds)|*.yds"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    ImageCodec.SaveAsYCoCgDDS_RGBA(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (YCoCg)"
+                    sfd.Filter = "DDS (*.yds)|*.yds"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        ImageCodec.SaveAsYCoCgDDS_RGBA(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "DDS (RGBA).snp"
-                sfd.Filter = "SNP (*.snp)|*.snp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SnappyCodec.SaveAsDDS_RGBA_SNP(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (RGBA).snp"
+                    sfd.Filter = "SNP (*.snp)|*.snp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SnappyCodec.SaveAsDDS_RGBA_SNP(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "DDS (RGB).snp"
-                sfd.Filter = "SNP (*.snp)|*.snp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SnappyCodec.SaveAsDDS_RGB_SNP(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (RGB).snp"
+                    sfd.Filter = "SNP (*.snp)|*.snp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SnappyCodec.SaveAsDDS_RGB_SNP(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "DDS (YCoCg).snp"
-                sfd.Filter = "SNP (*.snp)|*.snp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(m_outputImg, sfd.FileName)
-                End If
+                Case "DDS (YCoCg).snp"
+                    sfd.Filter = "SNP (*.snp)|*.snp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SnappyCodec.SaveAsYCoCgDDS_RGBA_SNP(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "BMP (RGBA).snp"
-                sfd.Filter = "SNP (*.snp)|*.snp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SnappyCodec.SaveAsBMP_RGBA_SNP(m_outputImg, sfd.FileName)
-                End If
+                Case "BMP (RGBA).snp"
+                    sfd.Filter = "SNP (*.snp)|*.snp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SnappyCodec.SaveAsBMP_RGBA_SNP(m_outputImg, sfd.FileName)
+                    End If
 
-            Case "BMP (RGB).snp"
-                sfd.Filter = "SNP (*.snp)|*.snp"
-                If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    SnappyCodec.SaveAsBMP_RGB_SNP(m_outputImg, sfd.FileName)
-                End If
-        End Select
+                Case "BMP (RGB).snp"
+                    sfd.Filter = "SNP (*.snp)|*.snp"
+                    If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        SnappyCodec.SaveAsBMP_RGB_SNP(m_outputImg, sfd.FileName)
+                    End If
+            End Select
+        Catch ex As Exception
+            ' A save that fails (the file cannot be written, the disc is full) says why, and the
+            ' converted picture stays for another save.
+            Sellaza.Tools.Ui.MsgBox.Show(ex.Message)
+        End Try
 
         GC.Collect()
         GC.WaitForPendingFinalizers()

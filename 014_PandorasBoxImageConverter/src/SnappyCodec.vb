@@ -90,7 +90,8 @@ Module SnappyCodec
     End Sub
 
     ''' <summary>
-    ''' Snaps the first length bytes of data with the given format byte and writes the snapped bytes.
+    ''' Snaps the first length bytes of data with the given format byte and writes the snapped bytes;
+    ''' a write that fails throws to the caller.
     ''' </summary>
     Private Sub WriteSnapped(ByVal data As Byte(), ByVal length As Integer, ByVal format As Byte, ByVal Width As Integer, ByVal Height As Integer, ByVal FileName As String)
         Dim SnappedImage(PBA.AutoSnpGetSnappedDataSize(length) - 1) As Byte
@@ -103,7 +104,7 @@ Module SnappyCodec
                 writer.Write(SnappedImage, 0, snappedSize)
             End Using
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

@@ -4,12 +4,18 @@ Imports System.Reflection
 
 ''' <summary>
 ''' The program as it runs: its main form (the default instance that the settings module and the export
-''' dialogs use), started on a settings file, with its message boxes recorded and closed.
+''' dialogs use), started on a settings file, with its message boxes recorded and closed and its file
+''' dialogs answered.
 ''' </summary>
 Friend Module Converter
 
     Public Const SettingsFile As String = "ImageConverterSettings.dat"
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>
+    ''' The file name the next file dialog is answered with, as typed into its name box (Nothing: none
+    ''' is awaited).
+    ''' </summary>
+    Public DialogAnswer As String
     Private WithEvents answerer As Timer
     Private running As Main
 
@@ -94,6 +100,12 @@ Friend Module Converter
             If text IsNot Nothing Then
                 Messages.Add(CStr(text.GetValue(f)))
                 f.Close()
+            End If
+            Dim name As Label = f.Controls.OfType(Of Label)().FirstOrDefault(Function(l) l.Text = "File name:")
+            If DialogAnswer IsNot Nothing AndAlso name IsNot Nothing Then
+                f.Controls.OfType(Of ComboBox)().First(Function(c) c.Top = name.Top).Text = DialogAnswer
+                DialogAnswer = Nothing
+                f.Controls.OfType(Of Button)().First(Function(b) b.Top = name.Top).PerformClick()
             End If
         Next
     End Sub

@@ -67,7 +67,7 @@ Public Class ConverterTests
     End Sub
 
     ' Convert for preview: stretch, fit (letterboxed in the background colour) and match; the 1:1 view of
-    ' the output shows it, and comes back after it was closed.
+    ' the output shows it, and comes back after it was closed. Saving it where it can't be written says why.
     <Theory>
     <InlineData(False, False, 40, 40)>
     <InlineData(True, False, 40, 40)>
@@ -96,10 +96,16 @@ Public Class ConverterTests
         dialog.Close()
         m.ToolStripMenuItem1.PerformClick()
         Assert.True(dialog.Visible)
+
+        m.cmbFormat.SelectedItem = "DDS (RGB)"
+        DialogAnswer = "/proc/output"
+        m.btnSave.PerformClick()
+        Assert.Contains(Messages, Function(t) t.Contains("/proc/output.dds"))
     End Sub
 
     ' Batch, one thread: each output format is written, and read back (the media server's formats and
-    ' DPX by the program itself).
+    ' DPX by the program itself); a file whose target can't be written (a folder holds its name) counts
+    ' as failed.
     <Theory>
     <InlineData("BMP 24bit", ".bmp")>
     <InlineData("BMP 32bit", ".bmp")>
@@ -125,11 +131,15 @@ Public Class ConverterTests
     Public Sub BatchWritesEachOutputFormat(ByVal format As String, ByVal extension As String)
         Dim input As String = Folder(), output As String = Folder()
         Picture(Path.Combine(input, "a.png"), 30, 20, alpha:=True)
-        Dim m As Main = Start(Settings(input, output, format))
+        Picture(Path.Combine(input, "b.png"), 30, 20)
+        Directory.CreateDirectory(Path.Combine(output, "b" & extension))
+        Dim m As Main = Start(Settings(input, output, format, overwrite:=True))
 
         m.btnBatch.PerformClick()
         Wait("Batch conversion completed!")
 
+        Assert.Contains("a.png - File Processed", m.rtxtBatch.Text)
+        Assert.Contains("b.png - File Error", m.rtxtBatch.Text)
         Dim file As String = Path.Combine(output, "a" & extension)
         Dim alpha As Boolean = format.Contains("32bit") Or format.Contains("RGBA")
         If format = "BMP 32bit" Or extension = ".dds" Or extension = ".yds" Or extension = ".snp" Or extension = ".dpx" Then
