@@ -13,10 +13,13 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Runs on the UI thread through Invoke from the worker threads. msg(0) is the number of files
-    ''' to add, msg(1) the last frame's time in milliseconds, and msg(2) the file text or "THREAD
-    ''' DONE".
+    ''' to add, msg(1) the last frame's time in milliseconds, msg(2) the file text or "THREAD
+    ''' DONE", and msg(3) the batch count the worker was started under.
     ''' </summary>
     Public Sub UpdateGui(ByVal msg() As String)
+
+        ' A worker of a batch that was stopped and followed by a new one counts nothing in the new one.
+        If CInt(msg(3)) <> t_batchStarts Then Exit Sub
 
         ' Workers keep msg(0) at "1" in their final "THREAD DONE" message, so that message must
         ' not add to the processed count.
@@ -141,9 +144,11 @@ Partial Public Class Main
             GC.Collect()
             GC.WaitForPendingFinalizers()
             ' Must be set to Run before any thread starts. A Pause or Stop left over from the last
-            ' batch would otherwise make new workers wait or exit at their first file.
+            ' batch would otherwise make new workers wait or exit at their first file. The new count
+            ' keeps the workers of a stopped batch, still in a file, from running on with Run.
             SyncLock m_sync
                 t_stopBatch = BatchModes.Run
+                t_batchStarts += 1
             End SyncLock
             rtxtBatch.Text = ""
             rtxtBatch.Visible = True
@@ -253,8 +258,9 @@ Partial Public Class Main
     ''' </summary>
     Private Sub BatchAny(index As Integer)
         Dim values(0) As Object
-        Dim update_msg(2) As String
+        Dim update_msg(3) As String
         update_msg(0) = 1
+        update_msg(3) = t_batchStarts
 
         Dim updateGuicall As New DoGuiUpdates(AddressOf UpdateGui)
 
@@ -280,6 +286,9 @@ checkpause:
 
                 ' Reads lastsourceFolder under the lock because the UI thread can change it.
                 sourceFolder = lastsourceFolder
+
+                ' A newer batch has started since this one was stopped: this worker leaves.
+                If CInt(update_msg(3)) <> t_batchStarts Then Exit Sub
 
                 Select Case t_stopBatch
 
@@ -374,8 +383,9 @@ checkpause:
     ''' </summary>
     Private Sub Batch1()
         Dim values(0) As Object
-        Dim update_msg(2) As String
+        Dim update_msg(3) As String
         update_msg(0) = 1
+        update_msg(3) = t_batchStarts
 
         Dim updateGuicall As New DoGuiUpdates(AddressOf UpdateGui)
 
@@ -395,6 +405,9 @@ checkpause:
                 Dim numHeight = t_numHeightValue
 
                 sourceFolder = lastsourceFolder
+
+                ' A newer batch has started since this one was stopped: this worker leaves.
+                If CInt(update_msg(3)) <> t_batchStarts Then Exit Sub
 
                 Select Case t_stopBatch
 

@@ -125,6 +125,11 @@ Partial Public Class Main
     End Enum
 
     Public t_stopBatch As BatchModes = BatchModes.Stop
+    ''' <summary>
+    ''' Counts the batches started. Each worker keeps the count it was started under, and once a newer
+    ''' batch has started it leaves and reports nothing more.
+    ''' </summary>
+    Dim t_batchStarts As Integer = 0
 
 
     Public t_cmbScalingText As String

@@ -216,7 +216,8 @@ Public Class ConverterTests
     End Sub
 
     ' Pause holds the batch, resume answers at once and goes on, stop ends it and gives the form back; in
-    ' one thread and in several.
+    ' one thread and in several. A new batch started at once after a stop runs alone: the stopped workers,
+    ' still in a file, leave, and the new batch counts each file once and finishes when its own workers do.
     <Theory>
     <InlineData(0)>
     <InlineData(3)>
@@ -253,6 +254,17 @@ Public Class ConverterTests
         Assert.InRange(stopped, 4, 29)
         Assert.True(m.btnBatch.Visible)
         Assert.DoesNotContain("Batch conversion completed!", Messages)
+
+        ' Stop and, at once, a new batch while the workers run (in PNG, quicker than DPX).
+        m.cmbFormat.SelectedItem = "PNG 24bit"
+        m.btnBatch.PerformClick()
+        Pump(Function() m.rtxtBatch.Text <> "")
+        m.btnStop.PerformClick()
+        m.btnBatch.PerformClick()
+        Wait("Batch conversion completed!")
+        Idle(1500)
+        Assert.StartsWith("Processed 30 of 30 ", m.lblProcessed.Text)
+        Assert.Single(Messages, "Batch conversion completed!")
     End Sub
 
     ' Multi-instance batch: another instance of the program, started on the saved settings as Multi-Batch
