@@ -234,7 +234,8 @@ Public Class ConverterTests
         Idle(1500)
         Assert.InRange(written(), 0, Math.Max(threads, 1))
 
-        ' Resume answers at once (the paused workers leave the lock free), five times over.
+        ' Resume answers at once (the paused workers leave the lock free), five times over; a quarter second
+        ' leaves room for a busy machine (57 ms was seen in CI).
         Dim slowest As Double = 0
         For i As Integer = 1 To 5
             Dim clicked As DateTime = Now
@@ -244,7 +245,7 @@ Public Class ConverterTests
             Idle(1000)
         Next
         m.btnPauseResume.PerformClick()
-        Assert.InRange(slowest, 0, 50)
+        Assert.InRange(slowest, 0, 250)
         Pump(Function() written() >= 4)
         m.btnStop.PerformClick()
         Idle(1000)
