@@ -331,18 +331,9 @@ Partial Public Class Main
 
             bmpdata_screen.UnlockImage()
 
-            ' Wait until discbusy is cleared, then set it, tested and set under the lock as the AVI
-            ' steps do, so that callers take turns at resizing and saving a piece; every exit path
-            ' below clears it again.
-            Do
-                SyncLock Me
-                    If discbusy = False Then
-                        discbusy = True
-                        Exit Do
-                    End If
-                End SyncLock
-                System.Threading.Thread.Sleep(1)
-            Loop
+            ' Callers take turns at resizing and saving a piece, as the AVI steps do; every exit path
+            ' below clears discbusy again.
+            ClaimDisc()
 
             Dim newbitmapresized As Bitmap = Nothing
 

@@ -28,6 +28,21 @@ Partial Public Class Main
 
 
     ''' <summary>
+    ''' Spins until discbusy is free, then sets it; it is tested and set under the lock, which is
+    ''' released on each turn, so the thread holding discbusy can clear it.
+    ''' </summary>
+    Private Sub ClaimDisc()
+        Do
+            SyncLock Me
+                If discbusy = False Then
+                    discbusy = True
+                    Exit Do
+                End If
+            End SyncLock
+        Loop
+    End Sub
+
+    ''' <summary>
     ''' Returns False for a Nothing name, an unknown extension, a load error or an oversized image.
     ''' Otherwise it cuts each screen's region out of the file and sends it to that screen's writer.
     ''' </summary>
@@ -178,17 +193,8 @@ Partial Public Class Main
                 bmpTargetData.UnlockImage()
 
 
-                ' This spins until discbusy is free. The lock is released on each turn, so the
-                ' thread holding discbusy can clear it. Only one caller at a time fills a buffer
-                ' and hands it to a writer.
-                Do
-                    SyncLock Me
-                        If discbusy = False Then
-                            discbusy = True
-                            Exit Do
-                        End If
-                    End SyncLock
-                Loop
+                ' Only one caller at a time fills a buffer and hands it to a writer.
+                ClaimDisc()
 
                 ' The buffer is filled and sent inside the discbusy section, so no other caller
                 ' can refill it before SendData has it.
@@ -332,14 +338,7 @@ Partial Public Class Main
                 bmpTargetData.UnlockImage()
 
 
-                Do
-                    SyncLock Me
-                        If discbusy = False Then
-                            discbusy = True
-                            Exit Do
-                        End If
-                    End SyncLock
-                Loop
+                ClaimDisc()
                 AVI2Buffer.FromBitmap(targetBitmap)
                 scrnobj.GenFilter.SendData(AVI2Buffer)
                 SyncLock Me
