@@ -950,183 +950,191 @@ Public Class Main
             filename = SV_target & "\" & System.IO.Path.GetFileNameWithoutExtension(filename)
             filename = filename.Replace("\"c, Path.DirectorySeparatorChar)
 
-            Select Case SV_cmbFormatText
+            ' A file that can't be written gives the disc back and counts as not processed.
+            Try
+                Select Case SV_cmbFormatText
 
 
-                Case "BMP 24bit"
-                    'Process and save as .bmp 24bit
-                    Do
+                    Case "BMP 24bit"
+                        'Process and save as .bmp 24bit
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10) 'outside the lock, so that the thread saving can take it to clear discbusy
+                        Loop
+
+                        t_outputImg.Save(filename & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
+
+
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10) 'outside the lock, so that the thread saving can take it to clear discbusy
-                    Loop
 
-                    t_outputImg.Save(filename & ".bmp", System.Drawing.Imaging.ImageFormat.Bmp)
+                    Case "BMP 32bit"   'Save a proper Bmp32 Image Format 
 
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
 
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
+                        SaveAsPB_BMP32_RGBA(t_outputImg, filename & ".bmp")
 
-                Case "BMP 32bit"   'Save a proper Bmp32 Image Format 
-
-                    Do
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
-
-                    SaveAsPB_BMP32_RGBA(t_outputImg, filename & ".bmp")
-
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
 
 
-                Case "PNG 32bit"     'Save as png 32bit format
+                    Case "PNG 32bit"     'Save as png 32bit format
 
-                    Do
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
+
+                        t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
+
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
 
-                    t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
-
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
-
-                Case "PNG 24bit"     'Save as png 24bit format
+                    Case "PNG 24bit"     'Save as png 24bit format
 
 
 
-                    Do
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
+
+                        t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
+
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
 
-                    t_outputImg.Save(filename & ".png", System.Drawing.Imaging.ImageFormat.Png)
+                    Case "DDS (RGB)"
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
 
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
+                        SaveAsDDS_RGB(t_outputImg, filename & ".dds")
 
-                Case "DDS (RGB)"
-                    Do
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
 
-                    SaveAsDDS_RGB(t_outputImg, filename & ".dds")
+                    Case "DDS (RGBA)"
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
 
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
+                        Loop
 
-                Case "DDS (RGBA)"
-                    Do
+                        SaveAsDDS_RGBA(t_outputImg, filename & ".dds")
+
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
 
-                    Loop
+                    Case "DDS (RGB).snp"
 
-                    SaveAsDDS_RGBA(t_outputImg, filename & ".dds")
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
 
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
+                        SaveAsDDS_RGB_SNP(t_outputImg, filename & ".snp")
 
-                Case "DDS (RGB).snp"
-
-                    Do
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
 
-                    SaveAsDDS_RGB_SNP(t_outputImg, filename & ".snp")
+                    Case "DDS (RGBA).snp"
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
 
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
+                        SaveAsDDS_RGBA_SNP(t_outputImg, filename & ".snp")
 
-                Case "DDS (RGBA).snp"
-                    Do
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
-
-                    SaveAsDDS_RGBA_SNP(t_outputImg, filename & ".snp")
-
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
 
 
-                Case "JPEG(HQ)"
+                    Case "JPEG(HQ)"
 
-                    Do
+                        Do
+                            SyncLock Me
+                                If Not discbusy Then
+                                    ' Process and save the file
+                                    discbusy = True
+                                    Exit Do
+                                End If
+                            End SyncLock
+                            Sleep(10)
+                        Loop
+
+                        SaveAsJpeg(t_outputImg, filename & ".jpg", 100)
+
                         SyncLock Me
-                            If Not discbusy Then
-                                ' Process and save the file
-                                discbusy = True
-                                Exit Do
-                            End If
+                            discbusy = False
                         End SyncLock
-                        Sleep(10)
-                    Loop
-
-                    SaveAsJpeg(t_outputImg, filename & ".jpg", 100)
-
-                    SyncLock Me
-                        discbusy = False
-                    End SyncLock
-            End Select
+                End Select
+            Catch ex As Exception
+                SyncLock Me
+                    discbusy = False
+                End SyncLock
+                Return False
+            End Try
 
             Return True 'return as processed
         End If
@@ -1302,77 +1310,81 @@ Public Class Main
 
         Dim saveFile As SaveFileDialog = New SaveFileDialog
 
-        Select Case cmbFormat.Text
+        Try
+            Select Case cmbFormat.Text
 
-            Case "BMP 24bit"
-                'Save as bmp 24bit format
-                saveFile.Filter = "Bitmap (*.bmp)|*.bmp"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
-                End If
-                GC.Collect()
-                GC.WaitForPendingFinalizers()
+                Case "BMP 24bit"
+                    'Save as bmp 24bit format
+                    saveFile.Filter = "Bitmap (*.bmp)|*.bmp"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                    End If
+                    GC.Collect()
+                    GC.WaitForPendingFinalizers()
 
-            Case "BMP 32bit"
-                'Save as bmp 32bit format
-                saveFile.Filter = "Bitmap (*.bmp)|*.bmp"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsPB_BMP32_RGBA(m_outputImg, saveFile.FileName)
-                End If
+                Case "BMP 32bit"
+                    'Save as bmp 32bit format
+                    saveFile.Filter = "Bitmap (*.bmp)|*.bmp"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsPB_BMP32_RGBA(m_outputImg, saveFile.FileName)
+                    End If
 
-            Case "PNG 32bit"
-                'Save as png 32bit format
-                saveFile.Filter = "PNG (*.png)|*.png"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Png)
-                End If
+                Case "PNG 32bit"
+                    'Save as png 32bit format
+                    saveFile.Filter = "PNG (*.png)|*.png"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Png)
+                    End If
 
-            Case "PNG 24bit"
-                'Save as png 24bit format
-                saveFile.Filter = "PNG (*.png)|*.png"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Png)
-                End If
-
-
-            Case "DDS (RGB)"
-                saveFile.Filter = "DDS (*.dds)|*.dds"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsDDS_RGB(m_outputImg, saveFile.FileName)
-
-                End If
+                Case "PNG 24bit"
+                    'Save as png 24bit format
+                    saveFile.Filter = "PNG (*.png)|*.png"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        m_outputImg.Save(saveFile.FileName, System.Drawing.Imaging.ImageFormat.Png)
+                    End If
 
 
-            Case "DDS (RGBA)"
+                Case "DDS (RGB)"
+                    saveFile.Filter = "DDS (*.dds)|*.dds"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsDDS_RGB(m_outputImg, saveFile.FileName)
 
-                saveFile.Filter = "DDS (*.dds)|*.dds"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsDDS_RGBA(m_outputImg, saveFile.FileName)
+                    End If
 
-                End If
 
-            Case "DDS (RGB).snp"
-                saveFile.Filter = "SNP (*.snp)|*.snp"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsDDS_RGB_SNP(m_outputImg, saveFile.FileName)
+                Case "DDS (RGBA)"
 
-                End If
+                    saveFile.Filter = "DDS (*.dds)|*.dds"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsDDS_RGBA(m_outputImg, saveFile.FileName)
 
-            Case "DDS (RGBA).snp"
-                saveFile.Filter = "SNP (*.snp)|*.snp"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsDDS_RGBA_SNP(m_outputImg, saveFile.FileName)
+                    End If
 
-                End If
+                Case "DDS (RGB).snp"
+                    saveFile.Filter = "SNP (*.snp)|*.snp"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsDDS_RGB_SNP(m_outputImg, saveFile.FileName)
 
-            Case "JPEG(HQ)"
-                saveFile.Filter = "JPEG (*.jpg)|*.jpg"
-                If (saveFile.ShowDialog() = DialogResult.OK) Then
-                    SaveAsJpeg(m_outputImg, saveFile.FileName, 100)
+                    End If
 
-                End If
+                Case "DDS (RGBA).snp"
+                    saveFile.Filter = "SNP (*.snp)|*.snp"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsDDS_RGBA_SNP(m_outputImg, saveFile.FileName)
 
-        End Select
+                    End If
+
+                Case "JPEG(HQ)"
+                    saveFile.Filter = "JPEG (*.jpg)|*.jpg"
+                    If (saveFile.ShowDialog() = DialogResult.OK) Then
+                        SaveAsJpeg(m_outputImg, saveFile.FileName, 100)
+
+                    End If
+
+            End Select
+        Catch ex As Exception
+            Sellaza.Tools.Ui.MsgBox.Show(ex.Message)
+        End Try
 
     End Sub
 
@@ -2591,8 +2603,7 @@ Public Class Main
             File.WriteAllBytes(FileName, bufout)
 
         Catch ex As Exception
-
-
+            Throw
         End Try
     End Sub
 
@@ -2620,8 +2631,7 @@ Public Class Main
             File.WriteAllBytes(FileName, bufout)
 
         Catch ex As Exception
-
-
+            Throw
         End Try
     End Sub
 
@@ -2658,8 +2668,7 @@ Public Class Main
             biwriter.Close()
 
         Catch ex As Exception
-
-
+            Throw
         End Try
     End Sub
 
@@ -2696,8 +2705,7 @@ Public Class Main
             biwriter.Close()
 
         Catch ex As Exception
-
-
+            Throw
         End Try
     End Sub
 
@@ -2727,8 +2735,7 @@ Public Class Main
             File.WriteAllBytes(FileName, bufout)
 
         Catch ex As Exception
-
-
+            Throw
         End Try
     End Sub
 

@@ -105,6 +105,13 @@ Public Class ConverterJobs
             Assert.True(IsColour(back.GetPixel(at.X, at.Y), Color.Red), format)
             Assert.True(IsColour(back.GetPixel(197, 49), Grey), format & " last pixel " & back.GetPixel(197, 49).ToString())
         Next
+        ' Saving where it can't be written says why.
+        Answer("/proc/out.dds")
+        Ui(Sub()
+               M.cmbFormat.Text = "DDS (RGB)"
+               M.btnSave.PerformClick()
+           End Sub)
+        Assert.Contains(Answered, Function(t) t.Contains("/proc/out.dds"))
         Ui(Sub() M.cbxResize.Checked = False)
     End Sub
 
@@ -112,9 +119,11 @@ Public Class ConverterJobs
     Public Sub Batch_ConvertsTheChosenFolderIntoTheChosenOutputFolder()
         Dim input As String = NewFolder("batch-in")
         Dim output As String = NewFolder("batch-out")
-        For i As Integer = 1 To 4
+        For i As Integer = 1 To 5
             SaveDome(Path.Combine(input, "f" & i & ".png"), (i * 30, 35, Color.Red))
         Next
+        ' A file whose target can't be written (a folder holds its name) doesn't stop the batch.
+        Directory.CreateDirectory(Path.Combine(output, "f5.png"))
         Answer()
         Ui(Sub()
                M.rbBatch.Checked = True
@@ -128,7 +137,7 @@ Public Class ConverterJobs
            End Sub)
         Assert.Equal(input, Ui(Function() M.txtInputFolder.Text))
         Assert.Equal(output, Ui(Function() M.txtOutputFolder.Text))
-        Assert.EndsWith("Filecount:4", Ui(Function() M.lblFileInfo.Text))
+        Assert.EndsWith("Filecount:5", Ui(Function() M.lblFileInfo.Text))
         Ui(Sub() M.btnBatch.PerformClick())
         Assert.True(WaitFor(Function() Answered.Contains("Batch completed!"), 60), "the batch never finished")
         Assert.Equal("Batch", Ui(Function() M.btnBatch.Text))
