@@ -24,9 +24,9 @@ Partial Public Class Main
         ' the previous project.
         ClearOutputRegions()
         Invalidate()
-        ' Any exception, including a null first line from an empty file, ends the load silently.
-        ' Screens and settings applied before the failure stay, and LastOpenedSavedFileName keeps
-        ' its old value.
+        ' Any exception, including a null first line from an empty file, ends the load and says so
+        ' with the GUI on. Screens and settings applied before the failure stay, and
+        ' LastOpenedSavedFileName keeps its old value.
         Try
 
 
@@ -69,7 +69,9 @@ Partial Public Class Main
 
             LastOpenedSavedFileName = lfile
         Catch ex As Exception
-
+            If ShowGui Then
+                Sellaza.Tools.Ui.MsgBox.Show("Error - Could not load file.")
+            End If
         End Try
     End Sub
 

@@ -577,6 +577,16 @@ Public Class SplitterJobs
         Assert.True(Screens()(0).EnableResize)
         Assert.Equal(Main.OutputModes.FromImageSequence, app.OutputMode)
         Assert.Equal("3", app.VFrames)
+        ' A load that can't be read (here a folder) says so too.
+        told = False
+        Answer(Of Form)(Sub(d)
+                            told = True
+                            d.Close()
+                        End Sub)
+        app.ShowGui = True
+        app.LoadProject(dir)
+        app.ShowGui = False
+        Assert.True(told)
     End Sub
 
 End Class
