@@ -294,6 +294,11 @@ Partial Public Class Main
         Try
             MpegWriter = New FileStream(outputfilename, FileMode.Create, FileAccess.Write)
         Catch Ex As Exception
+            ' The file can't be made: say so and end the export as an abort does, with no frame sent.
+            MPEGAbortExport = True
+            If ShowGui Then
+                Sellaza.Tools.Ui.MsgBox.Show("Error - Could not save file.")
+            End If
         End Try
         GenericFilter2.InputPin.Connect(DsVideoCompressor1.OutputPin)
 

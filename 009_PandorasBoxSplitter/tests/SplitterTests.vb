@@ -465,6 +465,13 @@ Public Class SplitterJobs
         Assert.Equal("mpeg2video,48,32,yuv420p,30/1,7", Probe(Path.Combine(out, "B.mpg")))
         ' The frames in name order: frame f is blue 40 f.
         Assert.Equal(Enumerable.Range(0, 7), Blues(Path.Combine(out, "A.mpg")).Select(Function(b) CInt(Math.Round(b / 40))))
+        ' A region whose video can't be written (a folder holds its name) ends the MPEG step there.
+        File.Delete(Path.Combine(out, "A.mpg"))
+        File.Delete(Path.Combine(out, "B.mpg"))
+        Directory.CreateDirectory(Path.Combine(out, "A.mpg"))
+        Export("PNG 24bit")
+        Pump(Function() Not app.PanelExport.Visible)
+        Assert.False(File.Exists(Path.Combine(out, "B.mpg")))
     End Sub
 
     <Theory>
